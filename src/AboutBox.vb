@@ -1,0 +1,25 @@
+Partial Public NotInheritable Class AboutBox
+
+    Private Sub AboutBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+
+        Dim ApplicationTitle As String
+        ' When the Title attribute is empty, the caption falls back to the assembly name, so it
+        ' still names the program.
+        If My.Application.Info.Title <> "" Then
+            ApplicationTitle = My.Application.Info.Title
+        Else
+            ApplicationTitle = System.IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
+        End If
+        Me.Text = String.Format("About {0}", ApplicationTitle)
+
+        Dim UserVersion As String
+
+        WebBrowser1.DocumentText = UserVersion
+
+    End Sub
+
+    Private Sub OKButton_Click(sender As Object, e As EventArgs)
+        Me.Close()
+    End Sub
+
+End Class

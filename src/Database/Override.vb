@@ -1,0 +1,32 @@
+Imports System.Data.SqlClient
+Imports NLog
+
+Namespace Database
+    Module override
+        ''' <summary>
+        ''' Opens a new connection per call. Delete errors are logged, not thrown.
+        ''' </summary>
+        Public Function DeleteOverrideChannel(channelId As Guid) As Boolean
+            Dim log As NLog.Logger
+            log = LogManager.GetLogger("Override Database")
+            Using channelConnection As New SqlConnection()
+
+                If Not Open_Database_Connection(channelConnection) Then
+                    ' Exit Function returns the Boolean default, False.
+                    Exit Function
+                End If
+
+                Using cmd As New SqlCommand("DELETE FROM override_channel WHERE Id = @id", channelConnection)
+                    cmd.Parameters.AddWithValue("@Id", channelId)
+                    Try
+                        ' The affected-row count is discarded, so a missing Id passes silently.
+                        cmd.ExecuteNonQuery()
+                    Catch ex As Exception
+                        log.Error(ex)
+                    End Try
+                End Using
+            End Using
+        End Function
+
+    End Module
+End Namespace

@@ -1,0 +1,27 @@
+Imports Dapper
+Imports System.Data.SqlClient
+
+Namespace Security
+Module LoadUser
+    Public Function GetUser(ByVal username As String) As User
+        Dim sql = "SELECT * FROM UserAccounts WHERE " _
+            & "Name = @Name"
+        Using con As New SqlConnection
+            If Not Open_Database_Connection(con) Then
+                Return Nothing
+            End If
+            Try
+                ' SingleOrDefault gives Nothing for no match and throws for duplicates, which the
+                ' catch turns into Nothing too.
+                Dim user As User =
+                    con.Query(Of User)(sql,
+                        New With {.name = username}
+                        ).SingleOrDefault
+                Return user
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Using
+    End Function
+End Module
+End Namespace

@@ -1,0 +1,51 @@
+Imports NLog
+
+Namespace Security
+
+    Public Class User
+
+        Public Property Id As Integer
+        Public Property Name As String
+        Public Property Rights As Integer = 0
+        Public Property Password As String
+        Public Property PasswordSalt As String
+
+        Public Property IsValidated As Boolean = False
+
+        Public Function CheckPermission(feature As Integer) As Boolean
+            Dim res As New BitField(BitField.Flag.Clear) With {.Mask = Rights}
+            Return res.AnyOn(feature)
+        End Function
+
+        Public Function ValidateUser(userpassword As String) As Boolean
+            If Password Is Nothing Then
+                SetPassword("")
+                SaveUser.Save(Me)
+            End If
+            IsValidated = PasswordHasher.VerifyPassword(userpassword, Convert.FromBase64String(PasswordSalt), Convert.FromBase64String(Password))
+            Return IsValidated
+        End Function
+
+        Public Function SetPermission(feature As Integer, flag As Boolean) As Boolean
+
+            Dim res As New BitField(BitField.Flag.Clear) With {.Mask = Rights}
+            If flag Then
+                res.SetOn(feature)
+            Else
+                res.SetOff(feature)
+            End If
+            Rights = res.Mask
+
+        End Function
+
+        Public Function SetPassword(password As String) As Boolean
+            Dim salt As Byte() = PasswordHasher.GenerateSalt(24)
+            Dim hash As Byte() = PasswordHasher.ComputeHash(password, salt, 10101, 24)
+            PasswordSalt = Convert.ToBase64String(salt)
+            Me.Password = Convert.ToBase64String(hash)
+        End Function
+
+
+    End Class
+
+End Namespace

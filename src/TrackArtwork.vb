@@ -1,0 +1,60 @@
+Imports System.IO
+
+
+Module TrackArtwork
+
+    ''' <summary>
+    ''' Returns the first embedded picture as a Bitmap, or Nothing when the file is missing, has no
+    ''' pictures, or TagLib rejects it as corrupt or unsupported.
+    ''' </summary>
+    Function LoadAndDisplayTrackGraphic(ByVal Filename As String, ByVal Encrypted As Boolean) As Bitmap
+
+        If File.Exists(Filename) = False Then Return Nothing
+
+        'When Encryption is enabled, the files being played are temporary copies
+        'These files are encrypted using a non-temporary key. As TAGLIB doesn't know
+        'how to do this we detect the encryption and decrypt to a temporary file
+
+        'NOTE: We do this for each file individually as we don't want to decrypt the entire library
+        '      the library stays encrypted at all times. It's only temporary files that are being decrypted
+        'NOTE: TAGLIB-SHARP can deal with a stream instead of a file. This might be an option in future
+        '      rather than decrypting to disk
+
+        Dim DecryptFilename As String = System.IO.Path.GetTempFileName()
+        If Encrypted = True Then
+            System.IO.File.Copy(Filename, DecryptFilename, True)
+            AudioEncryption.EncryptFile(DecryptFilename)
+            Filename = DecryptFilename
+        End If
+
+        Try
+            Dim f As TagLib.File
+            f = TagLib.File.Create(Filename)
+
+            If f.Tag.Pictures.Count = 0 Then
+                'No pictures
+
+            Else
+                ' Only the first picture is used. The temp file is deleted here because the Return
+                ' skips the cleanup below.
+                For Each p In f.Tag.Pictures
+                    Dim oStream As New MemoryStream(p.Data.Data)
+                    Dim bmp As New Bitmap(oStream)
+                    oStream.Close()
+                    File.Delete(DecryptFilename)
+                    Return bmp
+                Next
+            End If
+
+        Catch ex As TagLib.CorruptFileException
+            'Incorrectly uploaded file
+        Catch ex As TagLib.UnsupportedFormatException
+
+        End Try
+
+        File.Delete(DecryptFilename)
+
+        Return Nothing
+
+    End Function
+End Module
