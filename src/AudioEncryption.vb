@@ -3,6 +3,12 @@ Imports System.Security.Cryptography
 
 Module AudioEncryption
 
+    ' As My.Settings.EncryptionType stores it: None (0) keeps files in the legacy form, any other
+    ' value stores them through XtsStream (EncryptionTools).
+    Public Enum AudioEncryptionType
+        None = 0
+    End Enum
+
     Public Sub EncryptFile(ByVal Filename As String)
 
         If File.Exists(Filename) Then

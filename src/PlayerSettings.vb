@@ -112,8 +112,19 @@ Public Class PlayerSettings
     ''' </summary>
     Public Enum SoundcardType
         WDM = 1
+        Windows = WDM
         ASIO = 2
         WASAPI = 3
+    End Enum
+
+    Public Enum OutputDriver
+        Windows = 0
+        ASIO = 1
+    End Enum
+
+    Public Enum EncryptionMethod
+        Legacy_Windows = 0
+        Current = 1
     End Enum
 
     Public Property Endpoint_Type() As SoundcardType

@@ -428,6 +428,18 @@ Namespace My
                 Me("EncryptionType") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property LicenseKey() As String
+            Get
+                Return CType(Me("LicenseKey"),String)
+            End Get
+            Set
+                Me("LicenseKey") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

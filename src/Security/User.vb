@@ -4,6 +4,21 @@ Namespace Security
 
     Public Class User
 
+        ''' <summary>
+        ''' The rights the main window maps; each is the bit of one of ManageUsers' check boxes
+        ''' (UltraCheckEditor1 is 1 ... UltraCheckEditor8 is 128).
+        ''' </summary>
+        Public Enum ePermissionType
+            CanEditAudioLibrary = 1
+            CanEditMessageLibrary = 2
+            CanManageOverrides = 4
+            CanEditScheduledEvents = 8
+            CanEditSetLists = 16
+            CanEditSettings = 32
+            CanEditUsers = 64
+            CanManageLicense = 128
+        End Enum
+
         Public Property Id As Integer
         Public Property Name As String
         Public Property Rights As Integer = 0
