@@ -485,8 +485,8 @@ Partial Public Class ScheduleEngine
             item.FeaturesInChannel = False
         Next
 
-        For Each item In _xattrib
-            item.FeaturesInChannel = False
+        For attribIndex As Integer = 0 To _xattrib.GetUpperBound(0)
+            _xattrib(attribIndex).FeaturesInChannel = False
         Next
 
         Try
@@ -2357,7 +2357,8 @@ Partial Public Class ScheduleEngine
             Next
 
             'update the attribute counts
-            For Each attribz As ATTRIBCOUNT In _xac
+            For xacIndex As Integer = 0 To _xac.GetUpperBound(0)
+                Dim attribz As ATTRIBCOUNT = _xac(xacIndex)
                 Dim SongGotThis As Boolean = False
                 For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
                     If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
@@ -2367,9 +2368,11 @@ Partial Public Class ScheduleEngine
                 Else
                     attribz.Count = 0
                 End If
+                _xac(xacIndex) = attribz
             Next
 
-            For Each attribz As ATTRIB In _xattrib
+            For attribIndex As Integer = 0 To _xattrib.GetUpperBound(0)
+                Dim attribz As ATTRIB = _xattrib(attribIndex)
                 Dim SongGotThis As Boolean = False
                 For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
                     If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
@@ -2381,6 +2384,7 @@ Partial Public Class ScheduleEngine
                     attribz.Counter = 0
                 End If
                 attribz.WhenPlayed += 1
+                _xattrib(attribIndex) = attribz
             Next
 
             ' The playlist entry is added before the clock moves on, so it carries the track's
@@ -2412,11 +2416,17 @@ Partial Public Class ScheduleEngine
 
         If _setSongList1 Is Nothing Then
             _logger.Error("Scheduler: Could not find any songs for zone {0}", ZoneID)
+            bIsScheduling = False
+            RaiseEvent SchedulingError(7, "No songs have been found to schedule")
+            RaiseEvent SchedulingFinished()
             Exit Sub
         End If
 
         If Not _setSongList1.Any Then
             _logger.Error("Scheduler: Could not find any songs for zone {0}", ZoneID)
+            bIsScheduling = False
+            RaiseEvent SchedulingError(7, "No songs have been found to schedule")
+            RaiseEvent SchedulingFinished()
             Exit Sub
         End If
 
@@ -2434,6 +2444,7 @@ Partial Public Class ScheduleEngine
         ' Error 7 ends the run when no track count was set or found.
         If iNumberOfTracksToSchedule = 0 Then
             _logger.Fatal("Scheduler could not find any tracks in the database to schedule, quitting")
+            bIsScheduling = False
             RaiseEvent SchedulingError(7, "No songs have been found to schedule")
             RaiseEvent SchedulingMessage("No songs have been found to schedule")
             RaiseEvent SchedulingFinished()
