@@ -168,7 +168,7 @@ Public Class AudioLibrary
 
         ' Runs before the copy, so a file already in the library is neither copied nor encrypted
         ' again.
-        If DBRoutines.doesFileExist(sFilename) Then
+        If DBRoutines.doesFileExist(System.IO.Path.GetFileName(sFilename)) Then
             Logger.Debug("{0} already exists in the database, it won't be imported again", sFilename)
             Exit Sub
         End If

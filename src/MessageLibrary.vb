@@ -304,7 +304,7 @@ Public Class MessageLibrary
                     ' The file name is read before the DELETE runs, because the record is gone
                     ' afterwards. Cells(0) is the hidden Id column, since it is the first column
                     ' added.
-                    Dim filename As String = NonMusicItems.Select_Message(Guid.Parse(row.Cells(0).Value)).AudioFilename
+                    Dim filename As String = NonMusicItems.Select_Message(CType(row.Cells(0).Value, Guid)).AudioFilename
                     Dim sSql As String = "DELETE FROM messages WHERE Id = @id"
                     Dim com As New SqlCommand(sSql, con, transaction)
                     com.Parameters.Add(New SqlParameter("@id", row.Cells("Id").Value))
