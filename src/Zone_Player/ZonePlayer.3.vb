@@ -341,5 +341,33 @@ Partial Public Class ZonePlayer
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Puts a commercial at the top of the playlist, so it plays next.
+    ''' </summary>
+    Public Sub Insert_Message_Into_Playlist(message As CommercialMessage)
+        SyncLock _playlist
+            _playlist.Insert(0, New WheelSpoke With {
+                .messageID = message.ID,
+                .fk_message_categories_id = message.fk_message_categories_id,
+                .Title = message.Title,
+                .AudioFilename = message.AudioFilename,
+                .CueMarkerStart = message.CueMarkerStart,
+                .CueMarkerMix = message.CueMarkerMix,
+                .LevelReference = CSng(message.LevelReference),
+                .isScheduled = True})
+        End SyncLock
+        UpdatePlaylistGrid()
+    End Sub
+
+    ''' <summary>
+    ''' Takes a withdrawn commercial out of the playlist.
+    ''' </summary>
+    Public Sub Remove_Message_From_Players(filename As String)
+        SyncLock _playlist
+            _playlist.RemoveAll(Function(spoke) spoke.messageID.HasValue AndAlso spoke.AudioFilename = filename)
+        End SyncLock
+        UpdatePlaylistGrid()
+    End Sub
+
 End Class
 End Namespace

@@ -66,15 +66,15 @@ Partial Public Class ZonePlayer
         PopupTimeChooser.Close()
     End Sub
 
-    Private Sub Button_15Minutes_Click(sender As Object, e As EventArgs) Handles Button_15Minutes.Click
+    Private Sub Button_15Minutes_Click(sender As Object, e As EventArgs) Handles Button_15Minutes.Click, Button15Minutes.Click
         ManualTimeSet(15)
     End Sub
 
-    Private Sub Button_30Minutes_Click(sender As Object, e As EventArgs) Handles Button_30Minutes.Click
+    Private Sub Button_30Minutes_Click(sender As Object, e As EventArgs) Handles Button_30Minutes.Click, Button30Minutes.Click
         ManualTimeSet(30)
     End Sub
 
-    Private Sub Button_60Minutes_Click(sender As Object, e As EventArgs) Handles Button_60Minutes.Click
+    Private Sub Button_60Minutes_Click(sender As Object, e As EventArgs) Handles Button_60Minutes.Click, Button1Hour.Click
         ManualTimeSet(60)
     End Sub
 

@@ -13,6 +13,7 @@ Namespace Zone_Player
 Partial Public Class ZonePlayer
     Inherits System.Windows.Forms.UserControl
 
+    Private Delegate Sub PopulatePlaylistDelegate()
     Private Sub UpdatePlaylistGrid()
         ' This routine loads the playlist into the grid for display
         If IGridPlaylist.InvokeRequired Then
@@ -92,6 +93,7 @@ Partial Public Class ZonePlayer
         iGridSetList.AutoResizeCols = True
     End Sub
 
+    Private Delegate Sub StatusPositionCallback(sNewText As String)
     Private Sub UpdatePositionLabel(sNewText As String)
         If lblDownTime.InvokeRequired Then
             Dim d As New StatusPositionCallback(AddressOf UpdatePositionLabel)
@@ -101,6 +103,7 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
+    Private Delegate Sub ProgressCallback1(maxValue As Double)
     Private Sub UpdateProgressBarMaximum(maxValue As Double)
         If ProgressBarAudio.InvokeRequired Then
             Try
@@ -118,6 +121,7 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
+    Private Delegate Sub ProgressCallback(position As Double)
     Private Sub UpdateProgressBarPosition(position As Double)
         If ProgressBarAudio.InvokeRequired Then
             Try
@@ -142,6 +146,7 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
+    Private Delegate Sub UpdateProgressBarTextInvoke(sNewText As String)
     Private Sub UpdateProgressBarText(sNewText As String)
         ' This is a thread safe implementation of .Text
         ' see http://msdn.microsoft.com/en-us/library/ms171728.aspx
@@ -252,6 +257,7 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
+    Private Delegate Sub ButtonStatusCallback(bState As Boolean)
     Private Sub btnNextEnable(bState As Boolean)
         'DeckMediaNexItem.enabled should be false when playing a song and disabled in break
         If Not tmrEnableButton.Enabled Then   ' This mightsend false wrongly
@@ -439,6 +445,17 @@ Partial Public Class ZonePlayer
             Else
                 _logger.Fatal("Zone {2} Unable to initiate AGC on zone {0}, with error {1}", ZoneId, CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode), ZoneId)
             End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the gain the current item's AGC is applying.
+    ''' </summary>
+    Private Sub tmrAGC_Tick(sender As Object, e As EventArgs) Handles tmrAGC.Tick
+        Dim fxHandle As Integer
+        Dim damp As New BASS_BFX_DAMP
+        If _playerHandleIndex >= 0 AndAlso _agcHandles.TryGetValue(_audioChannelHandle(_playerHandleIndex), fxHandle) AndAlso Bass.BASS_FXGetParameters(fxHandle, damp) Then
+            LabelGain.Text = String.Format("{0:0.0}dB", 20 * Math.Log10(damp.fGain))
         End If
     End Sub
 

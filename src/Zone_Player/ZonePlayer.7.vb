@@ -631,5 +631,57 @@ Partial Public Class ZonePlayer
         Return foundEvent
     End Function
 
+    ''' <summary>
+    ''' Seconds left until the playing exact-time item ends.
+    ''' </summary>
+    Private Function ExactTimeRemaining() As Double
+        Return Bass.BASS_ChannelBytes2Seconds(_exactHandle, Bass.BASS_ChannelGetLength(_exactHandle) - Bass.BASS_ChannelGetPosition(_exactHandle))
+    End Function
+
+    ''' <summary>
+    ''' A song started while an exact-time item plays stays at the item's dip until the item ends,
+    ''' then comes back to full level over the item's padding.
+    ''' </summary>
+    Private Sub Create_Volume_Automation(handle As Integer)
+        Dim dip As Single = CSng(Utils.DBToLevel(_exactdBDip, 1.0R))
+        Dim remaining As Double = ExactTimeRemaining()
+        Dim volumeEnvelope As New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE(0.0, dip),
+                                                     New BASS_BFX_ENV_NODE(remaining, dip),
+                                                     New BASS_BFX_ENV_NODE(remaining + _exactPadding, 1.0F))
+        Bass.BASS_FXSetParameters(Bass.BASS_ChannelSetFX(handle, BASSFXType.BASS_FX_BFX_VOLUME_ENV, 1), volumeEnvelope)
+    End Sub
+
+    ''' <summary>
+    ''' Dips each playing item by dipDb over padSeconds, so the dip is complete when the exact-time
+    ''' item starts after its pad, holds it for duration, then brings it back over padSeconds.
+    ''' </summary>
+    Private Sub Duck_Current_Playing_Items(duration As Double, dipDb As Double, padSeconds As Double)
+        Dim dip As Single = CSng(Utils.DBToLevel(dipDb, 1.0R))
+        For Each handle As Integer In _currentHandles.ToArray()
+            Dim pos As Double = Bass.BASS_ChannelBytes2Seconds(handle, Bass.BASS_ChannelGetPosition(handle))
+            Dim volumeEnvelope As New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE(pos, 1.0F),
+                                                         New BASS_BFX_ENV_NODE(pos + padSeconds, dip),
+                                                         New BASS_BFX_ENV_NODE(pos + padSeconds + duration, dip),
+                                                         New BASS_BFX_ENV_NODE(pos + padSeconds + duration + padSeconds, 1.0F))
+            Bass.BASS_FXSetParameters(Bass.BASS_ChannelSetFX(handle, BASSFXType.BASS_FX_BFX_VOLUME_ENV, 1), volumeEnvelope)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Plays the exact-time event due now: its own message, or one chosen from its category.
+    ''' </summary>
+    Private Sub tmrExactMessagePlayer_Tick(sender As Object, e As EventArgs) Handles tmrExactMessagePlayer.Tick
+        Dim exactEvent As ExactTimedEvent = CheckExactList()
+        If exactEvent Is Nothing Then Return
+
+        Dim messageId As Guid = exactEvent.fk_message_id
+        If messageId = Guid.Empty Then messageId = NonMusicItems.GetNonMusicItem(exactEvent.fk_message_category, ZoneId, Now)
+        If messageId <> Guid.Empty Then PlayExactItemNow(NonMusicItems.Select_Message(messageId), exactEvent)
+    End Sub
+
+    Private Sub tmrReloadExactList_Tick(sender As Object, e As EventArgs) Handles tmrReloadExactList.Tick
+        RefreshExactList()
+    End Sub
+
 End Class
 End Namespace

@@ -445,6 +445,17 @@ Namespace Un4seen.Bass
             Return Engine.Ok()
         End Function
 
+        ''' <summary>Reads an effect's parameters into par, the class of its type (only DAMP is read).</summary>
+        Public Shared Function BASS_FXGetParameters(handle As Integer, par As Object) As Boolean
+            SyncLock Engine.Gate
+                Dim fx = Engine.FindFx(handle)
+                If fx Is Nothing Then Return Engine.Fail(BASSError.BASS_ERROR_HANDLE)
+                If Not fx.Accepts(par) Then Return Engine.Fail(BASSError.BASS_ERROR_ILLPARAM)
+                fx.CopyTo(par)
+            End SyncLock
+            Return Engine.Ok()
+        End Function
+
         ''' <summary>
         ''' Decodes up to length bytes of 32-bit float samples from a decoding channel, with its
         ''' DSP/FX applied, and moves its position on. Gives the bytes written, or -1 with

@@ -27,6 +27,8 @@ Namespace Un4seen.Bass.AddOn.Fx
         Public fTarget As Single = 1
         Public fQuiet As Single
         Friend fRate As Single
+        ''' <summary>The gain (linear) the effect applies now, as BASS_FXGetParameters reads it.</summary>
+        Public fGain As Single = 1
 
         ' The presets set how fast the gain may move, as the program's comments give them:
         ' soft 2.5 dB/s, medium 5 dB/s, hard 15 dB/s.
@@ -102,6 +104,16 @@ Namespace Un4seen.Bass.AddOn.Fx
                 Case Else : Return TypeOf par Is BASS_BFX_COMPRESSOR2
             End Select
         End Function
+
+        ''' <summary>Gives a DAMP's settings and the gain it applies now.</summary>
+        Public Sub CopyTo(par As Object)
+            Dim own = TryCast(Params, BASS_BFX_DAMP), damp = TryCast(par, BASS_BFX_DAMP)
+            If own Is Nothing OrElse damp Is Nothing Then Return
+            damp.fTarget = own.fTarget
+            damp.fQuiet = own.fQuiet
+            damp.fRate = own.fRate
+            damp.fGain = CSng(_dampGain)
+        End Sub
 
         Public Sub Process(buf As Single(), frames As Integer, c As Chan)
             If Params Is Nothing OrElse frames = 0 Then Return
