@@ -4,6 +4,7 @@
 Imports System.Collections
 Imports System.Collections.Generic
 Imports System.ComponentModel
+Imports System.Drawing
 Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinGrid
@@ -251,7 +252,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly View As New DataGridView With {
             .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
             .MultiSelect = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
-            .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
+            .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, .BackgroundColor = SystemColors.Window}
         Private _dataSource As Object
         Private _filling As Boolean
 
@@ -272,7 +273,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
-        ''' <summary>Replaces the rows with the data source's; afterwards no row is active or selected.</summary>
+        ''' <summary>Replaces the rows with the data source's; afterwards the first row is the active one.</summary>
         Public Property DataSource As Object
             Get
                 Return _dataSource
@@ -297,8 +298,8 @@ Namespace Infragistics.Win.UltraWinGrid
                         View.Rows.Add(values.ToArray())
                     Next
                 End If
-                View.CurrentCell = Nothing
-                View.ClearSelection()
+                ' As with a grid kept in step with its data source's position, the first row is active.
+                View.CurrentCell = If(View.Rows.Count = 0, Nothing, FirstVisibleCell(View.Rows(0)))
                 _filling = False
             End Set
         End Property

@@ -96,19 +96,14 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             child.WindowState = FormWindowState.Maximized
         End Sub
 
-        ''' <summary>The tab strip is docked just above the MDI area, inside the form's own tool strips.</summary>
+        ''' <summary>First in the form's controls, the tab strip docks inside the form's own bars, just above the MDI area.</summary>
         Private Sub MakeStrip()
             _strip = New ToolStrip With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
             _closeButton = New ToolStripButton("×") With {.Alignment = ToolStripItemAlignment.Right}
             AddHandler _closeButton.Click, Sub() If _mdiParent.ActiveMdiChild IsNot Nothing Then _mdiParent.ActiveMdiChild.Close()
             _strip.Items.Add(_closeButton)
             _mdiParent.Controls.Add(_strip)
-            For Each control As Control In _mdiParent.Controls
-                If TypeOf control Is MdiClient Then
-                    _mdiParent.Controls.SetChildIndex(_strip, _mdiParent.Controls.GetChildIndex(control) + 1)
-                    Exit For
-                End If
-            Next
+            _mdiParent.Controls.SetChildIndex(_strip, 0)
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
