@@ -84,6 +84,14 @@ Partial Public Class ZonePlayer
     End Sub
 
     ''' <summary>
+    ''' The Set button beside the date editor keeps the chosen playlist until the chosen date and
+    ''' time.
+    ''' </summary>
+    Private Sub UltraDateTimeChannelEnd_EditorButtonClick(sender As Object, e As Infragistics.Win.UltraWinEditors.EditorButtonEventArgs) Handles UltraDateTimeChannelEnd.EditorButtonClick
+        ManualTimeSet(CInt((UltraDateTimeChannelEnd.DateTime - DateTime.Now).TotalMinutes))
+    End Sub
+
+    ''' <summary>
     ''' Unlike StopPlayback, this also frees the output mixer and leaves _stopForced and _haltTimer
     ''' unchanged.
     ''' </summary>

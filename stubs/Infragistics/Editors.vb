@@ -250,6 +250,16 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property Text As String
     End Class
 
+    Public Class EditorButtonEventArgs
+        Inherits EventArgs
+
+        Public Sub New(button As EditorButton)
+            Me.Button = button
+        End Sub
+
+        Public ReadOnly Property Button As EditorButton
+    End Class
+
     ''' <summary>A date and time editor; MaskInput's {date} and {time} stand for the culture's short patterns.</summary>
     Public Class UltraDateTimeEditor
         Inherits DateTimePicker
@@ -263,6 +273,18 @@ Namespace Infragistics.Win.UltraWinEditors
         End Sub
 
         Public ReadOnly Property ButtonsRight As New List(Of EditorButton)
+
+        ''' <summary>Raised when one of the ButtonsRight, shown at the editor's right edge, is clicked.</summary>
+        Public Event EditorButtonClick(sender As Object, e As EditorButtonEventArgs)
+
+        Protected Overrides Sub OnCreateControl()
+            MyBase.OnCreateControl()
+            For Each editorButton In ButtonsRight
+                Dim shown As New Button With {.Text = editorButton.Text, .Dock = DockStyle.Right, .Width = 40}
+                AddHandler shown.Click, Sub() RaiseEvent EditorButtonClick(Me, New EditorButtonEventArgs(editorButton))
+                Controls.Add(shown)
+            Next
+        End Sub
         Public Property AutoFillDate As UltraWinMaskedEdit.AutoFillDate
         Public Property AutoFillTime As UltraWinMaskedEdit.AutoFillTime
 
