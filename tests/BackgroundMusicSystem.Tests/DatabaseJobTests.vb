@@ -1,0 +1,108 @@
+Imports System.Data
+Imports System.Data.SqlClient
+
+<Collection("Database")>
+Public Class DatabaseJobTests
+
+    Private ReadOnly _fixture As DatabaseFixture
+
+    Public Sub New(fixture As DatabaseFixture)
+        _fixture = fixture
+    End Sub
+
+    <Fact>
+    Public Sub RegisteredWorkstationGivesItsStartZone()
+        Register_Workstation(False, 3, 6)
+        Assert.Equal(3, Machine_Get_Start_Zone())
+        Assert.Equal(6, Machine_Get_End_Zone())
+
+        ' Registering again updates the same machine row.
+        Register_Workstation(False, 1, 2)
+        Assert.Equal(1, Machine_Get_Start_Zone())
+        Assert.True(Machine_Check_Exists())
+    End Sub
+
+    <Fact>
+    Public Sub ChannelIsInsertedRenamedAndDeleted()
+        Dim id As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(id, "New Channel")
+        Dim inserted As channel = DBRoutines.Select_Channel(id)
+        Assert.Equal("New Channel", inserted.Name)
+        Assert.Equal(1, inserted.last_play_song_rule_days)
+
+        inserted.Name = "Lobby"
+        DBRoutines.Save_Channel(inserted)
+        Assert.Equal("Lobby", DBRoutines.GetChannelName(id))
+
+        DBRoutines.Delete_Channel(id)
+        Assert.Null(DBRoutines.Select_Channel(id))
+        ' The all-zero "Stop" channel stays.
+        Assert.Contains(DBRoutines.Get_Channel_List(), Function(c) c.Id = Guid.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub LoggedSongPlayIsReadByTheAuditQuery()
+        Register_Workstation(False, 1, 2)
+        Zones.Zones_Configure_Zones_FirstTime()
+        Dim zone As PlayerSettings = Zones.Get_Zone_Settings(1)
+        Dim songId As Guid = Guid.NewGuid()
+        Using con As New SqlConnection(_fixture.ConnectionString)
+            con.Open()
+            Using cmd As New SqlCommand("INSERT INTO songs (Id, Title, Artist1, AudioFilename) VALUES (@Id, @Title, @Artist, @File)", con)
+                cmd.Parameters.AddWithValue("@Id", songId)
+                cmd.Parameters.AddWithValue("@Title", "Audit Song")
+                cmd.Parameters.AddWithValue("@Artist", "Audit Artist")
+                cmd.Parameters.AddWithValue("@File", "audit.wav")
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+
+        Dim before As Date = Now.AddMinutes(-1)
+        DBRoutines.LogSongPlayed(songId, zone.Id)
+
+        ' frmAudit's export query.
+        Dim strQuery As String = "SELECT songs.Id, songs.Title, songs.Artist1, song_history.playdate, zones.Name
+                  FROM songs
+                  JOIN song_history ON songs.Id = song_history.fk_song_id
+                  JOIN zones ON song_history.fk_zone_id = zones.Id
+                  WHERE playdate BETWEEN @start AND @finish
+                  AND fk_zone_id = @zone
+                  ORDER BY song_history.playdate ASC"
+        Using con As New SqlConnection(_fixture.ConnectionString)
+            con.Open()
+            Using cmd As New SqlCommand(strQuery, con)
+                cmd.Parameters.AddWithValue("@start", before)
+                cmd.Parameters.AddWithValue("@finish", Now.AddMinutes(1))
+                cmd.Parameters.AddWithValue("@zone", zone.Id)
+                Dim table As New DataTable
+                Using da As New SqlDataAdapter(cmd)
+                    da.Fill(table)
+                End Using
+                Dim row As DataRow = Assert.Single(table.Rows.Cast(Of DataRow)().Where(Function(r) CType(r("Id"), Guid) = songId))
+                Assert.Equal("Audit Song", row("Title"))
+                Assert.Equal("Zone 1", row("Name"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FailedStatementReachesTheCallerAsSqlException()
+        Assert.ThrowsAsync(Of SqlException)(
+            Function() SqlCommandWrapper.ExecuteScalarAsync(_fixture.ConnectionString, CommandType.Text, "SELECT Name FROM no_such_table")).Wait()
+    End Sub
+
+    <Fact>
+    Public Sub SavedUserIsLoadedAndValidatedByPassword()
+        Dim user As New Security.User With {.Id = 0, .Name = "Night Manager"}
+        user.SetPassword("tuesday")
+        Security.SaveUser.Save(user)
+
+        Dim loaded As Security.User = Security.LoadUser.GetUser("Night Manager")
+        Assert.NotNull(loaded)
+        Assert.NotEqual(0, loaded.Id)
+        Assert.True(loaded.ValidateUser("tuesday"))
+        Assert.False(loaded.ValidateUser("wednesday"))
+        Assert.Null(Security.LoadUser.GetUser("Nobody"))
+    End Sub
+
+End Class
