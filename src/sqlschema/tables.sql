@@ -4,7 +4,7 @@
 -- absent. Parent tables come before the tables whose foreign keys name them.
 
 -- Workstations: one row per machine name, written by Upsert_Machine.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'machines')
+IF OBJECT_ID('[dbo].[machines]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[machines] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -18,11 +18,11 @@ END
 
 -- Playback zones (PlayerSettings). Endpoint_Type 3 = WASAPI, AGC_Aggression 2 = Medium, as the
 -- PlayerSettings constructor sets them.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'zones')
+IF OBJECT_ID('[dbo].[zones]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[zones] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_machine_id] uniqueidentifier NULL FOREIGN KEY REFERENCES [dbo].[machines] ([Id]),
+        [fk_machine_id] uniqueidentifier NULL REFERENCES [dbo].[machines] ([Id]),
         [Zone_Number] int NOT NULL,
         [Name] nvarchar(100) NOT NULL,
         [Synchronise_Schedule] bit NOT NULL DEFAULT 1,
@@ -41,7 +41,7 @@ END
 
 -- The music library. todStart/todEnd are HHmm, seasonalDateStart/End are MMdd; a NULL
 -- commenceDate or expireDate sets no limit.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'songs')
+IF OBJECT_ID('[dbo].[songs]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[songs] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -85,7 +85,7 @@ BEGIN
     CREATE INDEX [IX_songs_AudioFilename] ON [dbo].[songs] ([AudioFilename])
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'artist')
+IF OBJECT_ID('[dbo].[artist]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[artist] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -97,7 +97,7 @@ END
 -- Set lists ("channels") and their rules. Insert_Channel writes only Id and Name, so every rule
 -- column has a default; the minute and day defaults are the lowest values of the editor's
 -- track bars.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'channel')
+IF OBJECT_ID('[dbo].[channel]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[channel] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -123,19 +123,19 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'channel_songs')
+IF OBJECT_ID('[dbo].[channel_songs]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[channel_songs] (
         [ID] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_channel_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[channel] ([Id]) ON DELETE CASCADE,
-        [fk_song_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE
+        [fk_channel_id] uniqueidentifier NOT NULL REFERENCES [dbo].[channel] ([Id]) ON DELETE CASCADE,
+        [fk_song_id] uniqueidentifier NOT NULL REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE
     )
     CREATE INDEX [IX_channel_songs_channel] ON [dbo].[channel_songs] ([fk_channel_id])
     CREATE INDEX [IX_channel_songs_song] ON [dbo].[channel_songs] ([fk_song_id])
 END
 
 -- The four characteristic lists match the channel's setAttrib_1..4 slots.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'characteristic_lists')
+IF OBJECT_ID('[dbo].[characteristic_lists]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[characteristic_lists] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -144,28 +144,28 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'characteristics')
+IF OBJECT_ID('[dbo].[characteristics]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[characteristics] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
         [Name] nvarchar(100) NULL,
-        [fk_characteristic_list_Id] uniqueidentifier NULL FOREIGN KEY REFERENCES [dbo].[characteristic_lists] ([Id]),
+        [fk_characteristic_list_Id] uniqueidentifier NULL REFERENCES [dbo].[characteristic_lists] ([Id]),
         [CreationDate] datetime NULL DEFAULT GETDATE()
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'song_characteristics')
+IF OBJECT_ID('[dbo].[song_characteristics]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[song_characteristics] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_song_Id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE,
-        [fk_characteristic_Id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[characteristics] ([Id]) ON DELETE CASCADE
+        [fk_song_Id] uniqueidentifier NOT NULL REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE,
+        [fk_characteristic_Id] uniqueidentifier NOT NULL REFERENCES [dbo].[characteristics] ([Id]) ON DELETE CASCADE
     )
     CREATE INDEX [IX_song_characteristics_song] ON [dbo].[song_characteristics] ([fk_song_Id])
 END
 
 -- Play history outlives the songs and zones it names, so it has no foreign keys.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'song_history')
+IF OBJECT_ID('[dbo].[song_history]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[song_history] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -176,7 +176,7 @@ BEGIN
     CREATE INDEX [IX_song_history_zone_playdate] ON [dbo].[song_history] ([fk_zone_id], [playdate])
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'message_categories')
+IF OBJECT_ID('[dbo].[message_categories]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[message_categories] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -188,11 +188,11 @@ BEGIN
 END
 
 -- Announcements. Upsert_Message_API finds its row by AudioFilename.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'messages')
+IF OBJECT_ID('[dbo].[messages]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[messages] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_message_categories_id] uniqueidentifier NULL FOREIGN KEY REFERENCES [dbo].[message_categories] ([Id]),
+        [fk_message_categories_id] uniqueidentifier NULL REFERENCES [dbo].[message_categories] ([Id]),
         [Title] nvarchar(255) NULL,
         [AudioFilename] nvarchar(260) NULL,
         [CueMarkerStart] float NOT NULL DEFAULT 0,
@@ -222,7 +222,7 @@ BEGIN
     CREATE INDEX [IX_messages_category] ON [dbo].[messages] ([fk_message_categories_id])
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'message_history')
+IF OBJECT_ID('[dbo].[message_history]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[message_history] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -233,16 +233,16 @@ BEGIN
     CREATE INDEX [IX_message_history_zone] ON [dbo].[message_history] ([fk_zone_id])
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'message_import_folders')
+IF OBJECT_ID('[dbo].[message_import_folders]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[message_import_folders] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
         [FolderPath] nvarchar(260) NOT NULL,
-        [fk_message_categories_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[message_categories] ([Id]) ON DELETE CASCADE
+        [fk_message_categories_id] uniqueidentifier NOT NULL REFERENCES [dbo].[message_categories] ([Id]) ON DELETE CASCADE
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'message_wheels')
+IF OBJECT_ID('[dbo].[message_wheels]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[message_wheels] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -252,11 +252,11 @@ END
 
 -- A spoke with no category is music; a spoke with no channel plays the zone's scheduled channel.
 -- Deleting a wheel removes its spokes (WheelDesigner deletes the wheel row alone).
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'message_wheel_spokes')
+IF OBJECT_ID('[dbo].[message_wheel_spokes]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[message_wheel_spokes] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_message_wheel_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[message_wheels] ([Id]) ON DELETE CASCADE,
+        [fk_message_wheel_id] uniqueidentifier NOT NULL REFERENCES [dbo].[message_wheels] ([Id]) ON DELETE CASCADE,
         [fk_message_categories_id] uniqueidentifier NULL,
         [fk_channel_id] uniqueidentifier NULL,
         [Position] int NOT NULL DEFAULT 0,
@@ -269,13 +269,13 @@ BEGIN
 END
 
 -- Exact-time events. event_time is the text "HH:mm[:ss]"; day_of_week counts Sunday as 0.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'exact_timed_events')
+IF OBJECT_ID('[dbo].[exact_timed_events]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[exact_timed_events] (
         [id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
         [name] nvarchar(100) NOT NULL,
-        [fk_zone_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[zones] ([Id]),
-        [fk_message_id] uniqueidentifier NULL FOREIGN KEY REFERENCES [dbo].[messages] ([Id]) ON DELETE CASCADE,
+        [fk_zone_id] uniqueidentifier NOT NULL REFERENCES [dbo].[zones] ([Id]),
+        [fk_message_id] uniqueidentifier NULL REFERENCES [dbo].[messages] ([Id]) ON DELETE CASCADE,
         [fk_message_category] uniqueidentifier NULL,
         [event_time] nvarchar(16) NOT NULL,
         [background_fade_dB] float NOT NULL DEFAULT -30,
@@ -288,11 +288,11 @@ END
 
 -- The week's schedule. dow counts Monday as 1 and Sunday as 7; startminute is HHmm. A channel of
 -- all zeros is the "Stop" channel seeded below.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'schedule')
+IF OBJECT_ID('[dbo].[schedule]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[schedule] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_zone_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[zones] ([Id]),
+        [fk_zone_id] uniqueidentifier NOT NULL REFERENCES [dbo].[zones] ([Id]),
         [fk_channel_id] uniqueidentifier NULL,
         [fk_wheel_id] uniqueidentifier NULL,
         [dow] int NOT NULL,
@@ -302,11 +302,11 @@ BEGIN
 END
 
 -- Seasonal mix-ins: mmdd_start/mmdd_end are MMdd; a NULL specific date leaves that side open.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'seasonal_mixins')
+IF OBJECT_ID('[dbo].[seasonal_mixins]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[seasonal_mixins] (
         [id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_zone_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[zones] ([Id]),
+        [fk_zone_id] uniqueidentifier NOT NULL REFERENCES [dbo].[zones] ([Id]),
         [fk_channel_id] uniqueidentifier NULL,
         [interval] int NULL,
         [mmdd_start] int NULL,
@@ -317,7 +317,7 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'override_channel')
+IF OBJECT_ID('[dbo].[override_channel]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[override_channel] (
         [Id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -325,19 +325,19 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'override_channel_songs')
+IF OBJECT_ID('[dbo].[override_channel_songs]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[override_channel_songs] (
         [id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
-        [fk_override_channel_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[override_channel] ([Id]) ON DELETE CASCADE,
-        [fk_song_id] uniqueidentifier NOT NULL FOREIGN KEY REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE,
+        [fk_override_channel_id] uniqueidentifier NOT NULL REFERENCES [dbo].[override_channel] ([Id]) ON DELETE CASCADE,
+        [fk_song_id] uniqueidentifier NOT NULL REFERENCES [dbo].[songs] ([Id]) ON DELETE CASCADE,
         [position] int NOT NULL DEFAULT 0
     )
 END
 
 -- Content-update jobs: Expression is a Quartz cron expression; Include is 0 all content,
 -- 1 music, 2 commercials, 4 time schedule.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'updateConfig')
+IF OBJECT_ID('[dbo].[updateConfig]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[updateConfig] (
         [id] uniqueidentifier NOT NULL DEFAULT NEWID() PRIMARY KEY,
@@ -347,7 +347,7 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'updateLog')
+IF OBJECT_ID('[dbo].[updateLog]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[updateLog] (
         [Id] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -358,7 +358,7 @@ BEGIN
     )
 END
 
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'audio_error_log')
+IF OBJECT_ID('[dbo].[audio_error_log]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[audio_error_log] (
         [Id] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -371,7 +371,7 @@ END
 
 -- User accounts: Password and PasswordSalt hold base64 text; Rights is a bit mask. The program
 -- itself adds the "Admin" and "Default" accounts (DefaultUsers) when "Default" is missing.
-IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'UserAccounts')
+IF OBJECT_ID('[dbo].[UserAccounts]') IS NULL
 BEGIN
     CREATE TABLE [dbo].[UserAccounts] (
         [Id] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
