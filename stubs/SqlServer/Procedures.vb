@@ -121,7 +121,6 @@ Friend Class Engine
         Catch ex As SqlError
             WriteError(ex, scope, 1)
         End Try
-        NoCount = scope.NoCount
         Out.ReturnStatus(0)
         Out.Done(TdsWriter.TokDoneProc, TdsWriter.DoneMore, 0, 0)
     End Sub

@@ -30,52 +30,52 @@ Module Program
     Private Sub Serve(client As TcpClient)
         Try
             Using client
-            Using engine As New Engine(_dbPath)
-                client.NoDelay = True
-                Dim channel As New TdsChannel(client.GetStream())
-                Do
-                    Dim msg = channel.Receive()
-                    If msg Is Nothing Then Exit Do
-                    If msg.Type = TdsChannel.Prelogin Then
-                        channel.Send(PreloginReply())
-                        Continue Do
-                    End If
-                    Dim w As New TdsWriter
-                    engine.Out = w
-                    Dim loginPacketSize = 0
-                    Try
-                        ' status 0x08: reset a pooled connection before this request
-                        If (msg.Status And 8) <> 0 Then engine.Reset()
-                        Dim r As New TdsReader(msg.Data)
-                        Select Case msg.Type
-                            Case TdsChannel.Login7
-                                loginPacketSize = Login(r, w)
-                            Case TdsChannel.SqlBatch
-                                r.SkipAllHeaders()
-                                engine.RunBatch(r.Text((msg.Data.Length - r.Pos) \ 2))
-                            Case TdsChannel.Rpc
-                                Rpc(r, engine)
-                            Case TdsChannel.TransactionManager
-                                r.SkipAllHeaders()
-                                Select Case r.U16()
-                                    Case 5 : engine.Begin()
-                                    Case 7 : engine.Commit()
-                                    Case 8 : engine.Rollback()
-                                End Select
-                                w.Done(TdsWriter.TokDone, TdsWriter.DoneFinal, 0, 0)
-                            Case TdsChannel.Attention
-                                w.Done(TdsWriter.TokDone, TdsWriter.DoneAttention, 0, 0)
-                        End Select
-                    Catch ex As Exception When Not TypeOf ex Is IOException
-                        Console.Error.WriteLine(ex)
-                        w = New TdsWriter
-                        w.Error(If(TypeOf ex Is SqlError, DirectCast(ex, SqlError).Number, 50000), ex.Message, "", 1)
-                        w.Done(TdsWriter.TokDone, TdsWriter.DoneError, 0, 0)
-                    End Try
-                    channel.Send(w.Finish())
-                    If loginPacketSize > 0 Then channel.PacketSize = loginPacketSize
-                Loop
-            End Using
+                Using engine As New Engine(_dbPath)
+                    client.NoDelay = True
+                    Dim channel As New TdsChannel(client.GetStream())
+                    Do
+                        Dim msg = channel.Receive()
+                        If msg Is Nothing Then Exit Do
+                        If msg.Type = TdsChannel.Prelogin Then
+                            channel.Send(PreloginReply())
+                            Continue Do
+                        End If
+                        Dim w As New TdsWriter
+                        engine.Out = w
+                        Dim loginPacketSize = 0
+                        Try
+                            ' status 0x08: reset a pooled connection before this request
+                            If (msg.Status And 8) <> 0 Then engine.Reset()
+                            Dim r As New TdsReader(msg.Data)
+                            Select Case msg.Type
+                                Case TdsChannel.Login7
+                                    loginPacketSize = Login(r, w)
+                                Case TdsChannel.SqlBatch
+                                    r.SkipAllHeaders()
+                                    engine.RunBatch(r.Text((msg.Data.Length - r.Pos) \ 2))
+                                Case TdsChannel.Rpc
+                                    Rpc(r, engine)
+                                Case TdsChannel.TransactionManager
+                                    r.SkipAllHeaders()
+                                    Select Case r.U16()
+                                        Case 5 : engine.Begin()
+                                        Case 7 : engine.Commit()
+                                        Case 8 : engine.Rollback()
+                                    End Select
+                                    w.Done(TdsWriter.TokDone, TdsWriter.DoneFinal, 0, 0)
+                                Case TdsChannel.Attention
+                                    w.Done(TdsWriter.TokDone, TdsWriter.DoneAttention, 0, 0)
+                            End Select
+                        Catch ex As Exception When Not TypeOf ex Is IOException
+                            Console.Error.WriteLine(ex)
+                            w = New TdsWriter
+                            w.Error(If(TypeOf ex Is SqlError, DirectCast(ex, SqlError).Number, 50000), ex.Message, "", 1)
+                            w.Done(TdsWriter.TokDone, TdsWriter.DoneError, 0, 0)
+                        End Try
+                        channel.Send(w.Finish())
+                        If loginPacketSize > 0 Then channel.PacketSize = loginPacketSize
+                    Loop
+                End Using
             End Using
         Catch ex As IOException
             ' the client went away

@@ -457,14 +457,9 @@ Friend Module Sql
                         out = If(t.Is("NEWID"), "(randomblob(16))", NowSql)
                         i += 2
                     End If
-                    If t.Is("OBJECT_ID") AndAlso i + 2 < toks.Count AndAlso toks(i + 2).Kind = TokKind.Str Then
-                        ' OBJECT_ID('[dbo].[name]'): not NULL when a table, index or procedure has that name
-                        Dim name = Literal(toks(i + 2).Text.Split("."c).Last().Trim("["c, "]"c))
-                        out = $"(SELECT 1 FROM sqlite_master WHERE name = {name} COLLATE NOCASE UNION ALL SELECT 1 FROM __procedures WHERE name = {name})"
+                    If t.Is("INFORMATION_SCHEMA") AndAlso i + 2 < toks.Count AndAlso nx.IsOp(".") AndAlso toks(i + 2).Is("TABLES") Then
+                        out = "(SELECT name COLLATE NOCASE AS TABLE_NAME, 'dbo' AS TABLE_SCHEMA, 'BASE TABLE' AS TABLE_TYPE FROM sqlite_master WHERE type = 'table')"
                         i += 2
-                        While i < toks.Count AndAlso Not toks(i).IsOp(")")
-                            i += 1
-                        End While
                     End If
                 Case TokKind.Str
                     out = Literal(t.Text)
@@ -540,6 +535,9 @@ Friend Module Sql
             End If
             Dim collate = rest.FindIndex(Function(x) x.Is("COLLATE"))
             If collate >= 0 Then rest.RemoveRange(collate, 2)
+            ' a column's FOREIGN KEY REFERENCES t (c) is SQLite's REFERENCES t (c)
+            Dim foreign = rest.FindIndex(Function(x) x.Is("FOREIGN"))
+            If foreign >= 0 AndAlso foreign + 2 < rest.Count AndAlso rest(foreign + 2).Is("REFERENCES") Then rest.RemoveRange(foreign, 2)
             Dim constraints = Translate(rest)
             If identity >= 0 Then constraints = Regex.Replace(constraints, "\bKEY\b", "KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
             sb.Append(Quote(head.Text)).Append(" "c).Append(type).Append(" "c).Append(constraints)
