@@ -63,7 +63,8 @@ Friend Class Engine
         End Using
     End Function
 
-    ' ---- transactions (transaction-manager requests and BEGIN TRAN/COMMIT/ROLLBACK) ----
+    ' ---- transactions (transaction-manager requests) ----
+
 
     ReadOnly Property InTransaction As Boolean
         Get
@@ -187,12 +188,6 @@ Friend Class Engine
                 Out.Done(TdsWriter.TokDoneProc, TdsWriter.DoneMore, 0, 0)
             Case "proc"
                 CreateProcedure(s)
-            Case "begintran"
-                Begin()
-            Case "commit"
-                Commit()
-            Case "rollback"
-                Rollback()
             Case "sql"
                 RunSql(s.Toks, scope)
         End Select

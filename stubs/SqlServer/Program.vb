@@ -77,8 +77,9 @@ Module Program
                     Loop
                 End Using
             End Using
-        Catch ex As IOException
-            ' the client went away
+        Catch ex As Exception
+            ' the client went away (or sent something unreadable): only this connection ends
+
         End Try
     End Sub
 

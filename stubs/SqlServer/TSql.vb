@@ -28,7 +28,7 @@ Friend Class Tok
 End Class
 
 ''' <summary>A parsed statement. Kind is one of: sql, if, block, declare, set, option, return, exec,
-''' proc, begintran, commit, rollback, nop.</summary>
+''' proc.</summary>
 Friend Class Stmt
     Public Kind As String
     ''' <summary>SQL text, IF condition, SET/RETURN expression or SET option words.</summary>
@@ -57,7 +57,7 @@ End Class
 Friend Class Parser
     Private Shared ReadOnly StartWords As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "SELECT", "INSERT", "UPDATE", "DELETE", "IF", "ELSE", "BEGIN", "END", "DECLARE", "SET", "RETURN",
-        "EXEC", "EXECUTE", "CREATE", "ALTER", "DROP", "PRINT", "COMMIT", "ROLLBACK", "WHILE", "TRUNCATE"}
+        "EXEC", "EXECUTE", "CREATE", "ALTER", "DROP"}
 
     Private ReadOnly _src As String
     Private ReadOnly _t As List(Of Tok)
@@ -119,9 +119,6 @@ Friend Class Parser
                 _p += 1
             End While
             If Cur.Is("ELSE") Then _p += 1 : s.Items.Add(ParseStmt())
-        ElseIf t.Is("BEGIN") AndAlso (Peek(1).Is("TRAN") OrElse Peek(1).Is("TRANSACTION")) Then
-            _p += 2
-            s.Kind = "begintran"
         ElseIf t.Is("BEGIN") Then
             _p += 1
             s.Kind = "block"
@@ -133,10 +130,6 @@ Friend Class Parser
                 If Cur.Is("END") Then _p += 1 : Exit Do
                 s.Items.Add(ParseStmt())
             Loop
-        ElseIf t.Is("COMMIT") OrElse t.Is("ROLLBACK") Then
-            _p += 1
-            s.Kind = t.Text.ToLowerInvariant()
-            If Cur.Is("TRAN") OrElse Cur.Is("TRANSACTION") OrElse Cur.Is("WORK") Then _p += 1
         ElseIf t.Is("DECLARE") Then
             _p += 1
             s.Kind = "declare"
@@ -185,12 +178,9 @@ Friend Class Parser
             Loop
         ElseIf (t.Is("CREATE") OrElse t.Is("ALTER")) AndAlso (IsProcWord(Peek(1)) OrElse (Peek(1).Is("OR") AndAlso IsProcWord(Peek(3)))) Then
             ParseProcedure(s)
-        ElseIf t.Is("PRINT") Then
-            _p += 1
-            s.Kind = "nop"
-            ReadExpr(False)
         ElseIf t.Is("SELECT") OrElse t.Is("INSERT") OrElse t.Is("UPDATE") OrElse t.Is("DELETE") OrElse
-               t.Is("CREATE") OrElse t.Is("ALTER") OrElse t.Is("DROP") OrElse t.Is("TRUNCATE") Then
+               t.Is("CREATE") OrElse t.Is("ALTER") OrElse t.Is("DROP") Then
+
             s.Kind = "sql"
             s.Toks = ReadSql()
         Else
@@ -457,9 +447,11 @@ Friend Module Sql
                         out = If(t.Is("NEWID"), "(randomblob(16))", NowSql)
                         i += 2
                     End If
-                    If t.Is("INFORMATION_SCHEMA") AndAlso i + 2 < toks.Count AndAlso nx.IsOp(".") AndAlso toks(i + 2).Is("TABLES") Then
-                        out = "(SELECT name COLLATE NOCASE AS TABLE_NAME, 'dbo' AS TABLE_SCHEMA, 'BASE TABLE' AS TABLE_TYPE FROM sqlite_master WHERE type = 'table')"
-                        i += 2
+                    If t.Is("OBJECT_ID") AndAlso i + 3 < toks.Count AndAlso toks(i + 2).Kind = TokKind.Str AndAlso toks(i + 3).IsOp(")") Then
+                        ' OBJECT_ID('[dbo].[name]') is not NULL when a table, index or procedure has that name
+                        Dim name = Literal(toks(i + 2).Text.Split("."c).Last().Trim("["c, "]"c))
+                        out = $"(SELECT 1 FROM sqlite_master WHERE name = {name} COLLATE NOCASE UNION ALL SELECT 1 FROM __procedures WHERE name = {name})"
+                        i += 3
                     End If
                 Case TokKind.Str
                     out = Literal(t.Text)
@@ -535,9 +527,7 @@ Friend Module Sql
             End If
             Dim collate = rest.FindIndex(Function(x) x.Is("COLLATE"))
             If collate >= 0 Then rest.RemoveRange(collate, 2)
-            ' a column's FOREIGN KEY REFERENCES t (c) is SQLite's REFERENCES t (c)
-            Dim foreign = rest.FindIndex(Function(x) x.Is("FOREIGN"))
-            If foreign >= 0 AndAlso foreign + 2 < rest.Count AndAlso rest(foreign + 2).Is("REFERENCES") Then rest.RemoveRange(foreign, 2)
+
             Dim constraints = Translate(rest)
             If identity >= 0 Then constraints = Regex.Replace(constraints, "\bKEY\b", "KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
             sb.Append(Quote(head.Text)).Append(" "c).Append(type).Append(" "c).Append(constraints)
