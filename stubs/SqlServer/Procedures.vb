@@ -63,7 +63,8 @@ Friend Class Engine
         End Using
     End Function
 
-    ' ---- transactions (transaction-manager requests and BEGIN TRAN/COMMIT/ROLLBACK) ----
+    ' ---- transactions (transaction-manager requests) ----
+
 
     ReadOnly Property InTransaction As Boolean
         Get
@@ -121,7 +122,6 @@ Friend Class Engine
         Catch ex As SqlError
             WriteError(ex, scope, 1)
         End Try
-        NoCount = scope.NoCount
         Out.ReturnStatus(0)
         Out.Done(TdsWriter.TokDoneProc, TdsWriter.DoneMore, 0, 0)
     End Sub
@@ -188,12 +188,6 @@ Friend Class Engine
                 Out.Done(TdsWriter.TokDoneProc, TdsWriter.DoneMore, 0, 0)
             Case "proc"
                 CreateProcedure(s)
-            Case "begintran"
-                Begin()
-            Case "commit"
-                Commit()
-            Case "rollback"
-                Rollback()
             Case "sql"
                 RunSql(s.Toks, scope)
         End Select
