@@ -457,7 +457,7 @@ Public Class AudioLibrary
                             Logger.Debug("The full filepath to delete is {0}", delFilename)
                             ' Send to the recycle bin so a deleted sound file can be restored.
                             ' Dialogs appear only on error.
-                            My.Computer.FileSystem.DeleteFile(delFilename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+                            Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(delFilename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
                         Else
                             Logger.Debug("Unable to find the filename {0}, so we are not going to delete the file", delFilename)
                         End If

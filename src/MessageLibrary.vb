@@ -317,7 +317,7 @@ Public Class MessageLibrary
                     Try
                         ' Only the encrypted master copy is deleted, and it goes to the Recycle
                         ' Bin. The file the clip was imported from is left alone.
-                        My.Computer.FileSystem.DeleteFile(Path.Combine(FileLocator.Find_Master_Folder(), filename), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                        FileIO.FileSystem.DeleteFile(Path.Combine(FileLocator.Find_Master_Folder(), filename), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                     Catch ex As Exception
                         Logger.Error(ex)
                     End Try
