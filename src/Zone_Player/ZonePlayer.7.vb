@@ -652,12 +652,13 @@ Partial Public Class ZonePlayer
     End Sub
 
     ''' <summary>
-    ''' Dips each playing item by dipDb over padSeconds, so the dip is complete when the exact-time
-    ''' item starts after its pad, holds it for duration, then brings it back over padSeconds.
+    ''' Dips each item still sounding in the two playlist slots (one past its mix point too) by
+    ''' dipDb over padSeconds, so the dip is complete when the exact-time item starts after its pad,
+    ''' holds it for duration, then brings it back over padSeconds.
     ''' </summary>
     Private Sub Duck_Current_Playing_Items(duration As Double, dipDb As Double, padSeconds As Double)
         Dim dip As Single = CSng(Utils.DBToLevel(dipDb, 1.0R))
-        For Each handle As Integer In _currentHandles.ToArray()
+        For Each handle As Integer In {_audioChannelHandle(0), _audioChannelHandle(1)}
             Dim pos As Double = Bass.BASS_ChannelBytes2Seconds(handle, Bass.BASS_ChannelGetPosition(handle))
             Dim volumeEnvelope As New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE(pos, 1.0F),
                                                          New BASS_BFX_ENV_NODE(pos + padSeconds, dip),
