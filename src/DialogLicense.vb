@@ -7,13 +7,13 @@ Public Class DialogLicense
     Private Sub DialogLicense_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If IsLicenseValid() Then
             LabelStatusValue.Text = "Licensed"
+            LabelLicenseeValue.Text = GetLicenseeName()
+            LabelProductValue.Text = Get_Product_Name()
+            LabelZonesValue.Text = String.Format("{0} (zones {1} to {2})", LicensedZoneCount, Get_Start_Zone(), Get_End_Zone())
+            LabelOptionsValue.Text = String.Format("Hot spare: {0}, Failover: {1}, Messages: {2}", If(Get_HotSpareFlag(), "Yes", "No"), If(Get_Failover_Flag(), "Yes", "No"), If(bNonMusicEnabled, "Yes", "No"))
         Else
             LabelStatusValue.Text = "This workstation has no valid licence"
         End If
-        LabelLicenseeValue.Text = GetLicenseeName()
-        LabelProductValue.Text = Get_Product_Name()
-        LabelZonesValue.Text = String.Format("{0} (zones {1} to {2})", LicensedZoneCount, Get_Start_Zone(), Get_End_Zone())
-        LabelOptionsValue.Text = String.Format("Hot spare: {0}, Failover: {1}, Messages: {2}", If(Get_HotSpareFlag(), "Yes", "No"), If(Get_Failover_Flag(), "Yes", "No"), If(bNonMusicEnabled, "Yes", "No"))
         TextLicenseKey.Text = My.Settings.LicenseKey
     End Sub
 
