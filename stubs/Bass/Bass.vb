@@ -7,39 +7,37 @@ Namespace Un4seen.Bass
 
     <Flags>
     Public Enum BASSFlag
-        BASS_DEFAULT = 0
-        BASS_SAMPLE_FLOAT = &H100
-        BASS_MIXER_BUFFER = &H200
-        BASS_MIXER_PAUSE = &H400
-        BASS_MIXER_DOWNMIX = &H800
-        BASS_MIXER_NORAMPIN = &H1000
-        BASS_MIXER_NONSTOP = &H2000
-        BASS_STREAM_PRESCAN = &H20000
-        BASS_STREAM_AUTOFREE = &H40000
-        BASS_STREAM_DECODE = &H200000
-        BASS_ASYNCFILE = &H40000000
+        BASS_SAMPLE_FLOAT = 1
+        BASS_STREAM_DECODE = 2
+        BASS_STREAM_AUTOFREE = 4
+        BASS_STREAM_PRESCAN = 8
+        BASS_ASYNCFILE = 16
+        BASS_MIXER_NONSTOP = 32
+        BASS_MIXER_BUFFER = 64
+        BASS_MIXER_PAUSE = 128
+        BASS_MIXER_DOWNMIX = 256
+        BASS_MIXER_NORAMPIN = 512
     End Enum
 
     Public Enum BASSAttribute
-        BASS_ATTRIB_VOL = 2
-        BASS_ATTRIB_PAN = 3
+        BASS_ATTRIB_VOL = 1
+        BASS_ATTRIB_PAN = 2
     End Enum
 
-    <Flags>
     Public Enum BASSSync
         BASS_SYNC_POS = 0
-        BASS_SYNC_END = 2
-        BASS_SYNC_SLIDE = 5
-        BASS_SYNC_STALL = 6
-        BASS_SYNC_FREE = 8
-        BASS_SYNC_ONETIME = &H20000000
-        BASS_SYNC_MIXTIME = &H40000000
+        BASS_SYNC_END = 1
+        BASS_SYNC_SLIDE = 2
+        BASS_SYNC_STALL = 3
+        BASS_SYNC_FREE = 4
+        BASS_SYNC_ONETIME = &H10000
+        BASS_SYNC_MIXTIME = &H20000
     End Enum
 
     Public Enum BASSActive
         BASS_ACTIVE_STOPPED = 0
         BASS_ACTIVE_PLAYING = 1
-        BASS_ACTIVE_PAUSED = 3
+        BASS_ACTIVE_PAUSED = 2
     End Enum
 
     Public Enum BASSMode
@@ -51,29 +49,29 @@ Namespace Un4seen.Bass
     End Enum
 
     Public Enum BASSFXType
-        BASS_FX_BFX_VOLUME = &H10003
-        BASS_FX_BFX_DAMP = &H10008
-        BASS_FX_BFX_VOLUME_ENV = &H10013
-        BASS_FX_BFX_COMPRESSOR2 = &H10011
+        BASS_FX_BFX_VOLUME = 1
+        BASS_FX_BFX_DAMP = 2
+        BASS_FX_BFX_VOLUME_ENV = 3
+        BASS_FX_BFX_COMPRESSOR2 = 4
     End Enum
 
     Public Enum BASSError
         BASS_OK = 0
         BASS_ERROR_MEM = 1
         BASS_ERROR_FILEOPEN = 2
-        BASS_ERROR_HANDLE = 5
-        BASS_ERROR_FORMAT = 6
-        BASS_ERROR_POSITION = 7
-        BASS_ERROR_INIT = 8
-        BASS_ERROR_START = 9
-        BASS_ERROR_ALREADY = 14
-        BASS_ERROR_NOCHAN = 18
-        BASS_ERROR_ILLPARAM = 20
-        BASS_ERROR_DEVICE = 23
-        BASS_ERROR_NOTAVAIL = 37
-        BASS_ERROR_DECODE = 38
-        BASS_ERROR_FILEFORM = 41
-        BASS_ERROR_ENDED = 45
+        BASS_ERROR_HANDLE = 3
+        BASS_ERROR_FORMAT = 4
+        BASS_ERROR_POSITION = 5
+        BASS_ERROR_INIT = 6
+        BASS_ERROR_START = 7
+        BASS_ERROR_ALREADY = 8
+        BASS_ERROR_NOCHAN = 9
+        BASS_ERROR_ILLPARAM = 10
+        BASS_ERROR_DEVICE = 11
+        BASS_ERROR_NOTAVAIL = 12
+        BASS_ERROR_DECODE = 13
+        BASS_ERROR_FILEFORM = 14
+        BASS_ERROR_ENDED = 15
     End Enum
 
     Public Enum BASSInit
@@ -83,8 +81,7 @@ Namespace Un4seen.Bass
     <Flags>
     Public Enum BASSDeviceInfo
         BASS_DEVICE_ENABLED = 1
-        BASS_DEVICE_DEFAULT = 2
-        BASS_DEVICE_INPUT = &H10
+        BASS_DEVICE_INPUT = 2
     End Enum
 
     Public Delegate Sub SYNCPROC(handle As Integer, channel As Integer, data As Integer, user As IntPtr)
@@ -150,7 +147,7 @@ Namespace Un4seen.Bass
             If device < 0 OrElse device >= DeviceNames.Length Then Return Engine.Fail(BASSError.BASS_ERROR_DEVICE)
             info.name = DeviceNames(device)
             info.type = 0
-            info.flags = BASSDeviceInfo.BASS_DEVICE_ENABLED Or If(device = 1, BASSDeviceInfo.BASS_DEVICE_DEFAULT, 0)
+            info.flags = BASSDeviceInfo.BASS_DEVICE_ENABLED
             Return Engine.Ok()
         End Function
 

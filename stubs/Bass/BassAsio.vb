@@ -12,11 +12,11 @@ Namespace Un4seen.BassAsio
     End Enum
 
     Public Enum BASSASIOFormat
-        BASS_ASIO_FORMAT_FLOAT = 19
+        BASS_ASIO_FORMAT_FLOAT = 1
     End Enum
 
     Public Enum BASSASIOReset
-        BASS_ASIO_RESET_JOIN = 2
+        BASS_ASIO_RESET_JOIN = 1
     End Enum
 
     Public Enum BASSASIONotify
