@@ -278,10 +278,11 @@ Namespace Un4seen.Bass
                 d.Proc(buf, n, c)
             Next
             If c.Vol <> 1 OrElse c.Pan <> 0 Then
-                Dim left As Single = c.Vol * Math.Min(1, 1 - c.Pan)
+                ' Pan moves a stereo channel's balance: -1 only left, 1 only right.
+                Dim left As Single = c.Vol * If(c.Chans > 1, Math.Min(1, 1 - c.Pan), 1)
                 Dim right As Single = c.Vol * Math.Min(1, 1 + c.Pan)
                 For i As Integer = 0 To buf.Length - 1
-                    buf(i) *= If(c.Chans > 1 AndAlso i Mod c.Chans = 1, right, If(c.Chans > 1, left, c.Vol))
+                    buf(i) *= If(i Mod c.Chans = 1, right, left)
                 Next
             End If
 
