@@ -11,20 +11,51 @@ Imports System.Xml.Linq
 
 Namespace TenTec.Windows.iGridLib
 
-    ''' <summary>The DataGridView that shows the grid; it reports a mouse press before acting on it.</summary>
+    ''' <summary>The DataGridView that shows the grid. It counts the user input it is handling, so the
+    ''' grid can take the selection the person made and undo the view's own changes of it.</summary>
     Friend Class iGridView
         Inherits DataGridView
 
+        Friend UserInput As Integer
         Friend Event BeforeMouseDown As MouseEventHandler
+        Friend Event UserInputDone As EventHandler
 
         Public Sub New()
             DoubleBuffered = True
         End Sub
 
+        Private Sub Track(action As Action)
+            UserInput += 1
+            Try
+                action()
+            Finally
+                UserInput -= 1
+            End Try
+            If UserInput = 0 Then RaiseEvent UserInputDone(Me, EventArgs.Empty)
+        End Sub
+
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             RaiseEvent BeforeMouseDown(Me, e)
-            MyBase.OnMouseDown(e)
+            Track(Sub() MyBase.OnMouseDown(e))
         End Sub
+
+        Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+            Track(Sub() MyBase.OnMouseMove(e))
+        End Sub
+
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            Track(Sub() MyBase.OnMouseUp(e))
+        End Sub
+
+        Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+            Track(Sub() MyBase.OnKeyDown(e))
+        End Sub
+
+        Protected Overrides Function ProcessDialogKey(keyData As Keys) As Boolean
+            Dim handled As Boolean
+            Track(Sub() handled = MyBase.ProcessDialogKey(keyData))
+            Return handled
+        End Function
     End Class
 
     ''' <summary>The grid's column layout as XML text (key, width, visibility), saved and restored by the program.</summary>
@@ -75,13 +106,15 @@ Namespace TenTec.Windows.iGridLib
         Private _downPoint As Point
         Private _downWasCurrent As Boolean
         Private _downSelection As List(Of iGRow)
+        Private _viewChanged As Boolean
+        Private _restorePending As Boolean
         ' Editing: the cell being edited and its editors.
         Private _editRow As iGRow
         Private _editCol As iGCol
         Private _committing As Boolean
         Private _customEdit As Boolean
         Private _textEditor As TextBox
-        Private _listHost As ToolStripDropDown
+        Private _listForm As Form
         Private _list As ListBox
         Private _listSource As iGDropDownList
         Private _search As String = ""
@@ -136,9 +169,10 @@ Namespace TenTec.Windows.iGridLib
             AddHandler View.CellPainting, AddressOf View_CellPainting
             AddHandler View.RowPostPaint, AddressOf View_RowPostPaint
             AddHandler View.SelectionChanged, AddressOf View_SelectionChanged
-            AddHandler View.CurrentCellChanged, AddressOf View_CurrentCellChanged
+            AddHandler View.CurrentCellChanged, AddressOf View_SelectionChanged
             AddHandler View.ColumnWidthChanged, AddressOf View_ColumnWidthChanged
             AddHandler View.BeforeMouseDown, AddressOf View_BeforeMouseDown
+            AddHandler View.UserInputDone, AddressOf View_UserInputDone
             AddHandler View.CellMouseClick, AddressOf View_CellMouseClick
             AddHandler View.CellMouseDoubleClick, AddressOf View_CellMouseDoubleClick
             AddHandler View.MouseMove, AddressOf View_MouseMove
@@ -474,37 +508,44 @@ Namespace TenTec.Windows.iGridLib
             End Try
         End Sub
 
+        ''' <summary>The view changed its selection or current cell: from a person's input it is taken
+        ''' once the input is handled; otherwise (the view resetting itself) the model's is shown again.</summary>
         Private Sub View_SelectionChanged(sender As Object, e As EventArgs)
             If _syncing Then Return
+            If View.UserInput > 0 Then
+                _viewChanged = True
+            ElseIf Not _restorePending AndAlso View.IsHandleCreated Then
+                _restorePending = True
+                View.BeginInvoke(New Action(Sub()
+                                                _restorePending = False
+                                                ApplySelection()
+                                            End Sub))
+            End If
+        End Sub
+
+        Private Sub View_UserInputDone(sender As Object, e As EventArgs)
+            If Not _viewChanged Then Return
+            _viewChanged = False
+            Dim address = View.CurrentCellAddress
+            Dim row = If(address.Y >= 0 AndAlso address.Y < Rows.Count, Rows.List(address.Y), Nothing)
+            If address.X >= 0 AndAlso address.X < Cols.Count Then _curCol = Cols.List(address.X)
+            Dim rowChanged = row IsNot Nothing AndAlso row IsNot _curRow AndAlso Not row.IsGroup
+            If rowChanged Then _curRow = row
             Dim selected As New HashSet(Of Integer)
             For Each viewRow As DataGridViewRow In View.SelectedRows
                 selected.Add(viewRow.Index)
             Next
             Dim changed = False
             For Each r In Rows.List
-                Dim s = selected.Contains(r.Index)
-                If s AndAlso r.IsGroup Then
-                    _syncing = True
-                    View.Rows(r.Index).Selected = False
-                    _syncing = False
-                    s = False
-                End If
+                Dim s = selected.Contains(r.Index) AndAlso Not r.IsGroup
                 If s <> r.SelectedFlag Then
                     r.SelectedFlag = s
                     changed = True
                 End If
             Next
+            If Rows.List.Exists(Function(r) r.IsGroup AndAlso selected.Contains(r.Index)) Then ApplySelection()
+            If rowChanged Then RaiseEvent CurRowChanged(Me, EventArgs.Empty)
             If changed Then RaiseEvent SelectionChanged(Me, EventArgs.Empty)
-        End Sub
-
-        Private Sub View_CurrentCellChanged(sender As Object, e As EventArgs)
-            If _syncing Then Return
-            Dim address = View.CurrentCellAddress
-            Dim row = If(address.Y >= 0 AndAlso address.Y < Rows.Count, Rows.List(address.Y), Nothing)
-            If address.X >= 0 AndAlso address.X < Cols.Count Then _curCol = Cols.List(address.X)
-            If row Is _curRow OrElse row Is Nothing Then Return
-            _curRow = row
-            RaiseEvent CurRowChanged(Me, EventArgs.Empty)
         End Sub
 
 #End Region
@@ -985,27 +1026,26 @@ Namespace TenTec.Windows.iGridLib
 
         Private Sub ShowList(source As iGDropDownList, bounds As Rectangle)
             If _list Is Nothing Then
-                _list = New ListBox With {.IntegralHeight = False, .BorderStyle = System.Windows.Forms.BorderStyle.None}
-                _listHost = New ToolStripDropDown With {.Padding = Padding.Empty, .AutoSize = False}
-                _listHost.Items.Add(New ToolStripControlHost(_list) With {.Padding = Padding.Empty, .Margin = Padding.Empty, .AutoSize = False})
+                _list = New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False}
+                _listForm = New Form With {.FormBorderStyle = FormBorderStyle.None, .ShowInTaskbar = False, .StartPosition = FormStartPosition.Manual}
+                _listForm.Controls.Add(_list)
                 AddHandler _list.MouseClick, Sub() CommitEdit()
                 AddHandler _list.KeyDown, Sub(s, e)
                                               If e.KeyCode = Keys.Enter Then CommitEdit()
                                               If e.KeyCode = Keys.Escape Then CancelEdit()
                                           End Sub
-                AddHandler _listHost.Closed, Sub() If Not _committing AndAlso _listSource IsNot Nothing Then CancelEdit()
+                AddHandler _listForm.Deactivate, Sub() If Not _committing AndAlso _listSource IsNot Nothing Then CancelEdit()
             End If
             _listSource = source
+            _list.Font = Font
             _list.Items.Clear()
             For Each item In source.Items.List
                 _list.Items.Add(If(item.Text, ""))
             Next
             _list.SelectedIndex = source.Items.List.IndexOf(source.FindItem(_editRow.GetData(_editCol.Index, False)?.Value))
-            Dim size As New Size(Math.Max(bounds.Width, 120), Math.Min(Math.Max(source.Items.List.Count, 1) * _list.ItemHeight + 4, 240))
-            _list.Size = size
-            _listHost.Items(0).Size = size
-            _listHost.Size = size
-            _listHost.Show(View, New Point(bounds.Left, bounds.Bottom))
+            Dim size As New Size(Math.Max(bounds.Width, 120), Math.Min(Math.Max(source.Items.List.Count, 1) * _list.ItemHeight + 6, 240))
+            _listForm.Bounds = New Rectangle(View.PointToScreen(New Point(bounds.Left, bounds.Bottom)), size)
+            _listForm.Show(FindForm())
             _list.Focus()
         End Sub
 
@@ -1075,7 +1115,8 @@ Namespace TenTec.Windows.iGridLib
             End If
             If _listSource IsNot Nothing Then
                 _listSource = Nothing
-                _listHost.Close()
+                _listForm.Hide()
+                FindForm()?.Activate()
                 View.Focus()
             End If
         End Sub
