@@ -106,6 +106,7 @@ Namespace TenTec.Windows.iGridLib
         Private _downPoint As Point
         Private _downWasCurrent As Boolean
         Private _downSelection As List(Of iGRow)
+        Private _toggleRow As iGRow
         Private _viewChanged As Boolean
         Private _restorePending As Boolean
         ' Editing: the cell being edited and its editors.
@@ -524,7 +525,7 @@ Namespace TenTec.Windows.iGridLib
         End Sub
 
         Private Sub View_UserInputDone(sender As Object, e As EventArgs)
-            If Not _viewChanged Then Return
+            If Not _viewChanged AndAlso _toggleRow Is Nothing Then Return
             _viewChanged = False
             Dim address = View.CurrentCellAddress
             Dim row = If(address.Y >= 0 AndAlso address.Y < Rows.Count, Rows.List(address.Y), Nothing)
@@ -535,6 +536,13 @@ Namespace TenTec.Windows.iGridLib
             For Each viewRow As DataGridViewRow In View.SelectedRows
                 selected.Add(viewRow.Index)
             Next
+            Dim toggled = _toggleRow IsNot Nothing
+            If toggled Then
+                ' With MultiSimple a plain click adds its row to the selection or takes it out.
+                selected = New HashSet(Of Integer)(_downSelection.Select(Function(r) r.Index))
+                If Not selected.Remove(_toggleRow.Index) Then selected.Add(_toggleRow.Index)
+                _toggleRow = Nothing
+            End If
             Dim changed = False
             For Each r In Rows.List
                 Dim s = selected.Contains(r.Index) AndAlso Not r.IsGroup
@@ -543,7 +551,7 @@ Namespace TenTec.Windows.iGridLib
                     changed = True
                 End If
             Next
-            If Rows.List.Exists(Function(r) r.IsGroup AndAlso selected.Contains(r.Index)) Then ApplySelection()
+            If toggled OrElse Rows.List.Exists(Function(r) r.IsGroup AndAlso selected.Contains(r.Index)) Then ApplySelection()
             If rowChanged Then RaiseEvent CurRowChanged(Me, EventArgs.Empty)
             If changed Then RaiseEvent SelectionChanged(Me, EventArgs.Empty)
         End Sub
@@ -845,6 +853,8 @@ Namespace TenTec.Windows.iGridLib
             _downPoint = e.Location
             _downWasCurrent = _curRow IsNot Nothing AndAlso _curRow.Index = hit.RowIndex AndAlso _curCol IsNot Nothing AndAlso _curCol.Index = hit.ColumnIndex
             _downSelection = Rows.List.FindAll(Function(r) r.SelectedFlag)
+            _toggleRow = If(_selectionMode = iGSelectionMode.MultiSimple AndAlso e.Button = MouseButtons.Left AndAlso ModifierKeys = Keys.None AndAlso
+                hit.RowIndex >= 0 AndAlso hit.RowIndex < Rows.Count AndAlso Not Rows.List(Math.Max(hit.RowIndex, 0)).IsGroup, Rows.List(Math.Max(hit.RowIndex, 0)), Nothing)
         End Sub
 
         Private Function DataCell(rowIndex As Integer, colIndex As Integer, ByRef row As iGRow, ByRef col As iGCol) As Boolean
@@ -857,14 +867,6 @@ Namespace TenTec.Windows.iGridLib
         Private Sub View_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
             Dim row As iGRow = Nothing, col As iGCol = Nothing
             If e.Button <> MouseButtons.Left OrElse Not DataCell(e.RowIndex, e.ColumnIndex, row, col) Then Return
-            If _selectionMode = iGSelectionMode.MultiSimple AndAlso ModifierKeys = Keys.None AndAlso _downSelection IsNot Nothing Then
-                ' A plain click adds the row to the selection or takes it out.
-                Dim wasSelected = _downSelection.Contains(row)
-                Rows.List.ForEach(Sub(r) r.SelectedFlag = _downSelection.Contains(r))
-                row.SelectedFlag = Not wasSelected
-                ApplySelection()
-                RaiseEvent SelectionChanged(Me, EventArgs.Empty)
-            End If
             If CellFlags(row, col).HasFlag(iGCellTypeFlags.HasEllipsisButton) AndAlso
                 EllipsisBounds(CellBounds(row.Index, col.Index)).Contains(_downPoint) Then
                 RaiseEvent CellEllipsisButtonClick(Me, New iGEllipsisButtonClickEventArgs(row.Index, col.Index))
