@@ -5,7 +5,6 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Drawing
-Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms
 Imports System.Xml.Linq
 
@@ -102,7 +101,6 @@ Namespace TenTec.Windows.iGridLib
         Private _groupFont As Font
         ' Mouse press: the cell pressed, where, whether it was already current, the selection before.
         Private _downRow As Integer = -1
-        Private _downCol As Integer = -1
         Private _downPoint As Point
         Private _downWasCurrent As Boolean
         Private _downSelection As List(Of iGRow)
@@ -661,8 +659,10 @@ Namespace TenTec.Windows.iGridLib
         End Function
 
         Friend Function RowTop(index As Integer) As Integer
-            Dim shown = View.GetRowDisplayRectangle(index, False)
-            If index < View.RowCount AndAlso shown.Height > 0 Then Return shown.Top
+            If index >= 0 AndAlso index < View.RowCount Then
+                Dim shown = View.GetRowDisplayRectangle(index, False)
+                If shown.Height > 0 Then Return shown.Top
+            End If
             Return CellsTop() + (index - Math.Max(View.FirstDisplayedScrollingRowIndex, 0)) * DefaultRow.Height
         End Function
 
@@ -849,7 +849,6 @@ Namespace TenTec.Windows.iGridLib
             End If
             Dim hit = View.HitTest(e.X, e.Y)
             _downRow = If(e.Button = MouseButtons.Left, hit.RowIndex, -1)
-            _downCol = hit.ColumnIndex
             _downPoint = e.Location
             _downWasCurrent = _curRow IsNot Nothing AndAlso _curRow.Index = hit.RowIndex AndAlso _curCol IsNot Nothing AndAlso _curCol.Index = hit.ColumnIndex
             _downSelection = Rows.List.FindAll(Function(r) r.SelectedFlag)
