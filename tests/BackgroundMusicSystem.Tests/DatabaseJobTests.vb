@@ -80,7 +80,7 @@ Public Class DatabaseJobTests
                 End Using
                 Dim row As DataRow = Assert.Single(table.Rows.Cast(Of DataRow)().Where(Function(r) CType(r("Id"), Guid) = songId))
                 Assert.Equal("Audit Song", row("Title"))
-                Assert.Equal("Zone 1", row("Name"))
+                Assert.Equal(zone.Name, row("Name"))
             End Using
         End Using
     End Sub
