@@ -92,6 +92,40 @@ Public Class DatabaseJobTests
     End Sub
 
     <Fact>
+    Public Sub UnreachablePrimaryFailsOverToTheStandbyOnlyWhenLicensed()
+        Dim settings = Global.BackgroundMusicSystem.My.MySettings.Default
+        Dim deadPort As Integer
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        deadPort = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        settings.Database_Connection_String = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=BMS;User ID=sa;Password=x;Connect Timeout=2;", deadPort)
+        settings.Standby_Connection_String = _fixture.ConnectionString
+        Try
+            modLicenseSystem.bFailover = False
+            Using con As New SqlConnection
+                Assert.False(DatabaseConnection.Open_Database_Connection(con))
+            End Using
+
+            modLicenseSystem.bFailover = True
+            Using con As New SqlConnection
+                Assert.True(DatabaseConnection.Open_Database_Connection(con))
+            End Using
+            Assert.True(DatabaseConnection.IsConnectedToBackupDb)
+            Assert.Equal("127.0.0.1," & _fixture.Port, DatabaseConnection.ConnectedDbServerName)
+        Finally
+            modLicenseSystem.bFailover = False
+            settings.Database_Connection_String = _fixture.ConnectionString
+            settings.Standby_Connection_String = String.Empty
+        End Try
+
+        Using con As New SqlConnection
+            Assert.True(DatabaseConnection.Open_Database_Connection(con))
+        End Using
+        Assert.False(DatabaseConnection.IsConnectedToBackupDb)
+    End Sub
+
+    <Fact>
     Public Sub SavedUserIsLoadedAndValidatedByPassword()
         Dim user As New Security.User With {.Id = 0, .Name = "Night Manager"}
         user.SetPassword("tuesday")
