@@ -48,8 +48,8 @@ Friend Class Engine
         End Using
     End Sub
 
+    ''' <summary>Closing the SQLite connection rolls back a transaction the client left open.</summary>
     Sub Dispose() Implements IDisposable.Dispose
-        Rollback()
         _db.Dispose()
     End Sub
 
@@ -64,7 +64,6 @@ Friend Class Engine
     End Function
 
     ' ---- transactions (transaction-manager requests) ----
-
 
     ReadOnly Property InTransaction As Boolean
         Get
@@ -87,7 +86,8 @@ Friend Class Engine
 
     Sub Rollback()
         If InTransaction Then Exec("ROLLBACK")
-        Out?.EnvChangeBytes(10, {}, BitConverter.GetBytes(_transactionId))
+        Out.EnvChangeBytes(10, {}, BitConverter.GetBytes(_transactionId))
+
     End Sub
 
     ''' <summary>A pooled connection's reset: open transaction rolled back, options back to default.</summary>

@@ -171,7 +171,6 @@ Friend Class Parser
                 Dim a As New SqlParam
                 If Cur.Kind = TokKind.Var AndAlso Peek(1).IsOp("=") Then a.Name = Cur.Text.Substring(1) : _p += 2
                 a.Value = ReadExpr(True)
-                If a.Value.Count > 1 AndAlso (a.Value.Last().Is("OUTPUT") OrElse a.Value.Last().Is("OUT")) Then a.Value.RemoveAt(a.Value.Count - 1)
                 s.Params.Add(a)
                 If Not Cur.IsOp(",") Then Exit Do
                 _p += 1
@@ -180,7 +179,6 @@ Friend Class Parser
             ParseProcedure(s)
         ElseIf t.Is("SELECT") OrElse t.Is("INSERT") OrElse t.Is("UPDATE") OrElse t.Is("DELETE") OrElse
                t.Is("CREATE") OrElse t.Is("ALTER") OrElse t.Is("DROP") Then
-
             s.Kind = "sql"
             s.Toks = ReadSql()
         Else
@@ -193,7 +191,8 @@ Friend Class Parser
         Return t.Is("PROC") OrElse t.Is("PROCEDURE")
     End Function
 
-    ''' <summary>CREATE [OR ALTER] PROCEDURE name @p type [= default] [OUTPUT], ... AS body: the body is
+    ''' <summary>CREATE [OR ALTER] PROCEDURE name @p type [= default], ... AS body: the body is
+
     ''' the rest of the batch.</summary>
     Private Sub ParseProcedure(s As Stmt)
         s.Kind = "proc"
@@ -214,10 +213,8 @@ Friend Class Parser
                 If Cur.IsOp("-") Then _p += 1 : p.Value.Add(Cur)
                 _p += 1
             End If
-            While Cur.Is("OUTPUT") OrElse Cur.Is("OUT") OrElse Cur.Is("READONLY")
-                _p += 1
-            End While
             s.Params.Add(p)
+
             If Not Cur.IsOp(",") Then Exit While
             _p += 1
         End While
@@ -424,7 +421,6 @@ Friend Module Sql
                     out = Quote(t.Text)
                 Case TokKind.Word
                     If IsDbo(t) AndAlso nx IsNot Nothing AndAlso nx.IsOp(".") Then i += 2 : Continue While
-                    If t.Is("CLUSTERED") OrElse t.Is("NONCLUSTERED") Then i += 1 : Continue While
                     If t.Is("TOP") AndAlso prev IsNot Nothing AndAlso (prev.Is("SELECT") OrElse prev.Is("DISTINCT")) AndAlso nx IsNot Nothing Then
                         ' TOP n / TOP (n) becomes LIMIT n at the end of this SELECT
                         Dim n As String
@@ -442,7 +438,6 @@ Friend Module Sql
                         limits.Add(New KeyValuePair(Of Integer, String)(depth, n))
                         Continue While
                     End If
-                    If t.Is("ISNULL") Then out = "IFNULL"
                     If (t.Is("GETDATE") OrElse t.Is("NEWID")) AndAlso nx IsNot Nothing AndAlso nx.IsOp("(") Then
                         out = If(t.Is("NEWID"), "(randomblob(16))", NowSql)
                         i += 2
@@ -525,10 +520,8 @@ Friend Module Sql
                 rest.RemoveRange(identity, identityEnd - identity)
                 type = "integer"
             End If
-            Dim collate = rest.FindIndex(Function(x) x.Is("COLLATE"))
-            If collate >= 0 Then rest.RemoveRange(collate, 2)
-
-            Dim constraints = Translate(rest)
+            Dim constraints
+ = Translate(rest)
             If identity >= 0 Then constraints = Regex.Replace(constraints, "\bKEY\b", "KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
             sb.Append(Quote(head.Text)).Append(" "c).Append(type).Append(" "c).Append(constraints)
             If TextTypes.Contains(type.Split("("c)(0)) Then sb.Append(" COLLATE ").Append(TextCollation)
