@@ -87,7 +87,6 @@ Friend Class Engine
     Sub Rollback()
         If InTransaction Then Exec("ROLLBACK")
         Out.EnvChangeBytes(10, {}, BitConverter.GetBytes(_transactionId))
-
     End Sub
 
     ''' <summary>A pooled connection's reset: open transaction rolled back, options back to default.</summary>

@@ -192,7 +192,6 @@ Friend Class Parser
     End Function
 
     ''' <summary>CREATE [OR ALTER] PROCEDURE name @p type [= default], ... AS body: the body is
-
     ''' the rest of the batch.</summary>
     Private Sub ParseProcedure(s As Stmt)
         s.Kind = "proc"
@@ -214,7 +213,6 @@ Friend Class Parser
                 _p += 1
             End If
             s.Params.Add(p)
-
             If Not Cur.IsOp(",") Then Exit While
             _p += 1
         End While
@@ -520,8 +518,7 @@ Friend Module Sql
                 rest.RemoveRange(identity, identityEnd - identity)
                 type = "integer"
             End If
-            Dim constraints
- = Translate(rest)
+            Dim constraints = Translate(rest)
             If identity >= 0 Then constraints = Regex.Replace(constraints, "\bKEY\b", "KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
             sb.Append(Quote(head.Text)).Append(" "c).Append(type).Append(" "c).Append(constraints)
             If TextTypes.Contains(type.Split("("c)(0)) Then sb.Append(" COLLATE ").Append(TextCollation)
