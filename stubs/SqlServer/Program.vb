@@ -79,7 +79,6 @@ Module Program
             End Using
         Catch ex As Exception
             ' the client went away (or sent something unreadable): only this connection ends
-
         End Try
     End Sub
 
