@@ -35,6 +35,7 @@ Friend Class Engine
     Sub New(path As String)
         _db = New SqliteConnection($"Data Source={path};Foreign Keys=True;Pooling=False")
         _db.Open()
+        Exec("PRAGMA busy_timeout = 30000")
         _db.CreateCollation(TextCollation, Function(a, b) String.Compare(a, b, CultureInfo.InvariantCulture,
             CompareOptions.IgnoreCase Or CompareOptions.IgnoreKanaType Or CompareOptions.IgnoreWidth))
     End Sub
