@@ -54,7 +54,7 @@ Public Class frmNewScheduleItem
                     ' 2359 as 2359.
                     command.Parameters.AddWithValue("@startminute", Convert.ToInt32(txtTime.Text))
                     command.Parameters.AddWithValue("@fk_channel_id", comboSet.SelectedValue)
-                    command.Parameters.AddWithValue("@fk_wheel_id", comboWheel.SelectedValue)
+                    command.Parameters.AddWithValue("@fk_wheel_id", If(comboWheel.SelectedValue, DBNull.Value))
 
                     Try
                         command.ExecuteNonQuery()
@@ -161,6 +161,7 @@ Public Class frmNewScheduleItem
                             comboWheel.DataSource = ds.Tables(0)
                             comboWheel.DisplayMember = "Name"
                             comboWheel.ValueMember = "ID"
+                            comboWheel.SelectedIndex = -1
                             comboWheel.Enabled = True
                         End Using
                     End Using
