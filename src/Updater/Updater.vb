@@ -182,7 +182,8 @@ Public Class Updater
 
         Dim download As New Downloader With {.AudioFolder = AudioFolder, .URL = url, .Filename = filename}
         AddHandler download.DownloadFileProgress, Sub(file, percent) RaiseEvent DownloadingFile(file, percent, total)
-        If Not download.DownloadFile() Then Throw New IOException("Download of " & filename & " failed")
+        ' DownloadFile also answers True when the request failed and no file was written.
+        If Not download.DownloadFile() OrElse Not File.Exists(target) Then Throw New IOException("Download of " & filename & " failed")
     End Sub
 
     Private Sub Upsert(cn As SqlConnection, updateSql As String, insertSql As String, item As Object)
