@@ -174,7 +174,8 @@ Public Class Updater
     End Sub
 
     ''' <summary>
-    ''' Downloads an audio file unless the audio folder holds it with the server's checksum.
+    ''' Downloads an audio file unless the audio folder holds it with the server's checksum, which
+    ''' is getFileMd5 of the file as the program keeps it (see Downloader).
     ''' </summary>
     Private Sub Fetch(filename As String, checksum As String, url As String, total As Integer)
         Dim target As String = Path.Combine(AudioFolder, filename)
@@ -182,8 +183,9 @@ Public Class Updater
 
         Dim download As New Downloader With {.AudioFolder = AudioFolder, .URL = url, .Filename = filename}
         AddHandler download.DownloadFileProgress, Sub(file, percent) RaiseEvent DownloadingFile(file, percent, total)
-        ' DownloadFile also answers True when the request failed and no file was written.
-        If Not download.DownloadFile() OrElse Not File.Exists(target) Then Throw New IOException("Download of " & filename & " failed")
+        ' DownloadFile also answers True when the request failed (leaving an empty file), so the
+        ' file is checked against the server's checksum.
+        If Not download.DownloadFile() OrElse getFileMd5(target) <> checksum Then Throw New IOException("Download of " & filename & " failed")
     End Sub
 
     Private Sub Upsert(cn As SqlConnection, updateSql As String, insertSql As String, item As Object)
