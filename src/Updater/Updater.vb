@@ -248,8 +248,8 @@ Public Class Updater
 
     Private Sub SaveCategory(cn As SqlConnection, item As Models.message_category)
         Upsert(cn, "UPDATE message_categories SET Name = @Name, VolumeOffset = @VolumeOffset WHERE Id = @ID",
-                   "INSERT INTO message_categories (Id, Name, VolumeOffset, CreationDate, CreationMachine)
-                    VALUES (@ID, @Name, @VolumeOffset, @CreationDate, @CreationMachine)", item)
+                   "INSERT INTO message_categories (Id, Name, VolumeOffset, CreationMachine)
+                    VALUES (@ID, @Name, @VolumeOffset, @CreationMachine)", item)
     End Sub
 
     Private Sub SaveMessage(cn As SqlConnection, item As Models.Message)
