@@ -28,7 +28,39 @@ test)
     ;;
 start)
     build
-    exec mono src/bin/Debug/BackgroundMusicSystem.exe
+    # The SQL Server stand-in keeps the program's database in the user's data folder.
+    data="$HOME/.local/share/Background Music System"
+    port=${BMS_SQL_PORT:-14330}
+    mkdir -p "$data"
+    dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll "$port" "$data/bms.sqlite" > "$data/sqlserver.log" 2>&1 &
+    server=$!
+    trap 'kill $server 2>/dev/null' EXIT
+    for _ in $(seq 100); do grep -q listening "$data/sqlserver.log" && break; sleep 0.1; done
+    # Point the program's user setting Database_Connection_String at it (Mono's user.config).
+    exe=$(realpath src/bin/Debug/BackgroundMusicSystem.exe)
+    hash=$(printf 'file://%s' "$exe" | sha1sum | cut -d' ' -f1)
+    python3 - "$data/BackgroundMusicSystem.exe_Url_$hash/user.config" \
+        "Data Source=127.0.0.1,$port;Initial Catalog=BMS;User ID=sa;Password=bms;" <<'PY'
+import os, sys, xml.etree.ElementTree as ET
+path, value = sys.argv[1], sys.argv[2]
+section = "BackgroundMusicSystem.My.MySettings"
+if os.path.exists(path):
+    tree = ET.parse(path)
+else:
+    os.makedirs(os.path.dirname(path), exist_ok=True)
+    tree = ET.ElementTree(ET.fromstring(
+        '<configuration><configSections><sectionGroup name="userSettings" type="System.Configuration.UserSettingsGroup, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089">'
+        f'<section name="{section}" type="System.Configuration.ClientSettingsSection, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089" requirePermission="false" />'
+        f'</sectionGroup></configSections><userSettings><{section} /></userSettings></configuration>'))
+settings = tree.getroot().find(f"userSettings/{section}")
+node = settings.find("setting[@name='Database_Connection_String']")
+if node is None:
+    node = ET.SubElement(settings, "setting", name="Database_Connection_String", serializeAs="String")
+    ET.SubElement(node, "value")
+node.find("value").text = value
+tree.write(path, encoding="utf-8", xml_declaration=True)
+PY
+    mono "$exe"
     ;;
 *)
     echo "usage: $0 test|start" >&2; exit 2 ;;
