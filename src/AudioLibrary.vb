@@ -380,6 +380,7 @@ Public Class AudioLibrary
     Private Sub frmAudioLibrary_Load(sender As Object, e As EventArgs) Handles Me.Load
         setupGrid()
         OpenInitialView()
+        SubscribeToMessages()
 
     End Sub
     Private Sub IGrid1_CellDoubleClick(sender As Object, e As iGCellDoubleClickEventArgs) Handles IGrid1.CellDoubleClick

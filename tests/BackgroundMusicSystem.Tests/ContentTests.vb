@@ -257,6 +257,8 @@ Public Class ContentTests
     <Fact>
     Public Sub AddedSongFileIsFoundInView_SongsAndIsNotAddedTwice()
         Dim wav = MakeWav(Path.Combine(_sourceFolder, "Harbour Lights - The Tide.wav"), 1)
+        ' The main window starts the audio engine before any library opens.
+        CommonAudioFunctions.Init_Audio_Engine()
 
         Using library As New AudioLibrary
             library.Show()
@@ -273,6 +275,19 @@ Public Class ContentTests
             Assert.Equal("The Tide", found.Rows(0)("Artist1"))
             Assert.Contains(library.IGrid1.Rows.Cast(Of iGRow)(), Function(r) Equals(r.Cells("Title").Value, "Harbour Lights"))
             Assert.True(File.Exists(Path.Combine(_audioFolder, "Harbour Lights - The Tide.wav")))
+            ' Cue points and gain come from the file's samples: a quarter second of silence at each end.
+            Dim song = Rows("SELECT CueMarkerStart, CueMarkerMix, LevelReference FROM songs WHERE Title = @Title", "@Title", "Harbour Lights").Rows(0)
+            Assert.InRange(CDbl(song("CueMarkerStart")), 0.2, 0.3)
+            Assert.InRange(CDbl(song("CueMarkerMix")), 0.7, 1.0)
+            Assert.InRange(CDbl(song("LevelReference")), 2.5, 3.0)
+
+            ' The scanner's messages reach the library's status bar.
+            Using udp As New Net.Sockets.UdpClient
+                Dim datagram = Text.Encoding.UTF8.GetBytes("scanner" & vbLf & "3 files")
+                udp.Send(datagram, datagram.Length, "127.0.0.1", 45000 + Text.Encoding.UTF8.GetBytes("scanner").Sum(Function(b) CInt(b)) Mod 1000)
+            End Using
+            Pump(300)
+            Assert.Equal("iTunes Sync status: 3 files", library.StatusLabel1.Text)
             library.Close()
         End Using
     End Sub
