@@ -80,7 +80,7 @@ Public Class DatabaseJobTests
                 End Using
                 Dim row As DataRow = Assert.Single(table.Rows.Cast(Of DataRow)().Where(Function(r) CType(r("Id"), Guid) = songId))
                 Assert.Equal("Audit Song", row("Title"))
-                Assert.Equal("Zone 1", row("Name"))
+                Assert.Equal(zone.Name, row("Name"))
             End Using
         End Using
     End Sub
@@ -89,6 +89,40 @@ Public Class DatabaseJobTests
     Public Sub FailedStatementReachesTheCallerAsSqlException()
         Assert.ThrowsAsync(Of SqlException)(
             Function() SqlCommandWrapper.ExecuteScalarAsync(_fixture.ConnectionString, CommandType.Text, "SELECT Name FROM no_such_table")).Wait()
+    End Sub
+
+    <Fact>
+    Public Sub UnreachablePrimaryFailsOverToTheStandbyOnlyWhenLicensed()
+        Dim settings = Global.BackgroundMusicSystem.My.MySettings.Default
+        Dim deadPort As Integer
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        deadPort = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        settings.Database_Connection_String = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=BMS;User ID=sa;Password=x;Connect Timeout=2;", deadPort)
+        settings.Standby_Connection_String = _fixture.ConnectionString
+        Try
+            modLicenseSystem.bFailover = False
+            Using con As New SqlConnection
+                Assert.False(DatabaseConnection.Open_Database_Connection(con))
+            End Using
+
+            modLicenseSystem.bFailover = True
+            Using con As New SqlConnection
+                Assert.True(DatabaseConnection.Open_Database_Connection(con))
+            End Using
+            Assert.True(DatabaseConnection.IsConnectedToBackupDb)
+            Assert.Equal("127.0.0.1," & _fixture.Port, DatabaseConnection.ConnectedDbServerName)
+        Finally
+            modLicenseSystem.bFailover = False
+            settings.Database_Connection_String = _fixture.ConnectionString
+            settings.Standby_Connection_String = String.Empty
+        End Try
+
+        Using con As New SqlConnection
+            Assert.True(DatabaseConnection.Open_Database_Connection(con))
+        End Using
+        Assert.False(DatabaseConnection.IsConnectedToBackupDb)
     End Sub
 
     <Fact>
