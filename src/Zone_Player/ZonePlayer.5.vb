@@ -240,6 +240,7 @@ Partial Public Class ZonePlayer
                 _halt = False
                 UpdateProgressBarText("")
                 ' resume normal playing
+                _currentHandles.Clear()
                 SyncStartNextItem()
             End If
         Catch Ex As Exception

@@ -32,6 +32,11 @@ Public Class ZonePlayerTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If _players IsNot Nothing Then _players.Close()
+        ' The test's zones go again, so that zone number 1 stays the other tests' own.
+        For Each table In {"exact_timed_events", "schedule"}
+            Exec("DELETE FROM " & table & " WHERE fk_zone_id IN (SELECT zones.Id FROM zones JOIN machines ON zones.fk_machine_id = machines.Id WHERE machines.Name = @Machine)", "@Machine", Machine_Configuration.Machine_Name)
+        Next
+        Exec("DELETE FROM zones WHERE fk_machine_id IN (SELECT Id FROM machines WHERE Name = @Machine)", "@Machine", Machine_Configuration.Machine_Name)
         Machine_Configuration.Machine_Name = _machineName
         Try
             Directory.Delete(_folder, True)
@@ -82,13 +87,14 @@ Public Class ZonePlayerTests
     End Function
 
     ''' <summary>
-    ''' A song without cue points mixes into the next 2 s before its end (at its end when shorter than
-    ''' 2 s); mix sets the point.
+    ''' A song whose mix cue point is its end, as the library finds it for a song that plays to the
+    ''' end; mix sets an earlier one, peak the level of its tone.
     ''' </summary>
-    Private Function NewSong(title As String, seconds As Double, Optional mix As Double = 0) As Guid
+    Private Function NewSong(title As String, seconds As Double, Optional mix As Double = 0, Optional peak As Double = 0.5) As Guid
         Dim id As Guid = Guid.NewGuid()
-        Exec("INSERT INTO songs (Id, Title, Artist1, AudioFilename, CueMarkerMix) VALUES (@Id, @Title, 'Test Artist', @File, @Mix)",
-             "@Id", id, "@Title", title, "@File", MakeWav(id.ToString("N") & ".wav", seconds, 0.5), "@Mix", mix)
+        If mix = 0 Then mix = seconds
+        Exec("INSERT INTO songs (Id, Title, Artist1, AudioFilename, CueMarkerMix) VALUES (@Id, @Title, @Artist, @File, @Mix)",
+             "@Id", id, "@Title", title, "@Artist", title & " Band", "@File", MakeWav(id.ToString("N") & ".wav", seconds, peak), "@Mix", mix)
         Return id
     End Function
 

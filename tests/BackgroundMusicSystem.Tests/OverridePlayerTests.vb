@@ -1,0 +1,122 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports BackgroundMusicSystem.Zone_Player
+
+Partial Public Class ZonePlayerTests
+
+    ''' <summary>Answers the next dialog of this kind the program opens, from a timer its message loop runs.</summary>
+    Private Shared Sub Answer(Of T As Form)(answerIt As Action(Of T))
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   answerIt(dialog)
+                               End Sub
+        timer.Start()
+    End Sub
+
+    <Fact>
+    Public Sub OverrideLaunchedOnOneZoneFadesItAndPlaysItsList()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 1.5), NewSong("Second Song", 1.5)))
+        Dim overrideSongs = {NewSong("Fire Drill " & zone.ToString("N"), 2, peak:=0.1), NewSong("All Clear " & zone.ToString("N"), 2, peak:=0.1)}
+        ' The zone players, which the override player finds as the main window's player form.
+        Dim player = OpenPlayers().Single()
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Try
+            GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1 AndAlso player.PeakMeterLeft.ValueDB > -10, 30), "the zone did not start")
+
+            Dim overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            ' A new override playlist...
+            Dim name As String = "Evacuation " & zone.ToString("N")
+            Answer(Of DialogAddNewOverride)(Sub(dialog)
+                                                 dialog.TextBoxName.Text = name
+                                                 dialog.OK_Button.PerformClick()
+                                             End Sub)
+            overridePlayer.btnCreateNewPlaylist.PerformClick()
+            Dim playlist As Guid
+            Using con As New SqlConnection(_fixture.ConnectionString)
+                con.Open()
+                Using cmd As New SqlCommand("SELECT Id FROM override_channel WHERE Name = @Name", con)
+                    cmd.Parameters.AddWithValue("@Name", name)
+                    playlist = CType(cmd.ExecuteScalar(), Guid)
+                End Using
+            End Using
+            overridePlayer.UltraComboChannels.Value = playlist
+            ' ...with two songs chosen from the library.
+            Answer(Of DialogPopupLibrary)(Sub(dialog)
+                                              For i As Integer = 0 To dialog.IGrid1.Rows.Count - 1
+                                                  If overrideSongs.Contains(CType(dialog.IGrid1.Cells(i, "Id").Value, Guid)) Then dialog.IGrid1.Rows(i).Selected = True
+                                              Next
+                                              dialog.OK_Button.PerformClick()
+                                          End Sub)
+            overridePlayer.btnAddSong.PerformClick()
+            Assert.Equal(2, overridePlayer.IGrid1.Rows.Count)
+
+            ' Launched on this zone.
+            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
+                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
+            Next
+            overridePlayer.btnLaunch.PerformClick()
+            Dim launched As Date = Date.Now
+
+            ' The zone's music fades away in 3 s and the override's quieter songs play in it, one after
+            ' the other.
+            Assert.Equal("INFO: Override player active!", player.ProgressBarAudio.Text)
+            Assert.True(WaitFor(Function() overridePlayer.IGrid1.Rows(1).CellStyle.BackColor = Drawing.Color.Red AndAlso Date.Now > launched.AddSeconds(3.2), 10), "the second song did not play")
+            Assert.InRange(player.PeakMeterLeft.ValueDB, -24, -16)
+            ' At the end of the list the override closes and the zone's own music comes back.
+            Dim playsBefore As Integer = Plays(zone).Count
+            Assert.True(WaitFor(Function() overridePlayer.IsDisposed OrElse Not overridePlayer.Visible, 10), "the override did not end")
+            Assert.True(WaitFor(Function() Plays(zone).Count > playsBefore AndAlso player.PeakMeterLeft.ValueDB > -10, 10), "the zone's music did not come back")
+        Finally
+            ' The main window's next use starts afresh.
+            main.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Stopping the override brings the zone's music back at once; the song that was faded under the
+    ''' override ends unheard and starts nothing, so the zone plays one song at a time again.
+    ''' </summary>
+    <Fact>
+    Public Sub StoppedOverrideBringsTheZoneBackOneSongAtATime()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
+        Dim playlist As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
+        For position As Integer = 0 To 1
+            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
+                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", NewSong("Alarm " & position, 3, peak:=0.1), "@Position", position)
+        Next
+        Dim player = OpenPlayers().Single()
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Try
+            GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            Dim overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            overridePlayer.UltraComboChannels.Value = playlist
+            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
+                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
+            Next
+            overridePlayer.btnLaunch.PerformClick()
+            WaitFor(Function() False, 1)
+
+            overridePlayer.btnLaunch.PerformClick()
+            Dim stopped As Date = Date.Now
+
+            Assert.True(WaitFor(Function() Plays(zone).Where(Function(p) p.Item2 > stopped.AddSeconds(-0.5)).Count() >= 2, 10), "the zone's music did not come back")
+            Dim resumed = Plays(zone).Where(Function(p) p.Item2 > stopped.AddSeconds(-0.5)).ToList()
+            Assert.InRange((resumed(1).Item2 - resumed(0).Item2).TotalSeconds, 2.7, 4)
+            Assert.True(WaitFor(Function() overridePlayer.IsDisposed OrElse Not overridePlayer.Visible, 5), "the override did not close")
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+End Class
