@@ -487,7 +487,7 @@ Partial Public Class ZonePlayer
             ' Items counted in _countItemsRemoved are dropped from the head of the copy before it
             ' replaces _playlist. An empty copy ends the trim early.
             If _countItemsRemoved > 0 Then
-                For i As Integer = 0 To _countItemsRemoved
+                For i As Integer = 0 To _countItemsRemoved - 1
                     Try
                         durableList.RemoveAt(0)
                     Catch ex As ArgumentOutOfRangeException
