@@ -189,6 +189,26 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub StopSilencesTheZoneAndPlayStartsItAgain()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 1.5), NewSong("Second Song", 1.5)))
+        Dim player = OpenPlayers().Single()
+        Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+
+        ' Stop asks first.
+        Using answers As New ModalAnswers(Press("Yes"))
+            player.btnStop.PerformClick()
+        End Using
+        Assert.Equal("WARNING: Output stopped by user", player.ProgressBarAudio.Text)
+        Dim stopped As Integer = Plays(zone).Count
+        WaitFor(Function() False, 0.5)
+        Assert.False(WaitFor(Function() Plays(zone).Count > stopped OrElse player.PeakMeterLeft.ValueDB > -60, 1.5), "the zone played on")
+
+        player.btnPlay.PerformClick()
+        Assert.True(WaitFor(Function() Plays(zone).Count > stopped AndAlso player.PeakMeterLeft.ValueDB > -10, 5), "Play did not start the zone again")
+    End Sub
+
+    <Fact>
     Public Sub FifteenMinuteButtonSetsTheManualChannelAndItsExpiry()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5)))
