@@ -2501,8 +2501,8 @@ Partial Public Class ScheduleEngine
                 End If
             End If
 
-            ' A failed track leaves the arrays and the clock unchanged and raises no event; the
-            ' next track repeats the same search.
+            ' A failed track leaves the arrays and the clock unchanged and raises SchedulingError 7;
+            ' the next track repeats the same search.
             If z_success Then
 
                 Try
@@ -2529,6 +2529,8 @@ Partial Public Class ScheduleEngine
                     RaiseEvent SongScheduled(_setSongList1(xsuccess).songID)
                 End If
 
+            Else
+                RaiseEvent SchedulingError(7, "No songs have been found to schedule")
             End If
 
         Next

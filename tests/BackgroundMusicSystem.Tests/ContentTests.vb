@@ -404,6 +404,38 @@ Public Class ContentTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Three songs by one artist: after the first, the artist-separation rule rejects every song
+    ''' at every strictness level, and the engine says so with SchedulingError 7 rather than
+    ''' leaving the zone player waiting for an answer.
+    ''' </summary>
+    <Fact>
+    Public Sub ScheduleEngineReportsAnErrorWhenNoSongFitsTheArtistRule()
+        Dim zoneId = NewZone(78, "One artist zone")
+        Dim channelId As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(channelId, "One artist channel")
+        For Each title In {"Solo One", "Solo Two", "Solo Three"}
+            Exec("INSERT INTO channel_songs (fk_channel_id, fk_song_id) VALUES (@Channel, @Song)", "@Channel", channelId, "@Song", AddSong(title, "Lone"))
+        Next
+
+        Dim picks As New List(Of Guid)
+        Dim errors As New List(Of Integer)
+        Using finished As New Threading.ManualResetEventSlim(False), engine As New Scheduler.ScheduleEngine(zoneId)
+            AddHandler engine.SongScheduled, Sub(id) picks.Add(id)
+            AddHandler engine.SchedulingError, Sub(number, text) errors.Add(number)
+            AddHandler engine.SchedulingFinished, Sub() finished.Set()
+            engine.ScheduleCount = 2
+            engine.ScheduleBaseDateTime = Now
+            engine.ExistingSongList = New List(Of Guid)
+            engine.ChannelId = channelId
+            engine.StartScheduling()
+            Assert.True(finished.Wait(TimeSpan.FromSeconds(60)), "the schedule engine did not finish")
+        End Using
+
+        Assert.Single(picks)
+        Assert.Equal({7}, errors)
+    End Sub
+
     <Fact>
     Public Sub SavedScheduleItemIsReadBackAsTheCurrentSchedule()
         Dim zoneId = NewZone(72, "Schedule zone")
