@@ -66,21 +66,29 @@ Partial Public Class ZonePlayer
         PopupTimeChooser.Close()
     End Sub
 
-    Private Sub Button_15Minutes_Click(sender As Object, e As EventArgs) Handles Button_15Minutes.Click
+    Private Sub Button_15Minutes_Click(sender As Object, e As EventArgs) Handles Button_15Minutes.Click, Button15Minutes.Click
         ManualTimeSet(15)
     End Sub
 
-    Private Sub Button_30Minutes_Click(sender As Object, e As EventArgs) Handles Button_30Minutes.Click
+    Private Sub Button_30Minutes_Click(sender As Object, e As EventArgs) Handles Button_30Minutes.Click, Button30Minutes.Click
         ManualTimeSet(30)
     End Sub
 
-    Private Sub Button_60Minutes_Click(sender As Object, e As EventArgs) Handles Button_60Minutes.Click
+    Private Sub Button_60Minutes_Click(sender As Object, e As EventArgs) Handles Button_60Minutes.Click, Button1Hour.Click
         ManualTimeSet(60)
     End Sub
 
     Private Sub Button_ChangeUntilNextSchedule_Click(sender As Object, e As EventArgs) Handles Button_ChangeUntilNextSchedule.Click
         ' 720 minutes keeps the chosen playlist for 12 hours.
         ManualTimeSet(720)
+    End Sub
+
+    ''' <summary>
+    ''' The Set button beside the date editor keeps the chosen playlist until the chosen date and
+    ''' time.
+    ''' </summary>
+    Private Sub UltraDateTimeChannelEnd_EditorButtonClick(sender As Object, e As Infragistics.Win.UltraWinEditors.EditorButtonEventArgs) Handles UltraDateTimeChannelEnd.EditorButtonClick
+        ManualTimeSet(CInt((UltraDateTimeChannelEnd.DateTime - DateTime.Now).TotalMinutes))
     End Sub
 
     ''' <summary>
