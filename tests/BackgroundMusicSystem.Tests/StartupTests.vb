@@ -21,6 +21,7 @@ Friend Module TestLicence
     Sub Revoke()
         modLicenseSystem.bLicenseValid = False
         modLicenseSystem.LicensedZoneCount = 0
+        modLicenseSystem.LicenseeName = String.Empty
         BackgroundMusicSystem.My.MySettings.Default.LicenseKey = String.Empty
     End Sub
 
