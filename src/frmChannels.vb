@@ -154,6 +154,9 @@ Public Class frmChannels
 
     Private Sub frmChannels_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
+        ' When the main window closes, Mono disposes its MDI children (and so the players) before
+        ' their FormClosed is raised.
+        If IsDisposed Then Return
 
         ''close all the sub-players (through Dispose)
         BackgroundMusicSystem.Tools.DrawingControl.SuspendDrawing(FlowPanel1)
