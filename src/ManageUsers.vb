@@ -128,6 +128,9 @@ Public Class ManageUsers
                     _selectedUser = user
 
                     Security.SaveUser.Save(_selectedUser)
+                    ' Read back with the Id the database gave it, so that saving its permissions
+                    ' next updates this account instead of inserting a second one.
+                    _selectedUser = Security.LoadUser.GetUser(user.Name)
 
                     LoadUserList()
                 End If
