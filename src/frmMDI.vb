@@ -654,6 +654,8 @@ Public Class frmMDI
             If Security.Current.CurrentUser.CheckPermission(User.ePermissionType.CanEditUsers) Then
                 Using _frmUsers As New ManageUsers
                     _frmUsers.ShowDialog(Me)
+                    ' Read again, with the rights the dialog may have saved for this user.
+                    Current.CurrentUser = LoadUser.GetUser(Current.CurrentUser.Name)
                     MapEnabledBySecurity()
                 End Using
             End If
