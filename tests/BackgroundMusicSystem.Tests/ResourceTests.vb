@@ -1,13 +1,14 @@
+''' <summary>
+''' On the database stand-in: some forms read the database as they are laid out.
+''' </summary>
+<Collection("Database")>
 Public Class ResourceTests
 
     Private Const AllStatic As Reflection.BindingFlags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
 
     ''' <summary>
     ''' The program's forms and controls whose designers read a .resx through
-    ''' ComponentResourceManager. Add each remaining one as it comes into the build: AudioLibrary,
-    ''' ExactManager, MessageLibrary, frmAudit, frmSetTimeController, WheelDesigner, frmSettings,
-    ''' frmOverridePlayer, frmSetListEditor, Zone_Player.ZonePlayer, frmMDI, NewUser,
-    ''' ChangePassword, ManageUsers.
+    ''' ComponentResourceManager.
     ''' </summary>
     Public Shared ReadOnly Iterator Property FormTypes As IEnumerable(Of Object())
         Get
@@ -16,6 +17,20 @@ Public Class ResourceTests
             Yield New Object() {GetType(frmNewScheduleItem)}
             Yield New Object() {GetType(MassSoundcardChanger)}
             Yield New Object() {GetType(LoginForm)}
+            Yield New Object() {GetType(AudioLibrary)}
+            Yield New Object() {GetType(ExactManager)}
+            Yield New Object() {GetType(MessageLibrary)}
+            Yield New Object() {GetType(frmAudit)}
+            Yield New Object() {GetType(frmSetTimeController)}
+            Yield New Object() {GetType(WheelDesigner)}
+            Yield New Object() {GetType(frmSettings)}
+            Yield New Object() {GetType(frmOverridePlayer)}
+            Yield New Object() {GetType(frmSetListEditor)}
+            Yield New Object() {GetType(Zone_Player.ZonePlayer)}
+            Yield New Object() {GetType(frmMDI)}
+            Yield New Object() {GetType(NewUser)}
+            Yield New Object() {GetType(ChangePassword)}
+            Yield New Object() {GetType(ManageUsers)}
         End Get
     End Property
 

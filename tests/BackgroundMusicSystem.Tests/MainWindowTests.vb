@@ -1,0 +1,239 @@
+Imports System.Windows.Forms
+Imports BackgroundMusicSystem.Security
+Imports BackgroundMusicSystem.Zone_Player
+
+''' <summary>
+''' The main window's jobs, behind the licence check, on the database stand-in. Each test has a
+''' workstation of its own, opens frmMDI as the start does (its Load registers the workstation,
+''' starts the audio engine, creates the zone players, logs in the Default user), drives its menus
+''' with the program's own dialogs answered from a timer, and closes it as a person does, confirming.
+''' </summary>
+<Collection("Database")>
+Public Class MainWindowTests
+    Implements IDisposable
+
+    Private ReadOnly _fixture As DatabaseFixture
+    Private ReadOnly _folder As String
+    Private ReadOnly _machineName As String
+    Private _window As frmMDI
+
+    Public Sub New(fixture As DatabaseFixture)
+        _fixture = fixture
+        TestLicence.Accept(2)
+        ' An audio folder is set, so the first-run dialog (no folder, key or site) stays closed.
+        _folder = NewFolder("main")
+        BackgroundMusicSystem.My.MySettings.Default.updateBaseDirectory = _folder
+        _machineName = Machine_Configuration.Machine_Name
+        Machine_Configuration.Machine_Name = "main-test-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _window IsNot Nothing AndAlso Not _window.IsDisposed Then CloseMainWindow()
+        Exec("DELETE FROM zones WHERE fk_machine_id IN (SELECT Id FROM machines WHERE Name = @Machine)", "@Machine", Machine_Configuration.Machine_Name)
+        Machine_Configuration.Machine_Name = _machineName
+        Current.CurrentUser = Nothing
+        Try
+            Directory.Delete(_folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Function OpenMainWindow() As frmMDI
+        _window = New frmMDI
+        _window.Show()
+        Pump(50)
+        Return _window
+    End Function
+
+    ''' <summary>Closes the main window as a person does: Close, and Yes to the confirmation.</summary>
+    Private Sub CloseMainWindow()
+        Using answers As New ModalAnswers(Press("Yes"))
+            _window.Close()
+            Dim until As Date = Date.Now.AddSeconds(10)
+            While Not _window.IsDisposed AndAlso Date.Now < until
+                Pump(20)
+            End While
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+        Assert.True(_window.IsDisposed)
+    End Sub
+
+    Private Shared Function NewAccount(name As String, password As String, ParamArray rights() As User.ePermissionType) As String
+        Dim account As New User With {.Id = 0, .Name = name & " " & Guid.NewGuid().ToString("N").Substring(0, 6)}
+        account.SetPassword(password)
+        For Each permission In rights
+            account.SetPermission(permission, True)
+        Next
+        SaveUser.Save(account)
+        Return account.Name
+    End Function
+
+    Private Sub NewZone(number As Integer)
+        Exec("INSERT INTO zones (Id, fk_machine_id, Zone_Number, Name) VALUES (@Id, (SELECT Id FROM machines WHERE Name = @Machine), @Number, @Name)",
+             "@Id", Guid.NewGuid(), "@Machine", Machine_Configuration.Machine_Name, "@Number", number, "@Name", "Zone " & number)
+    End Sub
+
+    ''' <summary>
+    ''' Three zones on this workstation and a licence for two: the zone players' form shows two
+    ''' players; the Default user is logged in, and the first tick shows uptime and the database.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadsWithTwoLicensedZonePlayers()
+        Register_Workstation(False, 1, 3)
+        For number As Integer = 1 To 3
+            NewZone(number)
+        Next
+
+        Dim window = OpenMainWindow()
+
+        Assert.True(Machine_Check_Exists())
+        Assert.Equal(2, Machine_Get_End_Zone())
+        Assert.Same(window, window.ZonePlayerForm.MdiParent)
+        Dim players = window.ZonePlayerForm.FlowPanel1.Controls.OfType(Of ZonePlayer)().ToList()
+        Assert.Equal(2, players.Count)
+        Assert.Equal("Default", Current.CurrentUser.Name)
+        Pump(1100)
+        Assert.StartsWith(BackgroundMusicSystem.My.Resources.Languages.RunningFor, window.ToolStripStatusLabel.Text)
+        Assert.Contains("127.0.0.1", window.ToolStripStatusLabel1.Text)
+
+        CloseMainWindow()
+        Assert.True(players.All(Function(p) p.IsDisposed))
+    End Sub
+
+    ''' <summary>
+    ''' A user who takes away their own audio-library right in Manage Users finds the main window's
+    ''' Audio library button disabled once the dialog closes; the rights they keep stay enabled.
+    ''' </summary>
+    <Fact>
+    Public Sub ButtonOfARightTakenAwayIsDisabled()
+        Dim name = NewAccount("Librarian", "books", User.ePermissionType.CanEditAudioLibrary, User.ePermissionType.CanEditMessageLibrary, User.ePermissionType.CanEditUsers)
+        Dim window = OpenMainWindow()
+        Current.CurrentUser = LoadUser.GetUser(name)
+
+        Using answers As New ModalAnswers(
+            Sub(dialog)
+                Dim users = CType(dialog, ManageUsers)
+                Dim row = Enumerable.Range(0, users.UltraGridUsers.Rows.Count).Select(Function(i) users.UltraGridUsers.Rows(i)).
+                    First(Function(r) CStr(r.Cells("Name").Value) = name)
+                users.UltraGridUsers.ActiveRow = row
+                users.UltraGridUsers.Selected.Rows.Add(row)
+                users.UltraCheckEditor1.Checked = False
+                users.UltraButtonSaveUser.PerformClick()
+                users.Close()
+            End Sub)
+            window.ManageUsersToolStripMenuItem.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+
+        Assert.False(window.ToolStripButton2.Enabled)
+        Assert.True(window.ToolStripButton3.Enabled)
+        Assert.True(window.ManageUsersToolStripMenuItem.Enabled)
+        Assert.False(window.SettingsToolStripMenuItem.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' The Login menu: a wrong password is refused with a message and the Default user stays; the
+    ''' right one switches to the user and maps their rights onto the buttons.
+    ''' </summary>
+    <Fact>
+    Public Sub LoginMenuSwitchesUserOnlyWithTheRightPassword()
+        Dim name = NewAccount("Scheduler", "evening", User.ePermissionType.CanEditScheduledEvents)
+        Dim window = OpenMainWindow()
+        Dim login = Function(password As String) As Action(Of Form)
+                        Return Sub(dialog)
+                                   Dim form = CType(dialog, LoginForm)
+                                   form.UsernameTextBox.Text = name
+                                   form.PasswordTextBox.Text = password
+                                   form.OK.PerformClick()
+                               End Sub
+                    End Function
+
+        Dim refusal As String = Nothing
+        Using answers As New ModalAnswers(login("morning"), Sub(box)
+                                                                refusal = box.Text
+                                                                Press("OK")(box)
+                                                            End Sub)
+            window.LoginToolStripMenuItem.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+        Assert.Equal("Invalid user login", refusal)
+        Assert.Equal("Default", Current.CurrentUser.Name)
+        Assert.True(window.ToolStripButton2.Enabled)
+
+        Using answers As New ModalAnswers(login("evening"))
+            window.LoginToolStripMenuItem.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+        Assert.Equal(name, Current.CurrentUser.Name)
+        Assert.True(window.ToolStripButton5.Enabled)
+        Assert.False(window.ToolStripButton2.Enabled)
+        Assert.False(window.SettingsToolStripMenuItem.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' Settings: a value edited in the settings grid is written to the program's settings when the
+    ''' window closes, and the main window then offers to reset the players.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsSavesAnEditedValue()
+        Dim proxy As String = "proxy-" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".test"
+        Dim window = OpenMainWindow()
+        Dim players = window.ZonePlayerForm
+        Dim resetAsked As String = Nothing
+
+        Using answers As New ModalAnswers(
+            Sub(dialog)
+                Dim settings = CType(dialog, frmSettings)
+                Dim row = Enumerable.Range(0, settings.IGrid1.Rows.Count).First(Function(i) settings.IGrid1.Rows(i).Key = "proxyserver")
+                EditCell(settings.IGrid1, row, "Setting", proxy)
+                settings.Close()
+            End Sub,
+            Sub(box)
+                resetAsked = box.Text
+                Press("Yes")(box)
+            End Sub)
+            window.SettingsToolStripMenuItem.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+
+        Assert.Equal(proxy, BackgroundMusicSystem.My.MySettings.Default.ProxyHost)
+        Assert.Equal("Reset", resetAsked)
+        ' The reset closed the zone players' form and made a new one.
+        Assert.True(players.IsDisposed)
+        Assert.False(window.ZonePlayerForm.IsDisposed)
+        Assert.Equal(_fixture.ConnectionString, BackgroundMusicSystem.My.MySettings.Default.Database_Connection_String)
+    End Sub
+
+    ''' <summary>
+    ''' Manage Users: a user added and given a right straight away, without choosing them in the
+    ''' list first, is one account that has the right and can log in.
+    ''' </summary>
+    <Fact>
+    Public Sub UserAddedAndGivenARightIsOneAccount()
+        Dim name As String = "Evening DJ " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' As at the start: the built-in accounts exist, and the dialog opens on the first of them.
+        LoginDefault.LoginDefaultUser()
+        Using users As New ManageUsers
+            users.Show()
+            Dim addUser = AllControls(users).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.OfType(Of ToolStripItem)()).
+                First(Function(i) i.Text = "Add user")
+            Using answers As New ModalAnswers(
+                Sub(dialog)
+                    CType(dialog, NewUser).TextUsername.Text = name
+                    Press("OK")(dialog)
+                End Sub)
+                addUser.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+
+            users.UltraCheckEditor2.Checked = True
+            users.UltraButtonSaveUser.PerformClick()
+        End Using
+
+        Assert.Equal(1, Rows("SELECT Id FROM UserAccounts WHERE Name = @Name", "@Name", name).Rows.Count)
+        Dim added As User = LoadUser.GetUser(name)
+        Assert.True(added.CheckPermission(User.ePermissionType.CanEditMessageLibrary), "rights " & added.Rights)
+        Assert.True(added.ValidateUser(String.Empty))
+    End Sub
+
+End Class
