@@ -411,7 +411,7 @@ Public Class ContentTests
     ''' </summary>
     <Fact>
     Public Sub ScheduleEngineReportsAnErrorWhenNoSongFitsTheArtistRule()
-        Dim zoneId = NewZone(78, "One artist zone")
+        Dim zoneId = NewZone(69, "One artist zone")
         Dim channelId As Guid = Guid.NewGuid()
         DBRoutines.Insert_Channel(channelId, "One artist channel")
         For Each title In {"Solo One", "Solo Two", "Solo Three"}
