@@ -33,7 +33,7 @@ Public Class UpdaterTests
         _fixture = fixture
 
         ' A synchronised zone for the schedule entry, numbered apart from the other tests' zones.
-        Dim zoneNumber As Integer = 70 + New Random().Next(1000)
+        Dim zoneNumber As Integer = 2000 + New Random().Next(1000)
         Execute("INSERT INTO zones (Id, Zone_Number, Name) VALUES (@Id, @Number, @Name)",
                 New SqlParameter("@Id", Guid.NewGuid()), New SqlParameter("@Number", zoneNumber), New SqlParameter("@Name", "Updated zone"))
 
