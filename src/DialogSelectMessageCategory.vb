@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>
 ''' Asks which message category the files about to be added belong to. OK is given only with a
 ''' category chosen, and SelectedCategory then holds its Id.
@@ -9,18 +7,7 @@ Public Class DialogSelectMessageCategory
     Public Property SelectedCategory As Guid = Guid.Empty
 
     Private Sub DialogSelectMessageCategory_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim categories As New Dictionary(Of Guid, String)
-        Using con As New SqlConnection
-            If Open_Database_Connection(con) Then
-                Using cmd As New SqlCommand("SELECT Id, Name FROM message_categories ORDER BY Name ASC", con)
-                    Using reader As SqlDataReader = cmd.ExecuteReader()
-                        While reader.Read()
-                            categories.Add(reader("Id"), reader("Name"))
-                        End While
-                    End Using
-                End Using
-            End If
-        End Using
+        Dim categories As Dictionary(Of Guid, String) = NonMusicItems.Select_Message_Category_Names()
 
         comboCategory.DisplayMember = "Value"
         comboCategory.ValueMember = "Key"

@@ -19,6 +19,21 @@ Module NonMusicItems
 
     End Sub
 
+    ''' <summary>
+    ''' The message categories in name order, keyed by Id, for a category drop-down.
+    ''' </summary>
+    Public Function Select_Message_Category_Names() As Dictionary(Of Guid, String)
+        Dim categories As New Dictionary(Of Guid, String)
+        Using cn As New SqlClient.SqlConnection
+            If Open_Database_Connection(cn) Then
+                For Each category In cn.Query(Of message_categories)("SELECT Id, Name FROM message_categories ORDER BY Name ASC")
+                    categories.Add(category.Id, category.Name)
+                Next
+            End If
+        End Using
+        Return categories
+    End Function
+
     Public Sub ImportFoldersToGrid(grid As TenTec.Windows.iGridLib.iGrid)
         Using cn As New SqlClient.SqlConnection
             If Open_Database_Connection(cn) Then

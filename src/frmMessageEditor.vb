@@ -11,18 +11,7 @@ Public Class frmMessageEditor
     Public Property MessageId As Guid
 
     Private Sub frmMessageEditor_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim categories As New Dictionary(Of Guid, String)
-        Using con As New SqlConnection
-            If Open_Database_Connection(con) Then
-                Using cmd As New SqlCommand("SELECT Id, Name FROM message_categories ORDER BY Name ASC", con)
-                    Using reader As SqlDataReader = cmd.ExecuteReader()
-                        While reader.Read()
-                            categories.Add(reader("Id"), reader("Name"))
-                        End While
-                    End Using
-                End Using
-            End If
-        End Using
+        Dim categories As Dictionary(Of Guid, String) = NonMusicItems.Select_Message_Category_Names()
         comboCategory.DisplayMember = "Value"
         comboCategory.ValueMember = "Key"
         If categories.Count > 0 Then

@@ -67,6 +67,16 @@ Friend Module ContentTestSupport
     End Function
 
     ''' <summary>
+    ''' A zone of this workstation (Machine_Configuration.Machine_Name), named after its number.
+    ''' </summary>
+    Function NewZone(number As Integer) As Guid
+        Dim id As Guid = Guid.NewGuid()
+        Exec("INSERT INTO zones (Id, fk_machine_id, Zone_Number, Name) VALUES (@Id, (SELECT Id FROM machines WHERE Name = @Machine), @Number, @Name)",
+             "@Id", id, "@Machine", Machine_Configuration.Machine_Name, "@Number", number, "@Name", "Zone " & number)
+        Return id
+    End Function
+
+    ''' <summary>
     ''' A zone of this machine's own, so each test reads back only what it wrote.
     ''' </summary>
     Function NewZone(number As Integer, name As String) As Guid

@@ -86,7 +86,7 @@ Public Class DatabaseFixture
         Return dir.FullName
     End Function
 
-    Private Shared Function FreeLoopbackPort() As Integer
+    Friend Shared Function FreeLoopbackPort() As Integer
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port

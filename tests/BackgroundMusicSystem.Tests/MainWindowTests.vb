@@ -68,11 +68,6 @@ Public Class MainWindowTests
         Return account.Name
     End Function
 
-    Private Sub NewZone(number As Integer)
-        Exec("INSERT INTO zones (Id, fk_machine_id, Zone_Number, Name) VALUES (@Id, (SELECT Id FROM machines WHERE Name = @Machine), @Number, @Name)",
-             "@Id", Guid.NewGuid(), "@Machine", Machine_Configuration.Machine_Name, "@Number", number, "@Name", "Zone " & number)
-    End Sub
-
     ''' <summary>
     ''' Three zones on this workstation and a licence for two: the zone players' form shows two
     ''' players; the Default user is logged in, and the first tick shows uptime and the database.

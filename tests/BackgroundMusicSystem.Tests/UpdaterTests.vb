@@ -34,8 +34,7 @@ Public Class UpdaterTests
 
         ' A synchronised zone for the schedule entry, numbered apart from the other tests' zones.
         Dim zoneNumber As Integer = 2000 + New Random().Next(1000)
-        Execute("INSERT INTO zones (Id, Zone_Number, Name) VALUES (@Id, @Number, @Name)",
-                New SqlParameter("@Id", Guid.NewGuid()), New SqlParameter("@Number", zoneNumber), New SqlParameter("@Name", "Updated zone"))
+        NewZone(zoneNumber, "Updated zone")
 
         For i = 1 To 2
             Dim name As String = String.Format("update-{0}-{1}.wav", i, Guid.NewGuid().ToString("N"))
@@ -53,7 +52,7 @@ Public Class UpdaterTests
         WriteContent("songs", _songs)
         WriteContent("schedule", {_scheduleItem})
 
-        Dim port As Integer = FreeLoopbackPort()
+        Dim port As Integer = DatabaseFixture.FreeLoopbackPort()
         _endPoint = String.Format("http://127.0.0.1:{0}/", port)
         _server = StartServer(port)
     End Sub
@@ -172,26 +171,8 @@ Public Class UpdaterTests
         End Using
     End Function
 
-    Private Sub Execute(sql As String, ParamArray parameters As SqlParameter())
-        Using con As New SqlConnection(_fixture.ConnectionString)
-            con.Open()
-            Using cmd As New SqlCommand(sql, con)
-                cmd.Parameters.AddRange(parameters)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     Private Shared Function NewTempFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "bms-update-" & Guid.NewGuid().ToString("N"))).FullName
-    End Function
-
-    Private Shared Function FreeLoopbackPort() As Integer
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
-        Return port
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

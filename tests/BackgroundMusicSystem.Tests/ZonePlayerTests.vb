@@ -46,18 +46,6 @@ Public Class ZonePlayerTests
 
 #Region "Setting up"
 
-    Private Function Exec(sql As String, ParamArray args() As Object) As Integer
-        Using con As New SqlConnection(_fixture.ConnectionString)
-            con.Open()
-            Using cmd As New SqlCommand(sql, con)
-                For i As Integer = 0 To args.Length - 1 Step 2
-                    cmd.Parameters.AddWithValue(CStr(args(i)), args(i + 1))
-                Next
-                Return cmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Function
-
     ''' <summary>
     ''' A 44.1 kHz 16-bit stereo WAV of a 440 Hz tone at the given peak (0..1), stored bit-inverted as
     ''' the library keeps its files.
@@ -77,13 +65,6 @@ Public Class ZonePlayerTests
         End Using
         AudioEncryption.EncryptFile(file)
         Return file
-    End Function
-
-    Private Function NewZone(number As Integer) As Guid
-        Dim id As Guid = Guid.NewGuid()
-        Exec("INSERT INTO zones (Id, fk_machine_id, Zone_Number, Name) VALUES (@Id, (SELECT Id FROM machines WHERE Name = @Machine), @Number, @Name)",
-             "@Id", id, "@Machine", Machine_Configuration.Machine_Name, "@Number", number, "@Name", "Zone " & number)
-        Return id
     End Function
 
     ''' <summary>
