@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports NLog
-
 ''' <summary>
 ''' Edits one song (SongId): its title, artists and priority, the days, times, season and dates it
 ''' may play in, the channels it is in and its characteristics. OK writes them all back in one

@@ -1,6 +1,3 @@
-Imports NLog
-Imports Un4seen.Bass
-
 ''' <summary>
 ''' Starts and closes the audio engine, and holds what the zone players, the outputs and the
 ''' override player share: the engine's sample rate and each zone's output mixer.

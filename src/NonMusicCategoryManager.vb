@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports NLog
-
 ''' <summary>
 ''' Adds, renames and deletes message categories and sets each one's volume offset, the level in dB
 ''' its messages are played at. Each edit is written to message_categories as soon as it is made.

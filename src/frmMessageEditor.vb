@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports NLog
-
 ''' <summary>
 ''' Edits one message's title, category and the days, times, season and dates it may play in. OK
 ''' writes them back to the messages row given by MessageId.

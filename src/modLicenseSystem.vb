@@ -1,6 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Text
-
 ''' <summary>
 ''' The workstation's licence. A licence key is the licence text and the vendor's signature of it,
 ''' both Base64, joined by a dot; the text is "licensee|product|first zone|zone count|hot spare|

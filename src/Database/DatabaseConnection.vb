@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports NLog
-
 ''' <summary>
 ''' Opens the connections the program's data routines use. Callers pass a new, empty connection;
 ''' it is pointed at the primary database, or at the standby when the primary can't be reached and

@@ -1,11 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.IO
-Imports Dapper
-Imports Newtonsoft.Json
-Imports NLog
-Imports Quartz
-Imports RestSharp
-
 ' Updater brings this site's content from the update server: it downloads new or changed audio
 ' files into the audio folder and writes the songs, channels, characteristics, commercials,
 ' wheels and time schedule into the database. frmMDI runs it from "Check for update" and as the

@@ -1,7 +1,6 @@
 ' Stands in for Un4seen Bass.Net (the BASS audio engine): its Un4seen.Bass types and the Bass
 ' class. It makes no sound: channels are decoded, mixed and timed by the engine in Engine.vb
 ' against the wall clock, and nothing is sent to a sound card.
-Imports System.Runtime.InteropServices
 
 Namespace Un4seen.Bass
 

@@ -1,7 +1,6 @@
 ' Stands in for Un4seen Bass.Net's BassAsio and BassWasapi add-ons: one stand-in ASIO device with a
 ' stereo pair of outputs, and one WASAPI device. It makes no sound: a started ASIO device pulls the
 ' BASS channels enabled on its outputs at wall-clock speed and drops the samples.
-Imports Un4seen.Bass
 
 Namespace Un4seen.BassAsio
 

@@ -1,7 +1,6 @@
 ' Stands in for Un4seen Bass.Net's BassVst add-on. It makes no sound and hosts no plug-ins: VST
 ' effects are Windows DLLs, which this engine cannot load, so every plug-in fails to open as the
 ' real add-on fails on a plug-in it cannot load (missing file or unusable format).
-Imports Un4seen.Bass
 
 Namespace Un4seen.Bass.AddOn.Vst
 

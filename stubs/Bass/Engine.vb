@@ -1,8 +1,6 @@
 ' Stands in for the BASS audio engine behind Bass.Net: the channel table, the clock that moves
 ' playing channels on with wall time, mixing, DSP/FX, syncs and WAV decoding. It makes no sound:
 ' what the outputs pull is computed and then dropped.
-Imports System.Collections.Concurrent
-Imports System.Threading
 
 Namespace Un4seen.Bass
 

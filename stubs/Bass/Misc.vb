@@ -1,6 +1,5 @@
 ' Stands in for Un4seen Bass.Net's managed DSP helpers (Un4seen.Bass.Misc). It makes no sound:
 ' the DSPs work on the samples the engine computes for a channel.
-Imports System.ComponentModel
 
 Namespace Un4seen.Bass.Misc
 

@@ -1,8 +1,6 @@
 ' Stands in for Un4seen Bass.Net's Utils class: time formatting, dB conversion, the open-file
 ' filter, and cue-point and normalisation analysis computed from a WAV file's samples. It makes no
 ' sound.
-Imports System.IO
-Imports System.Runtime.InteropServices
 
 Namespace Un4seen.Bass
 

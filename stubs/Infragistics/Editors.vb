@@ -1,11 +1,6 @@
 ' Stand-in for the Infragistics WinForms editors (Infragistics.Win.UltraWinEditors): UltraCheckEditor,
 ' UltraTextEditor, UltraComboEditor with its value list, UltraTrackBar and UltraDateTimeEditor, built on
 ' CheckBox, TextBox, ComboBox, TrackBar and DateTimePicker.
-Imports System.Collections
-Imports System.Collections.Generic
-Imports System.ComponentModel
-Imports System.Globalization
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win
     ''' <summary>One entry of a combo's list: the value it stands for and the text shown.</summary>

@@ -1,11 +1,6 @@
 ' Stand-in for the Infragistics WinForms grid (Infragistics.Win.UltraWinGrid): UltraGrid with its rows,
 ' cells, active row, selected rows and AfterSelectChange, built on a read-only DataGridView filled from the
 ' data source's rows. The designer's layout settings are kept; only the band's hidden columns are used.
-Imports System.Collections
-Imports System.Collections.Generic
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinGrid
     Public Enum AutoFitStyle

@@ -1,9 +1,6 @@
 ' Stand-in for the Infragistics WinForms Misc controls (Infragistics.Win.Misc): UltraButton, UltraLabel,
 ' UltraPanel, UltraGroupBox and UltraPopupControlContainer, built on Button, Label, Panel, GroupBox and
 ' ToolStripDropDown.
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.Misc
     Public Class UltraButton

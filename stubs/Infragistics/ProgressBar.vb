@@ -1,9 +1,6 @@
 ' Stand-in for the Infragistics WinForms progress bar (Infragistics.Win.UltraWinProgressBar): a drawn bar
 ' filled to Value of Maximum in the FillAppearance colours, with its Text on top, where [Percent] stands for
 ' the percentage and [Formatted] for the percentage with a % sign.
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinProgressBar
     Public Class UltraProgressBar

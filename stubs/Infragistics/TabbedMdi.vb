@@ -1,9 +1,6 @@
 ' Stand-in for the Infragistics WinForms tabbed MDI manager (Infragistics.Win.UltraWinTabbedMdi): every MDI
 ' child of MdiParent gets a tab (a button of a ToolStrip above the MDI area) after InitializeTab has set it
 ' up; clicking a tab activates its form, the close button closes the active form when its tab allows it.
-Imports System.Collections.Generic
-Imports System.ComponentModel
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinTabbedMdi
     Public Enum ViewStyle

@@ -1,7 +1,5 @@
 ' Stand-in for the Infragistics WinForms tool-tip manager (Infragistics.Win.UltraWinToolTip): a component of
 ' the form that holds its ContainingControl; the program gives it no tool tips to show.
-Imports System.ComponentModel
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinToolTip
     Public Class UltraToolTipManager

@@ -1,8 +1,5 @@
 ' Stand-in for the Infragistics WinForms toolbars manager (Infragistics.Win.UltraWinToolbars): shows each
 ' toolbar's tools as buttons of a ToolStrip in the form's top dock area and raises ToolClick with the tool.
-Imports System.Collections.Generic
-Imports System.ComponentModel
-Imports System.Windows.Forms
 
 Namespace Infragistics.Win.UltraWinToolbars
     Public Enum DockedPosition

@@ -1,8 +1,6 @@
 ' Stand-in for the Infragistics WinForms shared pieces (Infragistics.Win, Infragistics.Shared,
 ' Infragistics.Win.UltraWinMaskedEdit): the Appearance object and the enums the program's designers set.
 ' Only the colours, image and text alignment of an Appearance are carried over to the standard controls.
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace Infragistics.Shared
     ''' <summary>Base of the keyed items (toolbars, tools, grid columns) looked up by their Key.</summary>

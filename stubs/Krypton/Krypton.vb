@@ -1,8 +1,5 @@
 ' Stand-in for the Krypton Toolkit controls (ComponentFactory.Krypton.Toolkit): KryptonLabel, whose text is
 ' set through Values.Text, and KryptonPanel, whose Office 2010 black palette gives it a dark background.
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace ComponentFactory.Krypton.Toolkit
     Public Enum PaletteMode

@@ -1,9 +1,6 @@
 ' Stand-in for Microsoft.Data.ConnectionUI (Visual Studio's data connection dialog): a small dialog
 ' where a person enters the SQL Server, database, user and password and gets a SQL Server connection
 ' string back. Fields start from ConnectionString; a blank user keeps integrated security.
-Imports System.Data.SqlClient
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace Microsoft.Data.ConnectionUI
 

@@ -2,7 +2,6 @@
 ' Quartz expressions of the update schedule (seconds minutes hours day-of-month month day-of-week
 ' [year]). Times, steps, weekdays, "nL" (last weekday of the month), "n#k", "L" and month steps read as
 ' sentences; any other field is named as written.
-Imports System.Globalization
 
 Namespace CronExpressionDescriptor
 

@@ -1,5 +1,4 @@
 ' Stand-in for NClone (deep object-graph cloning): hands the copy on to the DeepCloner package.
-Imports Force.DeepCloner
 
 Namespace NClone
 

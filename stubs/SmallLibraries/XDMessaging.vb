@@ -6,10 +6,6 @@
 ' One process receives a port (every listener in it that registered the channel gets the message);
 ' a port another process holds is not heard. HighPerformanceUI raises MessageReceived through the
 ' SynchronizationContext of the thread that made the listener (the UI thread when a form makes it).
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Threading
 
 Namespace XDMessaging
 

@@ -4,9 +4,6 @@
 ' come from the password by PBKDF2 (Rfc2898DeriveBytes). The stream under it keeps the plain length:
 ' a short last sector uses ciphertext stealing, and a last sector under 16 bytes (which XTS can't
 ' encrypt) is XORed with the AES of its tweak.
-Imports System.IO
-Imports System.Security.Cryptography
-Imports System.Text
 
 Namespace Rebex.Security
 

@@ -1,8 +1,5 @@
 ' Stands in for Microsoft SQL Server: runs batches, sp_executesql and stored procedures (kept in the
 ' SQLite file) statement by statement, with variables, IF/ELSE, transactions and result sets.
-Imports System.Globalization
-Imports Microsoft.Data.Sqlite
-Imports SQLitePCL
 
 ''' <summary>Variables and state of one batch, sp_executesql call or procedure call.</summary>
 Friend Class Scope

@@ -1,9 +1,5 @@
 ' Stands in for Microsoft SQL Server: a TDS 7.4 server on 127.0.0.1 that keeps its data in a SQLite
 ' file. Usage: SqlServer <port> <sqlite-file> (port 0 picks a free port; the line printed names it).
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
 
 Module Program
     Private _dbPath As String

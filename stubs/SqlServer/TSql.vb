@@ -1,8 +1,5 @@
 ' Stands in for Microsoft SQL Server: reads the T-SQL the program sends (tokens, statements,
 ' procedures) and translates each statement to SQLite's dialect.
-Imports System.Globalization
-Imports System.Text
-Imports System.Text.RegularExpressions
 
 Friend Enum TokKind
     Word  ' keyword or plain identifier

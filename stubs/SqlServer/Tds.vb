@@ -1,10 +1,5 @@
 ' Stands in for Microsoft SQL Server: the TDS 7.4 wire format that System.Data.SqlClient speaks
 ' (packets, response tokens, typed column values and typed RPC parameter values).
-Imports System.Globalization
-Imports System.IO
-Imports System.Net.Sockets
-Imports System.Numerics
-Imports System.Text
 
 ''' <summary>One TDS message read from the client: its packet type, the status of its first packet and
 ''' its payload (all packets joined).</summary>

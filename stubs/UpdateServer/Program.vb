@@ -7,10 +7,6 @@
 '       item with an AudioFileName gets a PresignedURL to its file. Another site id answers 404,
 '       another key 401.
 '   GET /files/<name>?signature=<s> answers <content-folder>/<name>, for those URLs only.
-Imports System.IO
-Imports System.Net
-Imports System.Text
-Imports System.Text.Json.Nodes
 
 Module Program
     Private ReadOnly Parts As String() = {"characteristics", "channels", "songs", "messagecategories", "messages", "wheels", "schedule"}

@@ -1,8 +1,6 @@
 ' Stand-in for 10Tec iGrid.NET (TenTec.Windows.iGridLib.iGDragDropManager): lets a person drag the
 ' selected rows of a managed grid to another place in it (moved, or copied with Ctrl held when
 ' AllowCopy is set). The grid's row order afterwards is what the program reads back.
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace TenTec.Windows.iGridLib
 

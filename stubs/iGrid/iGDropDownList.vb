@@ -1,6 +1,5 @@
 ' Stand-in for 10Tec iGrid.NET (TenTec.Windows.iGridLib): the drop-down list a grid cell edits
 ' with. A cell using it stores the picked item's value and shows that item's text.
-Imports System.ComponentModel
 
 Namespace TenTec.Windows.iGridLib
 

@@ -2,11 +2,6 @@
 ' and rows that the program fills, edits and reads back. Its own model (iGridModel.vb) holds the
 ' data; a DataGridView in virtual mode shows it and paints every cell from the model. Editing (text
 ' box, drop-down list, check box, ellipsis button), grouping, sorting and drag starts are done here.
-Imports System.Collections.ObjectModel
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports System.Xml.Linq
 
 Namespace TenTec.Windows.iGridLib
 

@@ -1,8 +1,5 @@
 ' Stand-in for 10Tec iGrid.NET (TenTec.Windows.iGridLib): the grid's own model of columns, rows,
 ' cells and styles. It is the source of truth; the iGrid control only shows it.
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports System.Windows.Forms
 
 Namespace TenTec.Windows.iGridLib
 

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' The folder monitor's commercial import; it needs the zone players' form, which it tells about
 ''' each commercial it imports or withdraws.

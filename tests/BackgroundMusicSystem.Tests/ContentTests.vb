@@ -1,8 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports TenTec.Windows.iGridLib
-
 ''' <summary>
 ''' What the content jobs' tests share: WAV files they make, answers for the modal dialogs the
 ''' program opens (file dialogs, message boxes, its own dialogs), and plain SQL for setting up rows

@@ -1,8 +1,3 @@
-Imports System.Diagnostics
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
-
 ''' <summary>
 ''' Shared by every test class marked &lt;Collection("Database")&gt;: starts the SQL Server stand-in
 ''' (stubs/SqlServer) on a free loopback port with a temporary database file, points the program's
@@ -28,7 +23,7 @@ Public Class DatabaseFixture
         Port = FreeLoopbackPort()
         _databaseFile = Path.Combine(Path.GetTempPath(), "bms-test-" & Guid.NewGuid().ToString("N") & ".sqlite")
 
-        Dim listening As New ManualResetEventSlim(False)
+        Dim listening As New Threading.ManualResetEventSlim(False)
         Dim output As New Text.StringBuilder
         Dim info As New ProcessStartInfo("dotnet", String.Format("""{0}"" {1} ""{2}""", serverDll, Port, _databaseFile)) With {
             .UseShellExecute = False,

@@ -1,7 +1,3 @@
-Imports System.Windows.Forms
-Imports BackgroundMusicSystem.Security
-Imports BackgroundMusicSystem.Zone_Player
-
 ''' <summary>
 ''' The main window's jobs, behind the licence check, on the database stand-in. Each test has a
 ''' workstation of its own, opens frmMDI as the start does (its Load registers the workstation,

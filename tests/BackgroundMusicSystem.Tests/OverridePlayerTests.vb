@@ -1,8 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports BackgroundMusicSystem.Zone_Player
-
 Partial Public Class ZonePlayerTests
 
     ''' <summary>Answers the next dialog of this kind the program opens, from a timer its message loop runs.</summary>

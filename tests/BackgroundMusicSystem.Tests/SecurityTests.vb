@@ -1,5 +1,3 @@
-Imports BackgroundMusicSystem.Security
-
 Public Class SecurityTests
 
     <Fact>

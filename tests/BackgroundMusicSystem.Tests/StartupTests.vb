@@ -1,6 +1,3 @@
-Imports System.Text
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Sets the licence values as an accepted key would, so that a test begins behind the licence
 ''' check (no key is made: the values are set directly).

@@ -1,14 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Diagnostics
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Security.Cryptography
-Imports System.Threading
-Imports Content = BackgroundMusicSystem.Updater.Models
-Imports Newtonsoft.Json
-Imports Quartz
-Imports Quartz.Impl
-
 ''' <summary>
 ''' Content updates through the program's own Updater against the update-server stand-in
 ''' (stubs/UpdateServer), which serves a content folder made here: two songs with small WAV files,
@@ -104,7 +93,7 @@ Public Class UpdaterTests
         ' The job is removed once its only trigger has fired and the job has run.
         Dim watch As Stopwatch = Stopwatch.StartNew()
         While scheduler.CheckExists(job.Key).Result AndAlso watch.Elapsed < TimeSpan.FromSeconds(60)
-            Thread.Sleep(100)
+            Threading.Thread.Sleep(100)
         End While
         scheduler.Shutdown(True).Wait()
 
@@ -116,7 +105,7 @@ Public Class UpdaterTests
     End Sub
 
     Private Shared Sub RunToEnd(updater As Global.BackgroundMusicSystem.Updater.Updater)
-        Using finished As New ManualResetEventSlim(False)
+        Using finished As New Threading.ManualResetEventSlim(False)
             Dim onFinished As Global.BackgroundMusicSystem.Updater.Updater.FinishedEventHandler = Sub() finished.Set()
             AddHandler updater.Finished, onFinished
             updater.StartUpdater()

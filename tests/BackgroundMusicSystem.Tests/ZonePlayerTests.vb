@@ -1,8 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports BackgroundMusicSystem.Zone_Player
-
 ''' <summary>
 ''' The zone players' jobs, behind the licence check, on the audio and database stand-ins. Each test
 ''' has a workstation of its own (its zones only), short WAV songs it makes, and opens frmChannels

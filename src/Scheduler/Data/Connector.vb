@@ -1,7 +1,3 @@
-Imports System.Data.SqlClient
-Imports Dapper
-Imports NLog
-
 Namespace Scheduler.Data
 ''' <summary>
 ''' The schedule engine's reads from the database: songs, their characteristics, the channel's
