@@ -18,36 +18,25 @@ Module DatabaseConnection
     Public Property ConnectedDbServerName As String = String.Empty
 
     Public Function Open_Database_Connection(con As SqlConnection) As Boolean
+        If TryOpen(con, My.Settings.Database_Connection_String, False) Then Return True
+
+        ' The standby is tried only when the licence allows failover and one is configured.
+        Return Get_Failover_Flag() AndAlso My.Settings.Standby_Connection_String <> String.Empty AndAlso
+               TryOpen(con, My.Settings.Standby_Connection_String, True)
+    End Function
+
+    Private Function TryOpen(con As SqlConnection, connectionString As String, standby As Boolean) As Boolean
         Try
-            con.ConnectionString = My.Settings.Database_Connection_String
+            con.ConnectionString = connectionString
             con.Open()
         Catch ex As Exception
             Logger.Error(ex)
         End Try
 
-        If con.State = ConnectionState.Open Then
-            IsConnectedToBackupDb = False
-            ConnectedDbServerName = con.DataSource
-            Return True
-        End If
-
-        ' The standby is tried only when the licence allows failover and one is configured.
-        If Get_Failover_Flag() AndAlso My.Settings.Standby_Connection_String <> String.Empty Then
-            Try
-                con.ConnectionString = My.Settings.Standby_Connection_String
-                con.Open()
-            Catch ex As Exception
-                Logger.Error(ex)
-            End Try
-
-            If con.State = ConnectionState.Open Then
-                IsConnectedToBackupDb = True
-                ConnectedDbServerName = con.DataSource
-                Return True
-            End If
-        End If
-
-        Return False
+        If con.State <> ConnectionState.Open Then Return False
+        IsConnectedToBackupDb = standby
+        ConnectedDbServerName = con.DataSource
+        Return True
     End Function
 
 End Module
