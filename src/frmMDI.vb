@@ -332,8 +332,9 @@ Public Class frmMDI
         UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Loading_____)
         UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Registering_machine_on_the_network)
 
-        ' Registers this workstation before the audio engine starts.
+        ' Registers this workstation and adds its licensed zones that are missing, before the audio engine starts.
         Register_Workstation(Get_HotSpareFlag, Get_Start_Zone, Get_End_Zone)
+        Zones.Zones_Configure_Zones_FirstTime()
 
         UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Starting_audio_engine)
         Init_Audio_Engine()

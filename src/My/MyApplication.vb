@@ -80,8 +80,7 @@ Partial Class MyApplication
             Else
 
                 ' this IS A NEW license...
-                ' so - set up this setting as the default no matter what zone length/anything it is.
-                Zones.Zones_Configure_Zones_FirstTime()
+                ' so - its zones are set up by frmMDI_Load, once the schema exists and this workstation is registered.
 
 
             End If

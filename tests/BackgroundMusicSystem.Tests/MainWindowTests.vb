@@ -65,30 +65,39 @@ Public Class MainWindowTests
     End Function
 
     ''' <summary>
-    ''' Three zones on this workstation and a licence for two: the zone players' form shows two
-    ''' players; the Default user is logged in, and the first tick shows uptime and the database.
+    ''' A fresh database, a licence for two and only a zone 3 left from a larger licence: the load
+    ''' creates this workstation's zones 1 and 2 and the zone players' form shows a player for each;
+    ''' the Default user is logged in, and the first tick shows uptime and the database.
     ''' </summary>
     <Fact>
     Public Sub LoadsWithTwoLicensedZonePlayers()
-        Register_Workstation(False, 1, 3)
-        For number As Integer = 1 To 3
-            NewZone(number)
-        Next
+        Dim testMachine = Machine_Configuration.Machine_Name
+        ' The zone setup links its zones to this computer's own name, as the program names it.
+        Machine_Configuration.Machine_Name = _machineName
+        Using freshDatabase As New DatabaseFixture
+            Try
+                Register_Workstation(False, 1, 3)
+                NewZone(3)
 
-        Dim window = OpenMainWindow()
+                Dim window = OpenMainWindow()
 
-        Assert.True(Machine_Check_Exists())
-        Assert.Equal(2, Machine_Get_End_Zone())
-        Assert.Same(window, window.ZonePlayerForm.MdiParent)
-        Dim players = window.ZonePlayerForm.FlowPanel1.Controls.OfType(Of ZonePlayer)().ToList()
-        Assert.Equal(2, players.Count)
-        Assert.Equal("Default", Current.CurrentUser.Name)
-        Pump(1100)
-        Assert.StartsWith(BackgroundMusicSystem.My.Resources.Languages.RunningFor, window.ToolStripStatusLabel.Text)
-        Assert.Contains("127.0.0.1", window.ToolStripStatusLabel1.Text)
+                Assert.True(Machine_Check_Exists())
+                Assert.Equal(2, Machine_Get_End_Zone())
+                Assert.Same(window, window.ZonePlayerForm.MdiParent)
+                Dim players = window.ZonePlayerForm.FlowPanel1.Controls.OfType(Of ZonePlayer)().ToList()
+                Assert.Equal({"Zone 1", "Zone 2"}, players.Select(Function(p) Zones.Get_Zone_Settings(p.ZoneId).Name))
+                Assert.Equal("Default", Current.CurrentUser.Name)
+                Pump(1100)
+                Assert.StartsWith(BackgroundMusicSystem.My.Resources.Languages.RunningFor, window.ToolStripStatusLabel.Text)
+                Assert.Contains("127.0.0.1", window.ToolStripStatusLabel1.Text)
 
-        CloseMainWindow()
-        Assert.True(players.All(Function(p) p.IsDisposed))
+                CloseMainWindow()
+                Assert.True(players.All(Function(p) p.IsDisposed))
+            Finally
+                BackgroundMusicSystem.My.MySettings.Default.Database_Connection_String = _fixture.ConnectionString
+                Machine_Configuration.Machine_Name = testMachine
+            End Try
+        End Using
     End Sub
 
     ''' <summary>
