@@ -337,11 +337,12 @@ Public Class WheelDesigner
     End Sub
 
     ''' <summary>
-    ''' Runs after any cell edit. The row's category decides the layout. A null category gives a
+    ''' Runs after a category cell edit. The row's category decides the layout. A null category gives a
     ''' white music row with the condition cells editable. Any other category gives a tomato message
     ''' row with the channel editable and the conditions locked.
     ''' </summary>
     Private Sub IGrid1_AfterCommitEdit(sender As Object, e As iGAfterCommitEditEventArgs) Handles IGrid1.AfterCommitEdit
+        If IGrid1.Cols(e.ColIndex).Key <> "fk_message_categories_id" Then Exit Sub
         If IGrid1.Rows(e.RowIndex).Cells("fk_message_categories_id").Value.Equals(DBNull.Value) = True Then
             IGrid1.Rows(e.RowIndex).CellStyle.BackColor = Color.White
             IGrid1.Rows(e.RowIndex).Cells("fk_Channel_id").Enabled = iGBool.False

@@ -498,6 +498,34 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub WheelSpokesConditionSurvivesSavingAndReopening()
+        Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            Using answers As New ModalAnswers(Answer(wheelName))
+                designer.ToolStripButton1.PerformClick()
+            End Using
+            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            designer.ToolStripButton3.PerformClick()
+            designer.IGrid1.Cells(0, "ConditionColumn").Value = "Artist1"
+            designer.IGrid1.Cells(0, "ConditionOperator").Value = 0S
+            EditCell(designer.IGrid1, 0, "ConditionArgs", "Gamma")
+            designer.ButtonSave.PerformClick()
+            designer.Close()
+        End Using
+
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            Dim spoke = designer.IGrid1.Rows(0)
+            Assert.Equal({"Artist1", "0", "Gamma"}, {spoke.Cells("ConditionColumn").Value, spoke.Cells("ConditionOperator").Value, spoke.Cells("ConditionArgs").Value}.Select(Function(v) Convert.ToString(v)))
+            designer.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExactTimeEventIsAddedForItsZoneAndDay()
         Dim zoneId = NewZone(73, "Exact zone")
         Using manager As New ExactManager
