@@ -314,7 +314,7 @@ Namespace TenTec.Windows.iGridLib
 
         ''' <summary>Replaces the rows with one per record the command returns. Each column takes the
         ''' field of the same name (any letter case); fields without a column are left out. Columns are
-        ''' made from the fields when the grid has none, or when keepCols is False.</summary>
+        ''' made from the fields only when keepCols is False.</summary>
         Public Sub FillWithData(command As IDbCommand, keepCols As Boolean)
             Using reader = command.ExecuteReader()
                 Fill(reader, keepCols)
@@ -331,7 +331,7 @@ Namespace TenTec.Windows.iGridLib
             CancelEdit()
             _updating += 1
             Try
-                If Not keepCols OrElse Cols.Count = 0 Then
+                If Not keepCols Then
                     Cols.Clear()
                     For i = 0 To reader.FieldCount - 1
                         Cols.Add(reader.GetName(i), reader.GetName(i))

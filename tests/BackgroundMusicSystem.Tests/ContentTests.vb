@@ -526,6 +526,25 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub RenamedSetListIsSavedUnderItsNewName()
+        Dim newName As String = "Lounge " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using editor As New frmSetListEditor
+            editor.Show()
+            Pump(100)
+            Dim sets = AllControls(editor).OfType(Of iGrid)().First(Function(g) g.Name = "iGridSets")
+            ' One Name column on screen.
+            Assert.Single(AllControls(sets).OfType(Of DataGridView)().First().Columns.Cast(Of DataGridViewColumn)(), Function(c) c.Visible AndAlso c.HeaderText = "Name")
+            editor.ToolStripButtonAddChannel.PerformClick()
+            Dim r As Integer = sets.Rows.Count - 1
+            Dim channelId As Guid = sets.Cells(r, "Id").Value
+            sets.SetCurRow(r)
+            EditCell(sets, r, "Name", newName)
+            Assert.Equal(newName, DBRoutines.Select_Channel(channelId).Name)
+            editor.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExactTimeEventIsAddedForItsZoneAndDay()
         Dim zoneId = NewZone(73, "Exact zone")
         Using manager As New ExactManager
