@@ -54,6 +54,7 @@ Public Class NonMusicCategoryManager
         If (GridCategories.Columns(e.ColumnIndex).Name = "ColName" AndAlso Convert.ToString(e.FormattedValue).Trim.Length = 0) OrElse
            (GridCategories.Columns(e.ColumnIndex).Name = "ColVolumeOffset" AndAlso Not Double.TryParse(Convert.ToString(e.FormattedValue), volumeOffset)) Then
             GridCategories.CancelEdit()
+            e.Cancel = True
         End If
     End Sub
 

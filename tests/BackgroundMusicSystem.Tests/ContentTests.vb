@@ -306,6 +306,11 @@ Public Class ContentTests
             manager.ToolStripButtonAdd.PerformClick()
             manager.GridCategories.EditingControl.Text = categoryName
             manager.GridCategories.EndEdit()
+            ' A blank name is refused: the category keeps the name it had.
+            manager.GridCategories.BeginEdit(True)
+            manager.GridCategories.EditingControl.Text = "   "
+            manager.GridCategories.EndEdit()
+            Assert.Equal(categoryName, manager.GridCategories.CurrentCell.Value)
             manager.Close()
         End Using
         Dim categoryId As Guid = Rows("SELECT Id FROM message_categories WHERE Name = @Name", "@Name", categoryName).Rows(0)("Id")
