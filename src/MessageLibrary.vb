@@ -260,7 +260,7 @@ Public Class MessageLibrary
             ' after the dialog update the grid with the new settings
             Dim message As CommercialMessage = NonMusicItems.Select_Message(IGrid1.Cells(e.RowIndex, "Id").Value)
             IGrid1.Cells(e.RowIndex, "Title").Value = message.Title
-            IGrid1.Cells(e.RowIndex, "Name").Value = DBRoutines.Select_Message_Category(message.fk_message_categories_id).Name
+            IGrid1.Cells(e.RowIndex, "Name").Value = DBRoutines.Select_Message_Category(message.fk_message_categories_id)?.Name
             IGrid1.Cells(e.RowIndex, "todStart").Value = message.todStart
             IGrid1.Cells(e.RowIndex, "todEnd").Value = message.todEnd
             IGrid1.Cells(e.RowIndex, "seasonalDateStart").Value = message.seasonalDateStart
