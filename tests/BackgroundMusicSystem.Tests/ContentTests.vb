@@ -306,6 +306,11 @@ Public Class ContentTests
             manager.ToolStripButtonAdd.PerformClick()
             manager.GridCategories.EditingControl.Text = categoryName
             manager.GridCategories.EndEdit()
+            ' A blank name is refused: the category keeps the name it had.
+            manager.GridCategories.BeginEdit(True)
+            manager.GridCategories.EditingControl.Text = "   "
+            manager.GridCategories.EndEdit()
+            Assert.Equal(categoryName, manager.GridCategories.CurrentCell.Value)
             manager.Close()
         End Using
         Dim categoryId As Guid = Rows("SELECT Id FROM message_categories WHERE Name = @Name", "@Name", categoryName).Rows(0)("Id")
@@ -495,6 +500,53 @@ Public Class ContentTests
         Assert.Equal({"first", "second", "third"}, spokes.Select(Function(s) s.ConditionArgs))
         Assert.Equal({0, 1, 2}, spokes.Select(Function(s) s.Position))
         Assert.All(spokes, Sub(s) Assert.Null(s.fk_message_categories_id))
+    End Sub
+
+    <Fact>
+    Public Sub WheelSpokesConditionSurvivesSavingAndReopening()
+        Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            Using answers As New ModalAnswers(Answer(wheelName))
+                designer.ToolStripButton1.PerformClick()
+            End Using
+            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            designer.ToolStripButton3.PerformClick()
+            designer.IGrid1.Cells(0, "ConditionColumn").Value = "Artist1"
+            designer.IGrid1.Cells(0, "ConditionOperator").Value = 0S
+            EditCell(designer.IGrid1, 0, "ConditionArgs", "Gamma")
+            designer.ButtonSave.PerformClick()
+            designer.Close()
+        End Using
+
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            Dim spoke = designer.IGrid1.Rows(0)
+            Assert.Equal({"Artist1", "0", "Gamma"}, {spoke.Cells("ConditionColumn").Value, spoke.Cells("ConditionOperator").Value, spoke.Cells("ConditionArgs").Value}.Select(Function(v) Convert.ToString(v)))
+            designer.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RenamedSetListIsSavedUnderItsNewName()
+        Dim newName As String = "Lounge " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using editor As New frmSetListEditor
+            editor.Show()
+            Pump(100)
+            Dim sets = AllControls(editor).OfType(Of iGrid)().First(Function(g) g.Name = "iGridSets")
+            ' One Name column on screen.
+            Assert.Single(AllControls(sets).OfType(Of DataGridView)().First().Columns.Cast(Of DataGridViewColumn)(), Function(c) c.Visible AndAlso c.HeaderText = "Name")
+            editor.ToolStripButtonAddChannel.PerformClick()
+            Dim r As Integer = sets.Rows.Count - 1
+            Dim channelId As Guid = sets.Cells(r, "Id").Value
+            sets.SetCurRow(r)
+            EditCell(sets, r, "Name", newName)
+            Assert.Equal(newName, DBRoutines.Select_Channel(channelId).Name)
+            editor.Close()
+        End Using
     End Sub
 
     <Fact>
