@@ -138,6 +138,7 @@ Namespace Infragistics.Win.Misc
             End If
             Dim host = _dropDown.Items(0)
             host.Size = If(PreferredDropDownSize.IsEmpty, PopupControl.Size, PreferredDropDownSize)
+            PopupControl.Bounds = New Rectangle(Point.Empty, host.Size)
             PopupControl.Visible = True
             _dropDown.Show(screenLocation)
         End Sub

@@ -274,4 +274,29 @@ Public Class ZonePlayerTests
         Assert.DoesNotContain("Advert", PlaylistTitles(player))
     End Sub
 
+    <Fact>
+    Public Sub ChannelListShowsOneClickableRowPerChannel()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5)))
+        Dim player = OpenPlayers().Single()
+        player.btnSelectChannel.PerformClick()
+
+        Dim setList = CType(GetType(ZonePlayer).GetProperty("iGridSetList", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(player), iGrid)
+        Assert.Equal(Rows("SELECT Id FROM channel WHERE Id > '00000000-0000-0000-0000-000000000000'").Rows.Count, setList.Rows.Count)
+        ' The rows the list has room for lie inside the drop-down, and a click on one picks its channel.
+        Dim view = setList.Controls.OfType(Of DataGridView)().Single()
+        Dim popup = setList.Parent.RectangleToScreen(setList.Parent.ClientRectangle)
+        Dim centre As Drawing.Point
+        For i As Integer = 0 To view.DisplayedRowCount(False) - 1
+            Dim cell = view.GetCellDisplayRectangle(1, i, False)
+            centre = New Drawing.Point(cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2)
+            Assert.True(popup.Contains(view.PointToScreen(centre)), $"row {i} is outside the list")
+        Next
+        Dim press As New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)
+        For Each handler In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {press})
+        Next
+        Assert.Equal(CStr(setList.Cells(view.DisplayedRowCount(False) - 1, "Name").Value), player.lblSetTitle.Text)
+    End Sub
+
 End Class
