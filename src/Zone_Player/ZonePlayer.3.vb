@@ -306,14 +306,15 @@ Partial Public Class ZonePlayer
         Dim schedulingStartTime As DateTime = DateTime.Now
 
         _logger.Info(String.Format("{0}:: Scheduling started for zone {1}", Thread.CurrentThread.Name, ZoneId))
+        _scheduleWait.Reset()
         _scheduleEngine.StartScheduling()
 
         Dim timeOutTimeMilliSeconds As Double = New TimeSpan(0, 0, 0, 30).TotalMilliseconds
         _logger.Debug(String.Format("Scheduling song on zone {0} will timeout in {1} ms", ZoneId, timeOutTimeMilliSeconds))
 
-        ' The wait returns when SongScheduled or SchedulerError sets the event, or after 30000 ms.
+        ' The wait returns when SongScheduled or SchedulerError sets the event (cleared before the
+        ' start, so one the engine raises at once counts too), or after 30000 ms.
         ' Its result is not checked: a timeout or an error leaves _scheduledTrackId at Guid.Empty.
-        _scheduleWait.Reset()
         _scheduleWait.WaitOne(CInt(timeOutTimeMilliSeconds))
 
         Dim schedulingTime As Double = (DateTime.Now - schedulingStartTime).TotalSeconds

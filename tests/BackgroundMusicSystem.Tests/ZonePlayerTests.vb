@@ -299,4 +299,17 @@ Public Class ZonePlayerTests
         Assert.Equal(CStr(setList.Cells(view.DisplayedRowCount(False) - 1, "Name").Value), player.lblSetTitle.Text)
     End Sub
 
+    <Fact>
+    Public Sub ZoneOnAnEmptyChannelReportsItsErrorWithoutTheLongWait()
+        Dim zone = NewZone(1)
+        ' The library has songs, none of them in the zone's channel.
+        NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5))
+        Schedule(zone, NewChannel("Empty " & zone.ToString("N")))
+        Dim player = OpenPlayers().Single()
+        Assert.True(WaitFor(Function() player.UltraProgressScheduling.Visible, 10), "scheduling did not start")
+
+        ' Each position's engine error ends its wait at once, where a missed one waits 30 s.
+        Assert.True(WaitFor(Function() Not player.UltraProgressScheduling.Visible, 10), "the scheduling bar stayed up")
+    End Sub
+
 End Class
