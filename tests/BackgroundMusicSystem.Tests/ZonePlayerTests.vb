@@ -274,4 +274,42 @@ Public Class ZonePlayerTests
         Assert.DoesNotContain("Advert", PlaylistTitles(player))
     End Sub
 
+    <Fact>
+    Public Sub ChannelListShowsOneClickableRowPerChannel()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5)))
+        Dim player = OpenPlayers().Single()
+        player.btnSelectChannel.PerformClick()
+
+        Dim setList = CType(GetType(ZonePlayer).GetProperty("iGridSetList", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(player), iGrid)
+        Assert.Equal(Rows("SELECT Id FROM channel WHERE Id > '00000000-0000-0000-0000-000000000000'").Rows.Count, setList.Rows.Count)
+        ' The rows the list has room for lie inside the drop-down, and a click on one picks its channel.
+        Dim view = setList.Controls.OfType(Of DataGridView)().Single()
+        Dim popup = setList.Parent.RectangleToScreen(setList.Parent.ClientRectangle)
+        Dim centre As Drawing.Point
+        For i As Integer = 0 To view.DisplayedRowCount(False) - 1
+            Dim cell = view.GetCellDisplayRectangle(1, i, False)
+            centre = New Drawing.Point(cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2)
+            Assert.True(popup.Contains(view.PointToScreen(centre)), $"row {i} is outside the list")
+        Next
+        Dim press As New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)
+        For Each handler In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {press})
+        Next
+        Assert.Equal(CStr(setList.Cells(view.DisplayedRowCount(False) - 1, "Name").Value), player.lblSetTitle.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ZoneOnAnEmptyChannelReportsItsErrorWithoutTheLongWait()
+        Dim zone = NewZone(1)
+        ' The library has songs, none of them in the zone's channel.
+        NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5))
+        Schedule(zone, NewChannel("Empty " & zone.ToString("N")))
+        Dim player = OpenPlayers().Single()
+        Assert.True(WaitFor(Function() player.UltraProgressScheduling.Visible, 10), "scheduling did not start")
+
+        ' Each position's engine error ends its wait at once, where a missed one waits 30 s.
+        Assert.True(WaitFor(Function() Not player.UltraProgressScheduling.Visible, 10), "the scheduling bar stayed up")
+    End Sub
+
 End Class
