@@ -1914,6 +1914,8 @@ Public Class frmSettings
 
         End Using
 
+        IsDirty = True
+
     End Sub
 
     Private Sub RemoveUpdateConfig()
@@ -1959,6 +1961,7 @@ Public Class frmSettings
                 Next
 
                 dbConnection.Close()
+                IsDirty = True
 
             End If
 
