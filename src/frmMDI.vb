@@ -247,7 +247,7 @@ Public Class frmMDI
     Private Sub ShutdownJobScheduler()
         If Not _scheduler Is Nothing Then
             _logger.Info("Shutting down the job scheduler")
-            _scheduler.Result.Shutdown(True)
+            _scheduler.Result.Shutdown(True).Wait()
         End If
     End Sub
 
