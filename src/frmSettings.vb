@@ -2006,6 +2006,7 @@ Public Class frmSettings
             IGridUpdateSchedule.Cells(RowIndex, "Expression").Value = CronEspresso.NETCore.CronGenerator.GenerateDailyCronExpression(New TimeSpan(3, 0, 0))
             IGridUpdateSchedule.Cells(RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(IGridUpdateSchedule.Cells(RowIndex, "Expression").Value)
             IGridUpdateSchedule.Cells(RowIndex, "Expression").BackColor = Color.Green
+            IGridUpdateSchedule_AfterCommitEdit(IGridUpdateSchedule, New iGAfterCommitEditEventArgs(RowIndex, IGridUpdateSchedule.Cells(RowIndex, "Expression").ColIndex))
         End If
 
     End Sub
@@ -2022,6 +2023,7 @@ Public Class frmSettings
             IGridUpdateSchedule.Cells(RowIndex, "Expression").Value = CronEspresso.NETCore.CronGenerator.GenerateMinutesCronExpression(15)
             IGridUpdateSchedule.Cells(RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(IGridUpdateSchedule.Cells(RowIndex, "Expression").Value)
             IGridUpdateSchedule.Cells(RowIndex, "Expression").BackColor = Color.Green
+            IGridUpdateSchedule_AfterCommitEdit(IGridUpdateSchedule, New iGAfterCommitEditEventArgs(RowIndex, IGridUpdateSchedule.Cells(RowIndex, "Expression").ColIndex))
         End If
 
     End Sub
@@ -2032,6 +2034,7 @@ Public Class frmSettings
             IGridUpdateSchedule.Cells(RowIndex, "Expression").Value = CronEspresso.NETCore.CronGenerator.GenerateSetDayCronExpression(New TimeSpan(5, 0, 0), DayOfWeek.Monday)
             IGridUpdateSchedule.Cells(RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(IGridUpdateSchedule.Cells(RowIndex, "Expression").Value)
             IGridUpdateSchedule.Cells(RowIndex, "Expression").BackColor = Color.Green
+            IGridUpdateSchedule_AfterCommitEdit(IGridUpdateSchedule, New iGAfterCommitEditEventArgs(RowIndex, IGridUpdateSchedule.Cells(RowIndex, "Expression").ColIndex))
         End If
 
     End Sub
@@ -2042,6 +2045,7 @@ Public Class frmSettings
             IGridUpdateSchedule.Cells(RowIndex, "Expression").Value = CronEspresso.NETCore.CronGenerator.GenerateSetDayMonthlyCronExpression(New TimeSpan(15, 0, 0), CronEspresso.NETCore.Enums.TimeOfMonthToRun.Last, DayOfWeek.Friday, 1)
             IGridUpdateSchedule.Cells(RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(IGridUpdateSchedule.Cells(RowIndex, "Expression").Value)
             IGridUpdateSchedule.Cells(RowIndex, "Expression").BackColor = Color.Green
+            IGridUpdateSchedule_AfterCommitEdit(IGridUpdateSchedule, New iGAfterCommitEditEventArgs(RowIndex, IGridUpdateSchedule.Cells(RowIndex, "Expression").ColIndex))
         End If
 
     End Sub

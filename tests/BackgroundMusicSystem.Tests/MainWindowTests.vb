@@ -227,4 +227,43 @@ Public Class MainWindowTests
         Assert.True(added.ValidateUser(String.Empty))
     End Sub
 
+    ''' <summary>
+    ''' Settings' update schedules: a schedule removed there and one added there (named, then given
+    ''' the every-day-at-3am preset) are out of and in the main window's job scheduler once Settings
+    ''' closes and the players are reset, with no restart.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateSchedulesChangedInSettingsReachTheScheduler()
+        Dim removed As Guid = Guid.NewGuid()
+        Dim name As String = "Nightly " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Exec("INSERT INTO updateConfig (id, Name, Expression, Include) VALUES (@id, @Name, '0 0 4 ? * MON', 0)", "@id", removed, "@Name", "Old " & name)
+        Dim window = OpenMainWindow()
+        Dim holds = Function(id As Guid) CType(GetType(frmMDI).GetField("_scheduler", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(window), Threading.Tasks.Task(Of IScheduler)).
+                        Result.CheckExists(New JobKey(id.ToString(), "group1")).Result
+        Assert.True(holds(removed))
+
+        Using answers As New ModalAnswers(
+            Sub(dialog)
+                Dim settings = CType(dialog, frmSettings)
+                Dim grid = settings.IGridUpdateSchedule
+                settings.TabControl1.SelectedTab = settings.TabPage5
+                grid.SetCurCell(Enumerable.Range(0, grid.Rows.Count).First(Function(i) CType(grid.Cells(i, "id").Value, Guid) = removed), "name")
+                settings.ToolStripButtonDeleteupdate.PerformClick()
+                settings.ToolStripButtonNewUpdate.PerformClick()
+                EditCell(grid, grid.Rows.Count - 1, "name", name)
+                settings.EveryDayAt3amToolStripMenuItem.PerformClick()
+                settings.Close()
+            End Sub,
+            Press("Yes"))
+            window.SettingsToolStripMenuItem.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+
+        Dim added = Rows("SELECT id, Expression FROM updateConfig WHERE Name = @Name", "@Name", name)
+        Exec("DELETE FROM updateConfig WHERE Name = @Name", "@Name", name)
+        Assert.Equal(CronEspresso.NETCore.CronGenerator.GenerateDailyCronExpression(New TimeSpan(3, 0, 0)), added.Rows(0)("Expression"))
+        Assert.True(holds(CType(added.Rows(0)("id"), Guid)))
+        Assert.False(holds(removed))
+    End Sub
+
 End Class
