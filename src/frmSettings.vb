@@ -1133,41 +1133,40 @@ Public Class frmSettings
         'Perfect place to check if the value /text is valid - simply wrong patern
         'or out of range
 
-        Select Case e.RowIndex
+        Select Case IGridZoneConfig.Rows(e.RowIndex).Key
 
-            Case 1
-                'MONO
+            Case "0"
+                ' Device
                 If e.ColIndex = 1 Then
 
                     If CurrentSoundcardType = PlayerSettings.SoundcardType.ASIO Then
-                        Load_ASIO_Speakers(IGridZoneConfig.Cells(1, 1).Value, IGridZoneConfig.Cells(1, 1).Value)
+                        Load_ASIO_Speakers(IGridZoneConfig.Cells("0", 1).Value, IGridZoneConfig.Cells("1", 1).Value)
                         ' ASIO Speakers
-                        IGridZoneConfig.Cells(1, 2).DropDownControl = comboASIOSpeakers
-                        IGridZoneConfig.Cells(1, 2).Value = mSettings.Flags
-                        IGridZoneConfig.Cells(1, 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
+                        IGridZoneConfig.Cells("0", 2).DropDownControl = comboASIOSpeakers
+                        IGridZoneConfig.Cells("0", 2).Value = mSettings.Flags
+                        IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
                         IGridZoneConfig.Refresh()
                     End If
 
                 End If
 
-            Case 2
-
+            Case "1"
+                'MONO
                 Dim cellValue = IGridZoneConfig.Cells(e.RowIndex, e.ColIndex).Value
-                CurrentSoundcardType = IGridZoneConfig.Cells(e.RowIndex, e.ColIndex).Value
 
                 If CurrentSoundcardType = PlayerSettings.SoundcardType.ASIO Then
 
-                    Load_ASIO_Speakers(IGridZoneConfig.Cells(1, 1).Value, cellValue)
+                    Load_ASIO_Speakers(IGridZoneConfig.Cells("0", 1).Value, cellValue)
 
                     ' ASIO Speakers
-                    IGridZoneConfig.Cells(1, 2).DropDownControl = comboASIOSpeakers
-                    IGridZoneConfig.Cells(1, 2).Value = 0
-                    IGridZoneConfig.Cells(1, 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
+                    IGridZoneConfig.Cells("0", 2).DropDownControl = comboASIOSpeakers
+                    IGridZoneConfig.Cells("0", 2).Value = 0
+                    IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
                     IGridZoneConfig.Refresh()
 
                 End If
 
-            Case 4
+            Case "11"
 
                 If e.ColIndex = 1 Then
                     CurrentSoundcardType = IGridZoneConfig.Cells(e.RowIndex, e.ColIndex).Value
@@ -1175,15 +1174,15 @@ Public Class frmSettings
                     If CurrentSoundcardType = PlayerSettings.SoundcardType.ASIO Then
                         Load_ASIO_Devices()
                         ' ASIO Speakers
-                        IGridZoneConfig.Cells(1, 2).DropDownControl = comboASIOSpeakers
-                        IGridZoneConfig.Cells(1, 2).Value = 0
-                        IGridZoneConfig.Cells(1, 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
+                        IGridZoneConfig.Cells("0", 2).DropDownControl = comboASIOSpeakers
+                        IGridZoneConfig.Cells("0", 2).Value = 0
+                        IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
                     ElseIf CurrentSoundcardType = PlayerSettings.SoundcardType.WASAPI Then
                         ' WASAPI speakers
                         Load_WASAPI_Devices()
-                        IGridZoneConfig.Cells(1, 2).DropDownControl = Nothing
-                        IGridZoneConfig.Cells(1, 2).Value = Nothing
-                        IGridZoneConfig.Cells(1, 2).TypeFlags = iGCellTypeFlags.None
+                        IGridZoneConfig.Cells("0", 2).DropDownControl = Nothing
+                        IGridZoneConfig.Cells("0", 2).Value = Nothing
+                        IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.None
                     End If
 
                     IGridZoneConfig.Refresh()
@@ -1197,9 +1196,9 @@ Public Class frmSettings
         'This event occurs when you click the elipsis button. The elipsis button is the ... button
         'that appears when you are in text editing mode.
 
-        Select Case e.RowIndex
+        Select Case IGridZoneConfig.Rows(e.RowIndex).Key
 
-            Case 0
+            Case "0"
                 'Show the Audio device driver settings
                 ' Device
                 Dim device = IGridZoneConfig.Cells("0", 1).Value
@@ -1226,7 +1225,7 @@ Public Class frmSettings
                     BassAsio.BASS_ASIO_Free()
                 End If
 
-            Case 9
+            Case "vst_file"
 
                 ' Select the VST file
 
@@ -1245,7 +1244,7 @@ Public Class frmSettings
 
                 ofd.Dispose()
 
-            Case 10
+            Case "vst_config"
 
                 Select Case e.ColIndex
 
@@ -1288,21 +1287,21 @@ Public Class frmSettings
             If CurrentSoundcardType = PlayerSettings.SoundcardType.ASIO Then
                 ' The speaker list is rebuilt for the newly chosen device. The mono checkbox
                 ' decides whether pairs or single outputs are listed.
-                Load_ASIO_Speakers(e.SelectedItem.Value, IGridZoneConfig.Cells(1, 1).Value)
-                IGridZoneConfig.Cells(0, 2).DropDownControl = comboASIOSpeakers
-                IGridZoneConfig.Cells(0, 2).Value = mSettings.Flags
-                IGridZoneConfig.Cells(0, 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
+                Load_ASIO_Speakers(e.SelectedItem.Value, IGridZoneConfig.Cells("1", 1).Value)
+                IGridZoneConfig.Cells("0", 2).DropDownControl = comboASIOSpeakers
+                IGridZoneConfig.Cells("0", 2).Value = mSettings.Flags
+                IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.HasEllipsisButton
                 IGridZoneConfig.Refresh()
             ElseIf CurrentSoundcardType = PlayerSettings.SoundcardType.Windows Then
-                IGridZoneConfig.Cells(0, 2).DropDownControl = Nothing
+                IGridZoneConfig.Cells("0", 2).DropDownControl = Nothing
                 ' -1 is stored as Flags when the device type has no ASIO channel.
-                IGridZoneConfig.Cells(0, 2).Value = -1
-                IGridZoneConfig.Cells(0, 2).TypeFlags = iGCellTypeFlags.None
+                IGridZoneConfig.Cells("0", 2).Value = -1
+                IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.None
                 IGridZoneConfig.Refresh()
             ElseIf CurrentSoundcardType = PlayerSettings.SoundcardType.WASAPI Then
-                IGridZoneConfig.Cells(0, 2).DropDownControl = Nothing
-                IGridZoneConfig.Cells(0, 2).Value = -1
-                IGridZoneConfig.Cells(0, 2).TypeFlags = iGCellTypeFlags.None
+                IGridZoneConfig.Cells("0", 2).DropDownControl = Nothing
+                IGridZoneConfig.Cells("0", 2).Value = -1
+                IGridZoneConfig.Cells("0", 2).TypeFlags = iGCellTypeFlags.None
                 IGridZoneConfig.Refresh()
             End If
 
