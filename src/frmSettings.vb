@@ -1493,7 +1493,7 @@ Public Class frmSettings
                     Exit Sub
                 End If
 
-            Case "fk_mixin_setID" ' The channel used for the mixin
+            Case "fk_channel_id" ' The channel used for the mixin
 
                 If CType(e.NewValue, Guid) = Guid.Empty Then
                     MsgBox("Invalid mixin channel", vbInformation)

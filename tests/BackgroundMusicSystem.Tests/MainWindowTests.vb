@@ -266,4 +266,50 @@ Public Class MainWindowTests
         Assert.False(holds(removed))
     End Sub
 
+    ''' <summary>
+    ''' Settings' zone tab, for an ASIO zone: ticking Mono lists the device's outputs one by one for
+    ''' the zone's output; a mixin given the "Stop" channel is refused.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneTabTicksMonoAndRefusesTheStopChannelForAMixin()
+        Register_Workstation(False, 1, 1)
+        Dim zone = NewZone(1)
+        Exec("UPDATE zones SET Endpoint_Type = 2, Endpoint_Device = 0, Mono = 0 WHERE Id = @Id", "@Id", zone)
+        Dim click = Sub(grid As iGrid, row As Integer, col As Integer)
+                        Dim e As New DataGridViewCellMouseEventArgs(col, row, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid.Controls.OfType(Of DataGridView)().Single(), {e})
+                    End Sub
+        ' Opens a cell's drop-down list, as a click on it does.
+        Dim openList = Function(grid As iGrid, row As Integer, col As String) As ListBox
+                           grid.SetCurCell(row, col)
+                           grid.RequestEditCurCell()
+                           Return Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) AllControls(f)).OfType(Of ListBox)().First(Function(l) l.Visible)
+                       End Function
+        Using settings As New frmSettings
+            settings.Show()
+            settings.TabControl1.SelectedTab = settings.TabPage2
+            Dim config = settings.IGridZoneConfig
+            click(settings.iGridZones, Enumerable.Range(0, settings.iGridZones.Rows.Count).First(Function(i) CType(settings.iGridZones.Cells(i, "ID").Value, Guid) = zone), 1)
+            Dim rowOf = Function(key As String) Enumerable.Range(0, config.Rows.Count).First(Function(i) config.Rows(i).Key = key)
+
+            ' The stand-in's ASIO device has two outputs: one stereo pair, or two mono outputs.
+            click(config, rowOf("1"), 1)
+            Assert.Equal(True, config.Cells("1", 1).Value)
+            Dim outputs = openList(config, rowOf("0"), "Setting2")
+            Assert.Equal(2, outputs.Items.Count)
+            config.CommitEditCurCell()
+
+            Dim mixins = CType(GetType(frmSettings).GetProperty("iGridMixins", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(settings), iGrid)
+            settings.ToolStripButton_AddMixin.PerformClick()
+            Dim channels = openList(mixins, mixins.Rows.Count - 1, "fk_channel_id")
+            channels.SelectedIndex = channels.Items.IndexOf("Stop")
+            Using answers As New ModalAnswers(Press("OK"))
+                mixins.CommitEditCurCell()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            Assert.Null(mixins.Cells(mixins.Rows.Count - 1, "fk_channel_id").Value)
+            Assert.Equal(0, Rows("SELECT id FROM seasonal_mixins WHERE fk_zone_id = @Id", "@Id", zone).Rows.Count)
+        End Using
+    End Sub
+
 End Class
