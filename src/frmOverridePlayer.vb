@@ -484,9 +484,9 @@ Public Class frmOverridePlayer
             If My.Settings.QueueServer.Length <> 0 Then
                 _logger.Debug("The override has been started from this machine, so sending a network command to the MQ server")
 
-                Dim msgItem As New List(Of Integer)
+                Dim msgItem As New List(Of Guid)
                 For Each zone As iGRow In iGridZones.SelectedRows
-                    msgItem.Add(CInt(zone.Cells("ID").Value))
+                    msgItem.Add(zone.Cells("ID").Value)
                 Next
             End If
         End If
@@ -497,9 +497,9 @@ Public Class frmOverridePlayer
         If My.Settings.QueueServer.Length <> 0 Then
             _logger.Debug("Sending stop command to RabbitMQ")
 
-            Dim msgItem As New List(Of Integer)
+            Dim msgItem As New List(Of Guid)
             For Each zone As iGRow In iGridZones.SelectedRows
-                msgItem.Add(CInt(zone.Cells("ID").Value))
+                msgItem.Add(zone.Cells("ID").Value)
             Next
         End If
     End Sub

@@ -93,6 +93,8 @@ Partial Public Class ZonePlayerTests
         Try
             GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
             Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            ' Launch and stop also hand the zones to the message-queue server when one is set.
+            BackgroundMusicSystem.My.MySettings.Default.QueueServer = "127.0.0.1:5672"
             Dim overridePlayer As New frmOverridePlayer
             overridePlayer.Show()
             overridePlayer.UltraComboChannels.Value = playlist
@@ -100,6 +102,7 @@ Partial Public Class ZonePlayerTests
                 row.Selected = CType(row.Cells("ID").Value, Guid) = zone
             Next
             overridePlayer.btnLaunch.PerformClick()
+            Assert.Equal("INFO: Override player active!", player.ProgressBarAudio.Text)
             WaitFor(Function() False, 1)
 
             overridePlayer.btnLaunch.PerformClick()
@@ -110,6 +113,7 @@ Partial Public Class ZonePlayerTests
             Assert.InRange((resumed(1).Item2 - resumed(0).Item2).TotalSeconds, 2.7, 4)
             Assert.True(WaitFor(Function() overridePlayer.IsDisposed OrElse Not overridePlayer.Visible, 5), "the override did not close")
         Finally
+            BackgroundMusicSystem.My.MySettings.Default.QueueServer = ""
             main.Dispose()
         End Try
     End Sub
