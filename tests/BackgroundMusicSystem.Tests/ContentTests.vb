@@ -140,6 +140,12 @@ Friend Module ContentTestSupport
         grid.CommitEditCurCell()
     End Sub
 
+    ''' <summary>Clicks a cell of the iGrid as a person does; the grid raises its CellClick to the form.</summary>
+    Sub ClickCell(grid As iGrid, rowIndex As Integer, colIndex As Integer)
+        Dim click As New DataGridViewCellMouseEventArgs(colIndex, rowIndex, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid.Controls.OfType(Of DataGridView)().Single(), {click})
+    End Sub
+
     Function AllControls(parent As Control) As IEnumerable(Of Control)
         Dim found As New List(Of Control)
         For Each c As Control In parent.Controls
@@ -472,17 +478,24 @@ Public Class ContentTests
         Assert.Equal(0, current.startminute)
     End Sub
 
+    ''' <summary>Makes a wheel with the designer's New button, named in its dialog, and selects it.</summary>
+    Private Shared Function AddWheel(designer As WheelDesigner) As String
+        Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using answers As New ModalAnswers(Answer(wheelName))
+            designer.ToolStripButton1.PerformClick()
+            Assert.Equal(0, answers.Unanswered)
+        End Using
+        designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+        Return wheelName
+    End Function
+
     <Fact>
     Public Sub WheelSpokesAreSavedInTheirOrder()
-        Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim wheelName As String
         Using designer As New WheelDesigner
             designer.Show()
             Pump(100)
-            Using answers As New ModalAnswers(Answer(wheelName))
-                designer.ToolStripButton1.PerformClick()
-                Assert.Equal(0, answers.Unanswered)
-            End Using
-            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            wheelName = AddWheel(designer)
 
             For Each args In {"first", "second", "third"}
                 designer.ToolStripButton3.PerformClick()
@@ -504,14 +517,11 @@ Public Class ContentTests
 
     <Fact>
     Public Sub WheelSpokesConditionSurvivesSavingAndReopening()
-        Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim wheelName As String
         Using designer As New WheelDesigner
             designer.Show()
             Pump(100)
-            Using answers As New ModalAnswers(Answer(wheelName))
-                designer.ToolStripButton1.PerformClick()
-            End Using
-            designer.comboWheels.SelectedIndex = designer.comboWheels.FindStringExact(wheelName)
+            wheelName = AddWheel(designer)
             designer.ToolStripButton3.PerformClick()
             designer.IGrid1.Cells(0, "ConditionColumn").Value = "Artist1"
             designer.IGrid1.Cells(0, "ConditionOperator").Value = 0S

@@ -284,10 +284,6 @@ Public Class MainWindowTests
         Register_Workstation(False, 1, 1)
         Dim zone = NewZone(1)
         Exec("UPDATE zones SET Endpoint_Type = 2, Endpoint_Device = 0, Mono = 0 WHERE Id = @Id", "@Id", zone)
-        Dim click = Sub(grid As iGrid, row As Integer, col As Integer)
-                        Dim e As New DataGridViewCellMouseEventArgs(col, row, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-                        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid.Controls.OfType(Of DataGridView)().Single(), {e})
-                    End Sub
         ' Opens a cell's drop-down list, as a click on it does.
         Dim openList = Function(grid As iGrid, row As Integer, col As String) As ListBox
                            grid.SetCurCell(row, col)
@@ -298,11 +294,11 @@ Public Class MainWindowTests
             settings.Show()
             settings.TabControl1.SelectedTab = settings.TabPage2
             Dim config = settings.IGridZoneConfig
-            click(settings.iGridZones, Enumerable.Range(0, settings.iGridZones.Rows.Count).First(Function(i) CType(settings.iGridZones.Cells(i, "ID").Value, Guid) = zone), 1)
+            ClickCell(settings.iGridZones, Enumerable.Range(0, settings.iGridZones.Rows.Count).First(Function(i) CType(settings.iGridZones.Cells(i, "ID").Value, Guid) = zone), 1)
             Dim rowOf = Function(key As String) Enumerable.Range(0, config.Rows.Count).First(Function(i) config.Rows(i).Key = key)
 
             ' The stand-in's ASIO device has two outputs: one stereo pair, or two mono outputs.
-            click(config, rowOf("1"), 1)
+            ClickCell(config, rowOf("1"), 1)
             Assert.Equal(True, config.Cells("1", 1).Value)
             Dim outputs = openList(config, rowOf("0"), "Setting2")
             Assert.Equal(2, outputs.Items.Count)

@@ -198,9 +198,7 @@ Public Class ZonePlayerTests
         player.btnSelectChannel.PerformClick()
         Dim setList = CType(GetType(ZonePlayer).GetProperty("iGridSetList", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(player), TenTec.Windows.iGridLib.iGrid)
         Dim row As Integer = Enumerable.Range(0, setList.Rows.Count).Single(Function(i) CType(setList.Cells(i, "Id").Value, Guid) = manual)
-        Dim view = setList.Controls.OfType(Of DataGridView)().Single()
-        Dim click As New DataGridViewCellMouseEventArgs(1, row, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {click})
+        ClickCell(setList, row, 1)
         Dim clicked As Date = Date.Now
         player.Button15Minutes.PerformClick()
 
