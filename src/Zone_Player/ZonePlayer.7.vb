@@ -335,7 +335,11 @@ Partial Public Class ZonePlayer
                 ' scheduler thread for good.
                 durableList = NClone.Clone.ObjectGraph(_playlist)
             Catch ex As Exception
-                SchedulerComplete()
+                Try
+                    SchedulerComplete()
+                Catch ex2 As InvalidOperationException
+                    _logger.Error(ex2)
+                End Try
                 Exit Do
             End Try
             ' Songs chain from the end of the last scheduled item. Each one moves startTime by mix
@@ -509,7 +513,12 @@ Partial Public Class ZonePlayer
             ' Retimes after the swap so estimates count from now.
             ReTimePlaylist()
 
-            SchedulerComplete()
+            Try
+                SchedulerComplete()
+            Catch ex As InvalidOperationException
+                _logger.Error(ex)
+                Exit Do
+            End Try
             _schedulerRunning = False
             _schedulerSleep.Reset()
             _schedulerSleep.WaitOne()
