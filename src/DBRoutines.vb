@@ -183,7 +183,8 @@ Module DBRoutines
                         command.ExecuteNonQuery()
 
                     Catch ex As Exception
-
+                        Logger.Error(ex)
+                        Throw
                     End Try
 
                 End Using
@@ -207,7 +208,8 @@ Module DBRoutines
                         command.ExecuteNonQuery()
 
                     Catch ex As Exception
-
+                        Logger.Error(ex)
+                        Throw
                     End Try
 
                 End Using
@@ -230,7 +232,8 @@ Module DBRoutines
                         command.ExecuteNonQuery()
 
                     Catch ex As Exception
-
+                        Logger.Error(ex)
+                        Throw
                     End Try
 
                 End Using
@@ -319,7 +322,6 @@ Module DBRoutines
                     Try
                         Val = _command.ExecuteScalar
                     Catch ex As Exception
-                        Debugger.Break()
                         Logger.Error(ex)
 
                     End Try
@@ -329,7 +331,7 @@ Module DBRoutines
         End Using
 
         If Is_Null_Or_Nothing(Val) = False Then
-            Return Guid.Parse(CStr(Val))
+            Return CType(Val, Guid)
         End If
 
         ' Guid.Empty means either no entry for the zone today at or before now, or a failed query.
@@ -630,7 +632,6 @@ Module DBRoutines
                            New With {.Id = wheelId})).ToList
 
                 Catch ex As Exception
-                    Debugger.Break()
                     Logger.Error(ex)
                     Return Nothing
 

@@ -37,6 +37,40 @@ Public Class DatabaseJobTests
         Assert.Contains(DBRoutines.Get_Channel_List(), Function(c) c.Id = Guid.Empty)
     End Sub
 
+    ''' <summary>
+    ''' A channel write the database refuses (an Id already used, a channel left with no name)
+    ''' reaches the set-list editor instead of looking saved.
+    ''' </summary>
+    <Fact>
+    Public Sub RefusedChannelWriteReachesTheCaller()
+        Dim id As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(id, "First Channel")
+        Assert.Throws(Of SqlException)(Sub() DBRoutines.Insert_Channel(id, "Second Channel"))
+
+        Dim channel As channel = DBRoutines.Select_Channel(id)
+        channel.Name = Nothing
+        Assert.Throws(Of SqlException)(Sub() DBRoutines.Save_Channel(channel))
+        Assert.Equal("First Channel", DBRoutines.GetChannelName(id))
+    End Sub
+
+    ''' <summary>
+    ''' A zone's schedule: the channel playing now, and the day's rows earliest first.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneScheduleIsReadForNowAndForADay()
+        Dim zoneId = NewZone(77, "Day zone")
+        Dim dow As Integer = If(Today.DayOfWeek = DayOfWeek.Sunday, 7, CInt(Today.DayOfWeek))
+        Dim channelId As Guid = Guid.NewGuid()
+        For Each start In {1200, 0}
+            Exec("INSERT INTO schedule (Id, fk_zone_id, fk_channel_id, dow, startminute) VALUES (@Id, @Zone, @Channel, @Dow, @Start)",
+                 "@Id", Guid.NewGuid(), "@Zone", zoneId, "@Channel", channelId, "@Dow", dow, "@Start", start)
+        Next
+
+        Assert.Equal(channelId, DBRoutines.GetCurrentScheduledChannelId(zoneId))
+        Assert.Equal({0, 1200}, BackgroundMusicSystem.Database.WheelsDb.Select_Wheels_For_Day(zoneId, dow).Select(Function(s) s.startminute))
+        Assert.Empty(BackgroundMusicSystem.Database.WheelsDb.Select_Wheels_For_Day(zoneId, dow Mod 7 + 1))
+    End Sub
+
     <Fact>
     Public Sub LoggedSongPlayIsReadByTheAuditQuery()
         Register_Workstation(False, 1, 2)
