@@ -23,27 +23,32 @@ Public NotInheritable Class SqlCommandWrapper
                 ' A SqlParameter can belong to only one command, so each call needs fresh
                 ' parameter objects.
                 cmd.Parameters.AddRange(commandParameters)
-                lCon.Open()
 
                 Return Await cmd.ExecuteNonQueryAsync()
             End Using
         End Using
     End Function
 
+    ''' <summary>
+    ''' The connection stays open for the reader and closes when the caller closes the reader.
+    ''' </summary>
     Public Shared Async Function ExecuteReaderAsync(cmdType As CommandType, cmdText As String, ByVal ParamArray commandParameters As SqlParameter()) As Task(Of SqlDataReader)
-        Using lCon As New SqlConnection
-            If Not Open_Database_Connection(lCon) Then
-                ' Callers must check for Nothing before reading.
-                Return Nothing
-            End If
+        Dim lCon As New SqlConnection
+        If Not Open_Database_Connection(lCon) Then
+            ' Callers must check for Nothing before reading.
+            Return Nothing
+        End If
 
-            Using cmd As New SqlCommand(cmdText, lCon)
-                cmd.CommandType = cmdType
-                cmd.Parameters.AddRange(commandParameters)
-                lCon.Open()
+        Using cmd As New SqlCommand(cmdText, lCon)
+            cmd.CommandType = cmdType
+            cmd.Parameters.AddRange(commandParameters)
 
-                Return Await cmd.ExecuteReaderAsync()
-            End Using
+            Try
+                Return Await cmd.ExecuteReaderAsync(CommandBehavior.CloseConnection)
+            Catch
+                lCon.Dispose()
+                Throw
+            End Try
         End Using
     End Function
 

@@ -26,7 +26,9 @@ Public Class CheckUpgrade
                 Try
                     con.Open()
                 Catch ex As Exception
+                    ' The scripts stay for the next start when the database can't be reached.
                     logger.Error(ex)
+                    Throw
                 End Try
 
                 For Each sqlFile In files

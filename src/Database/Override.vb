@@ -4,7 +4,8 @@ Imports NLog
 Namespace Database
     Module override
         ''' <summary>
-        ''' Opens a new connection per call. Delete errors are logged, not thrown.
+        ''' Opens a new connection per call. True once the delete runs; delete errors are logged,
+        ''' not thrown, and give False.
         ''' </summary>
         Public Function DeleteOverrideChannel(channelId As Guid) As Boolean
             Dim log As NLog.Logger
@@ -21,6 +22,7 @@ Namespace Database
                     Try
                         ' The affected-row count is discarded, so a missing Id passes silently.
                         cmd.ExecuteNonQuery()
+                        Return True
                     Catch ex As Exception
                         log.Error(ex)
                     End Try

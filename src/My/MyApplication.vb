@@ -101,9 +101,13 @@ Partial Class MyApplication
         Try
             Upgrade.UpgradeDatabase()
         Catch ex As Exception
-            ' A failed schema upgrade is only logged, and startup carries on with the schema as it
-            ' is.
+            ' A failed schema upgrade stops the start, as the program can't run on a schema it
+            ' doesn't have.
             logStartup.Error(ex)
+            CloseSplashScreen()
+            MessageBox.Show(ex.Message, "Database upgrade", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            e.Cancel = True
+            Return
         End Try
 
 

@@ -123,6 +123,45 @@ Public Class DatabaseJobTests
     End Sub
 
     <Fact>
+    Public Sub WrapperCommandsRunAndTheirReaderReads()
+        Dim id As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(id, "Wrapped Channel")
+        Assert.Equal(1, SqlCommandWrapper.ExecuteNonQueryAsync(CommandType.Text, "UPDATE channel SET Name = 'Wrapper' WHERE Id = @Id", New SqlParameter("@Id", id)).Result)
+
+        Using reader = SqlCommandWrapper.ExecuteReaderAsync(CommandType.Text, "SELECT Name FROM channel WHERE Id = @Id", New SqlParameter("@Id", id)).Result
+            Assert.True(reader.Read())
+            Assert.Equal("Wrapper", reader.GetString(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletedOverrideChannelGivesTrue()
+        Dim id As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, 'Override list')", "@Id", id)
+
+        Assert.True(BackgroundMusicSystem.Database.override.DeleteOverrideChannel(id))
+        Assert.Equal(0, Rows("SELECT Id FROM override_channel WHERE Id = @Id", "@Id", id).Rows.Count)
+    End Sub
+
+    ''' <summary>
+    ''' With the database out of reach, the upgrade fails and keeps its scripts for the next start.
+    ''' </summary>
+    <Fact>
+    Public Sub UnreachableDatabaseKeepsTheUpgradeScripts()
+        Dim folder As String = NewFolder("upgrade")
+        Dim script As String = Path.Combine(folder, "tables.sql")
+        File.WriteAllText(script, "SELECT 1")
+        Dim upgrade As New BackgroundMusicSystem.Database.CheckUpgrade With {
+            .ConnectionString = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=BMS;User ID=sa;Password=x;Connect Timeout=2;", DatabaseFixture.FreeLoopbackPort()),
+            .UpdateDirectory = folder
+        }
+
+        Assert.Throws(Of SqlException)(Sub() upgrade.UpgradeDatabase())
+        Assert.True(File.Exists(script))
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
     Public Sub UnreachablePrimaryFailsOverToTheStandbyOnlyWhenLicensed()
         Dim settings = Global.BackgroundMusicSystem.My.MySettings.Default
         Dim deadPort As Integer
