@@ -26,12 +26,13 @@ Module SaveUser
                     user.Password)
                 command.Parameters.AddWithValue("@PasswordSalt",
                     user.PasswordSalt)
-                ' Failures are silent: an unopened connection exits and exceptions are swallowed,
-                ' so callers can't tell whether the save happened.
+                ' An unopened connection exits quietly; an insert or update error reaches the
+                ' caller.
                 Try
                     command.Connection = Dbc
                     command.ExecuteNonQuery()
                 Catch ex As Exception
+                    Throw
                 End Try
             End Using
         End Using

@@ -209,4 +209,12 @@ Public Class DatabaseJobTests
         Assert.Null(Security.LoadUser.GetUser("Nobody"))
     End Sub
 
+    <Fact>
+    Public Sub RefusedUserSaveReachesTheCaller()
+        Dim user As New Security.User With {.Id = 0, .Name = Nothing}
+        user.SetPassword("tuesday")
+
+        Assert.Throws(Of SqlException)(Sub() Security.SaveUser.Save(user))
+    End Sub
+
 End Class
