@@ -106,11 +106,11 @@ Namespace Database.Import
 
                                 End Using
                             Next
-                            ' A failed commit is also swallowed, so the caller gets no signal that
-                            ' this step did not persist.
+                            ' A failed commit reaches the caller, as this step did not persist.
                             Try
                                 transaction.Commit()
                             Catch ex As Exception
+                                Throw
                             End Try
 
                         End If
@@ -177,6 +177,7 @@ Namespace Database.Import
                             Try
                                 transaction.Commit()
                             Catch ex As Exception
+                                Throw
                             End Try
 
                         End If
