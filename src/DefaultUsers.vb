@@ -23,6 +23,7 @@ Module DefaultUsers
 
         user.Id = 0
         user.Name = "Default"
+        user.Rights = 0
         user.SetPassword(String.Empty)
         Security.SaveUser.Save(user)
     End Sub

@@ -16,6 +16,11 @@ Public Class MainWindowTests
     Public Sub New(fixture As DatabaseFixture)
         _fixture = fixture
         TestLicence.Accept(2)
+        ' The tests drive the main window's menus as the Default user, which starts with no
+        ' rights; here it holds every right, as an admin may give it in Manage Users.
+        LoginDefault.LoginDefaultUser()
+        Current.CurrentUser.Rights = LoadUser.GetUser("Admin").Rights
+        SaveUser.Save(Current.CurrentUser)
         ' An audio folder is set, so the first-run dialog (no folder, key or site) stays closed.
         _folder = NewFolder("main")
         BackgroundMusicSystem.My.MySettings.Default.updateBaseDirectory = _folder

@@ -23,14 +23,17 @@ Public Class UserAccountTests
 
     ''' <summary>
     ''' The main window's start logs in the Default user, setting up the built-in accounts first
-    ''' when there are none; both start with an empty password, and Admin holds every right.
+    ''' when there are none; both start with an empty password, Admin holds every right and
+    ''' Default none.
     ''' </summary>
     <Fact>
     Public Sub StartLogsInTheDefaultUser()
         Current.CurrentUser = Nothing
+        Exec("DELETE FROM UserAccounts WHERE Name IN ('Admin', 'Default')")
         LoginDefault.LoginDefaultUser()
 
         Assert.Equal("Default", Current.CurrentUser.Name)
+        Assert.Equal(0, Current.CurrentUser.Rights)
         Assert.True(Current.CurrentUser.ValidateUser(String.Empty))
         Dim admin As User = LoadUser.GetUser("Admin")
         Assert.True(admin.ValidateUser(String.Empty))
