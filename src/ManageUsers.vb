@@ -133,6 +133,14 @@ Public Class ManageUsers
                     _selectedUser = Security.LoadUser.GetUser(user.Name)
 
                     LoadUserList()
+                    ' Selecting its row shows the new user's own permissions, so a save next
+                    ' writes those and not the previous user's.
+                    For i As Integer = 0 To UltraGridUsers.Rows.Count - 1
+                        If CStr(UltraGridUsers.Rows(i).Cells("Name").Value) = user.Name Then
+                            UltraGridUsers.ActiveRow = UltraGridUsers.Rows(i)
+                            UltraGridUsers.Selected.Rows.Add(UltraGridUsers.Rows(i))
+                        End If
+                    Next
                 End If
 
             Case "Delete User"

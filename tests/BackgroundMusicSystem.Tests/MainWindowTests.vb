@@ -211,15 +211,19 @@ Public Class MainWindowTests
 
     ''' <summary>
     ''' Manage Users: a user added and given a right straight away, without choosing them in the
-    ''' list first, is one account that has the right and can log in.
+    ''' list first, is one account that has that right only and can log in.
     ''' </summary>
     <Fact>
     Public Sub UserAddedAndGivenARightIsOneAccount()
         Dim name As String = "Evening DJ " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        ' As at the start: the built-in accounts exist, and the dialog opens on the first of them.
+        ' As at the start: the built-in accounts exist; the dialog shows Admin, who holds every right.
         LoginDefault.LoginDefaultUser()
         Using users As New ManageUsers
             users.Show()
+            Dim admin = Enumerable.Range(0, users.UltraGridUsers.Rows.Count).Select(Function(i) users.UltraGridUsers.Rows(i)).
+                First(Function(r) CStr(r.Cells("Name").Value) = "Admin")
+            users.UltraGridUsers.ActiveRow = admin
+            users.UltraGridUsers.Selected.Rows.Add(admin)
             Dim addUser = AllControls(users).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.OfType(Of ToolStripItem)()).
                 First(Function(i) i.Text = "Add user")
             Using answers As New ModalAnswers(
@@ -237,7 +241,7 @@ Public Class MainWindowTests
 
         Assert.Equal(1, Rows("SELECT Id FROM UserAccounts WHERE Name = @Name", "@Name", name).Rows.Count)
         Dim added As User = LoadUser.GetUser(name)
-        Assert.True(added.CheckPermission(User.ePermissionType.CanEditMessageLibrary), "rights " & added.Rights)
+        Assert.Equal(CInt(User.ePermissionType.CanEditMessageLibrary), added.Rights)
         Assert.True(added.ValidateUser(String.Empty))
     End Sub
 
