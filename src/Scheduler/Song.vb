@@ -67,7 +67,9 @@ Public Class Song
                 End SyncLock
             Catch ex As Exception
             End Try
-            Return _History.ToArray
+            SyncLock _History
+                Return _History.ToArray
+            End SyncLock
         End Get
     End Property
 
@@ -84,14 +86,16 @@ Public Class Song
 
     Public ReadOnly Property dateLastPlayed As Date
         Get
-            _History.Sort(Function(a, b) b.CompareTo(a))
-            If _History.Count > 0 Then
-                Return _History(0)
-            Else
-                ' A song with no plays reports a fixed 1970 date, so elapsed-time checks treat it
-                ' as long unplayed.
-                Return New Date(1970, 1, 1)
-            End If
+            SyncLock _History
+                _History.Sort(Function(a, b) b.CompareTo(a))
+                If _History.Count > 0 Then
+                    Return _History(0)
+                Else
+                    ' A song with no plays reports a fixed 1970 date, so elapsed-time checks treat
+                    ' it as long unplayed.
+                    Return New Date(1970, 1, 1)
+                End If
+            End SyncLock
         End Get
     End Property
 
