@@ -34,11 +34,10 @@ Namespace Zone_Player
             '   Set position_to_be_evaluated = position found
             'end if
             _logger.Debug("Evaluating content in position {0}", position)
-            ' If neither search finds an entry with an empty category id, new_pos stays 0 and the
-            ' entry at index 0 is the one compared. Example: in a five-entry playlist, searching
-            ' forward from position 2 where entries 2 to 4 are all messages, the fields of entry 0
-            ' are tested.
-            Dim new_pos As Integer = 0
+            ' If the search finds no entry with an empty category id, new_pos stays -1 and the
+            ' entry does not apply. Example: in a five-entry playlist, searching forward from
+            ' position 2 where entries 2 to 4 are all messages, there is no music item to test.
+            Dim new_pos As Integer = -1
             ' The default is written back into the playlist entry, so later calls for this
             ' position see False rather than Nothing. position must be a valid index into
             ' _playlist.
@@ -77,6 +76,7 @@ Namespace Zone_Player
                         End If
                     Next
                 End If
+                If new_pos = -1 Then Return False
 
                 'Each case of these below will evaluate the content against all conditions for a field
                 'For further details about these conditions see fncGetMusicList() from inside the DB
@@ -112,8 +112,9 @@ Namespace Zone_Player
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
                                 ' Contains is ordinal and case-sensitive. Title "Love Song" with
                                 ' ConditionArgs "Song" applies, but with "song" it does not. An
-                                ' empty ConditionArgs is contained in every string, so it applies.
-                                If _playlist.Item(new_pos).Title.Contains(_playlist.Item(position).ConditionArgs) Then
+                                ' empty ConditionArgs is contained in every string, so it applies;
+                                ' a Nothing ConditionArgs does not apply.
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).Title.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -141,7 +142,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).Artist1.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).Artist1.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -169,7 +170,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).Artist2.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).Artist2.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -197,7 +198,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).Artist3.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).Artist3.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -227,7 +228,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef1.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef1.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -255,7 +256,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef2.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef2.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -283,7 +284,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef3.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef3.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -311,7 +312,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef4.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef4.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -339,7 +340,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef5.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef5.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -367,7 +368,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef6.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef6.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -432,7 +433,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef8.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef8.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -460,7 +461,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef9.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef9.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False
@@ -488,7 +489,7 @@ Namespace Zone_Player
                                     Return False
                                 End If
                             ElseIf _playlist.Item(position).ConditionOperator = 4 Then
-                                If _playlist.Item(new_pos).UserDef10.Contains(_playlist.Item(position).ConditionArgs) Then
+                                If _playlist.Item(position).ConditionArgs IsNot Nothing AndAlso _playlist.Item(new_pos).UserDef10.Contains(_playlist.Item(position).ConditionArgs) Then
                                     Return True
                                 Else
                                     Return False

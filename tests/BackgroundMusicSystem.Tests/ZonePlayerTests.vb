@@ -298,6 +298,22 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub ConditionWithNoMusicItemToTestOrNoContainsArgumentDoesNotApply()
+        Dim player As New ZonePlayer
+        Dim category As Guid? = Guid.NewGuid()
+        ' A song, then a message on the next song's artist with no song after it, then a message
+        ' on whether the song before's title contains an argument that was never given.
+        GetType(ZonePlayer).GetField("_playlist", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(player, New List(Of Database.Models.WheelSpoke) From {
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = Guid.Empty, .Title = "Love Song", .Artist1 = "Band"},
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = category, .ConditionColumn = "Artist 1", .ConditionOperator = 0S, .ConditionArgs = "Band", .ConditionPrevious = False},
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = category, .ConditionColumn = "Title", .ConditionOperator = 4S, .ConditionPrevious = True}})
+        Dim evaluate = GetType(ZonePlayer).GetMethod("EvaluateContent", BindingFlags.Instance Or BindingFlags.NonPublic)
+
+        Assert.False(CBool(evaluate.Invoke(player, {1})))
+        Assert.False(CBool(evaluate.Invoke(player, {2})))
+    End Sub
+
+    <Fact>
     Public Sub ZoneOnAnEmptyChannelReportsItsErrorWithoutTheLongWait()
         Dim zone = NewZone(1)
         ' The library has songs, none of them in the zone's channel.
