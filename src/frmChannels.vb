@@ -16,9 +16,12 @@ Public Class frmChannels
     Public Sub Insert_Commercial_To_Top(ByVal zoneId As Guid, audioFilename As String)
         ' This and the other lookups cast every control in FlowPanel1 to ZonePlayer, so the panel
         ' must hold only zone players or the loop throws.
+        ' Guid.Empty, as the folder import passes, inserts it into every zone.
         For Each zonePlayer As Zone_Player.ZonePlayer In FlowPanel1.Controls
-            Dim commercial As CommercialMessage = NonMusicItems.Select_Message(audioFilename)
-            zonePlayer.Insert_Message_Into_Playlist(commercial)
+            If zoneId.Equals(Guid.Empty) OrElse zonePlayer.ZoneId.Equals(zoneId) Then
+                Dim commercial As CommercialMessage = NonMusicItems.Select_Message(audioFilename)
+                zonePlayer.Insert_Message_Into_Playlist(commercial)
+            End If
         Next
     End Sub
 

@@ -273,6 +273,22 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub CommercialForOneZoneGoesToThatZoneOnly()
+        TestLicence.Accept(2)
+        Dim zone1 = NewZone(1), zone2 = NewZone(2)
+        Dim category As Guid = Guid.NewGuid(), audio As String = "advert-" & zone2.ToString("N") & ".wav"
+        Exec("INSERT INTO message_categories (Id, Name) VALUES (@Id, 'Imports')", "@Id", category)
+        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Advert', @File, 0, 1)",
+             "@Id", Guid.NewGuid(), "@Category", category, "@File", audio)
+        Dim players = OpenPlayers()
+
+        _players.Insert_Commercial_To_Top(zone2, audio)
+
+        Assert.Equal("Advert", PlaylistTitles(players.Single(Function(p) p.ZoneId = zone2))(0))
+        Assert.DoesNotContain("Advert", PlaylistTitles(players.Single(Function(p) p.ZoneId = zone1)))
+    End Sub
+
+    <Fact>
     Public Sub ChannelListShowsOneClickableRowPerChannel()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5)))
