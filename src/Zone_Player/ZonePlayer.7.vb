@@ -589,6 +589,8 @@ Partial Public Class ZonePlayer
             _exactdBDip = exactEvent.background_fade_dB
 
         Else
+            ' Freeing the refused stream fires its free sync, which clears _exactHandle.
+            Bass.BASS_StreamFree(audioHandle)
             Exit Sub
         End If
         ' The duck lasts the item's played length, mix cue minus start cue.

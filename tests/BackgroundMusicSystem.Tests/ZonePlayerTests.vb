@@ -245,6 +245,39 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub ExactTimeItemTheMixerRefusesLeavesTheNextOnePlaying()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
+        Dim category As Guid = Guid.NewGuid(), message As Guid = Guid.NewGuid()
+        Exec("INSERT INTO message_categories (Id, Name, VolumeOffset) VALUES (@Id, 'Announcements', 0)", "@Id", category)
+        MakeWav("announcement.wav", 2, 0.05)
+        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Announcement', 'announcement.wav', 0, 2)",
+             "@Id", message, "@Category", category)
+        Dim player = OpenPlayers().Single()
+        Assert.True(WaitFor(Function() Plays(zone).Count >= 1 AndAlso player.PeakMeterLeft.ValueDB > -10, 30), "the music did not start")
+        Dim playNow = Sub() GetType(ZonePlayer).GetMethod("PlayExactItemNow", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(player,
+                          {NonMusicItems.Select_Message(message), New Database.Model.ExactTimedEvent With {.fk_message_id = message, .background_fade_dB = -30, .pad_message_seconds = 0.5}})
+
+        ' The zone's mixer is gone for a moment, so it refuses the first item.
+        Dim mixer = GetType(ZonePlayer).GetField("_outputMixerHandle", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim handle = mixer.GetValue(player)
+        mixer.SetValue(player, 0)
+        playNow()
+        mixer.SetValue(player, handle)
+
+        ' The next one, a second later, plays over the held-down music.
+        WaitFor(Function() False, 1.0)
+        playNow()
+        WaitFor(Function() False, 1.0)
+        Dim levels As New List(Of Double)
+        WaitFor(Function()
+                    levels.Add(player.PeakMeterLeft.ValueDB)
+                    Return False
+                End Function, 0.9)
+        Assert.InRange(levels.Max(), -40, -12)
+    End Sub
+
+    <Fact>
     Public Sub ImportedCommercialGoesToTheTopOfThePlaylistAndIsWithdrawn()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
