@@ -205,6 +205,7 @@ Partial Public Class ZonePlayer
         _logger.Info("Zone {0}, StartPlayback has completed successfully", ZoneId)
         _haltTimer = False
         _inStartPlayback = False
+        Return True
     End Function
 
     ''' <summary>
