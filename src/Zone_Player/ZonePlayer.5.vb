@@ -314,7 +314,10 @@ Partial Public Class ZonePlayer
     Private Sub InitPlayer()
         If DesignMode Then Return
 
-        LoadSettings()
+        If Not LoadSettings() Then
+            _logger.Error("Zone {0}, no settings were found, the player is not initialised", ZoneId)
+            Return
+        End If
 
         _logger.Info($"Zone {_zoneSettings.Zone_Number}, Initialize player")
 
