@@ -197,9 +197,9 @@ Partial Public Class ZonePlayer
     Public Sub SyncChannelStall(handle As Integer, channel As Integer, data As Integer,
                                 user As IntPtr)
 
-        ' Only a data value of 1 is acted on. Any other value returns without logging or
+        ' Only a stall (data 0) is acted on. The resumption (data 1) returns without logging or
         ' advancing.
-        If data <> 1 Then
+        If data <> 0 Then
             Exit Sub
         End If
         _logger.Error("Machine {0}, Channel {1} has stalled!!!!", ZoneId, channel)
