@@ -205,6 +205,7 @@ Partial Public Class ZonePlayer
         _logger.Info("Zone {0}, StartPlayback has completed successfully", ZoneId)
         _haltTimer = False
         _inStartPlayback = False
+        Return True
     End Function
 
     ''' <summary>
@@ -589,6 +590,8 @@ Partial Public Class ZonePlayer
             _exactdBDip = exactEvent.background_fade_dB
 
         Else
+            ' Freeing the refused stream fires its free sync, which clears _exactHandle.
+            Bass.BASS_StreamFree(audioHandle)
             Exit Sub
         End If
         ' The duck lasts the item's played length, mix cue minus start cue.

@@ -245,6 +245,39 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub ExactTimeItemTheMixerRefusesLeavesTheNextOnePlaying()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
+        Dim category As Guid = Guid.NewGuid(), message As Guid = Guid.NewGuid()
+        Exec("INSERT INTO message_categories (Id, Name, VolumeOffset) VALUES (@Id, 'Announcements', 0)", "@Id", category)
+        MakeWav("announcement.wav", 2, 0.05)
+        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Announcement', 'announcement.wav', 0, 2)",
+             "@Id", message, "@Category", category)
+        Dim player = OpenPlayers().Single()
+        Assert.True(WaitFor(Function() Plays(zone).Count >= 1 AndAlso player.PeakMeterLeft.ValueDB > -10, 30), "the music did not start")
+        Dim playNow = Sub() GetType(ZonePlayer).GetMethod("PlayExactItemNow", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(player,
+                          {NonMusicItems.Select_Message(message), New Database.Model.ExactTimedEvent With {.fk_message_id = message, .background_fade_dB = -30, .pad_message_seconds = 0.5}})
+
+        ' The zone's mixer is gone for a moment, so it refuses the first item.
+        Dim mixer = GetType(ZonePlayer).GetField("_outputMixerHandle", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim handle = mixer.GetValue(player)
+        mixer.SetValue(player, 0)
+        playNow()
+        mixer.SetValue(player, handle)
+
+        ' The next one, a second later, plays over the held-down music.
+        WaitFor(Function() False, 1.0)
+        playNow()
+        WaitFor(Function() False, 1.0)
+        Dim levels As New List(Of Double)
+        WaitFor(Function()
+                    levels.Add(player.PeakMeterLeft.ValueDB)
+                    Return False
+                End Function, 0.9)
+        Assert.InRange(levels.Max(), -40, -12)
+    End Sub
+
+    <Fact>
     Public Sub ImportedCommercialGoesToTheTopOfThePlaylistAndIsWithdrawn()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
@@ -273,6 +306,22 @@ Public Class ZonePlayerTests
     End Sub
 
     <Fact>
+    Public Sub CommercialForOneZoneGoesToThatZoneOnly()
+        TestLicence.Accept(2)
+        Dim zone1 = NewZone(1), zone2 = NewZone(2)
+        Dim category As Guid = Guid.NewGuid(), audio As String = "advert-" & zone2.ToString("N") & ".wav"
+        Exec("INSERT INTO message_categories (Id, Name) VALUES (@Id, 'Imports')", "@Id", category)
+        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Advert', @File, 0, 1)",
+             "@Id", Guid.NewGuid(), "@Category", category, "@File", audio)
+        Dim players = OpenPlayers()
+
+        _players.Insert_Commercial_To_Top(zone2, audio)
+
+        Assert.Equal("Advert", PlaylistTitles(players.Single(Function(p) p.ZoneId = zone2))(0))
+        Assert.DoesNotContain("Advert", PlaylistTitles(players.Single(Function(p) p.ZoneId = zone1)))
+    End Sub
+
+    <Fact>
     Public Sub ChannelListShowsOneClickableRowPerChannel()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("Lobby Song", 1.5)))
@@ -295,6 +344,22 @@ Public Class ZonePlayerTests
             GetType(DataGridView).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {press})
         Next
         Assert.Equal(CStr(setList.Cells(view.DisplayedRowCount(False) - 1, "Name").Value), player.lblSetTitle.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ConditionWithNoMusicItemToTestOrNoContainsArgumentDoesNotApply()
+        Dim player As New ZonePlayer
+        Dim category As Guid? = Guid.NewGuid()
+        ' A song, then a message on the next song's artist with no song after it, then a message
+        ' on whether the song before's title contains an argument that was never given.
+        GetType(ZonePlayer).GetField("_playlist", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(player, New List(Of Database.Models.WheelSpoke) From {
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = Guid.Empty, .Title = "Love Song", .Artist1 = "Band"},
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = category, .ConditionColumn = "Artist 1", .ConditionOperator = 0S, .ConditionArgs = "Band", .ConditionPrevious = False},
+            New Database.Models.WheelSpoke With {.fk_message_categories_id = category, .ConditionColumn = "Title", .ConditionOperator = 4S, .ConditionPrevious = True}})
+        Dim evaluate = GetType(ZonePlayer).GetMethod("EvaluateContent", BindingFlags.Instance Or BindingFlags.NonPublic)
+
+        Assert.False(CBool(evaluate.Invoke(player, {1})))
+        Assert.False(CBool(evaluate.Invoke(player, {2})))
     End Sub
 
     <Fact>
