@@ -108,7 +108,7 @@ Public Class frmMDI
         If Not frmSplash Is Nothing Then
             If frmSplash.InvokeRequired Then
                 Dim d As SetTextCallback = New SetTextCallback(AddressOf UpdateSpashMessage)
-                Me.Invoke(d, New Object() {frmSplash, Text})
+                frmSplash.Invoke(d, New Object() {frmSplash, Text})
             Else
                 frmSplash.UpdateStatus = Text
             End If
@@ -565,7 +565,7 @@ Public Class frmMDI
     ''' Clearing the reference lets the next remote StartPlayback open a player.
     ''' </summary>
     Private Sub OverrideFormClosed(sender As Object, e As FormClosedEventArgs)
-        If Not _frmActiveOverride Is Nothing Then
+        If sender Is _frmActiveOverride Then
             _frmActiveOverride.Dispose()
             _frmActiveOverride = Nothing
         End If

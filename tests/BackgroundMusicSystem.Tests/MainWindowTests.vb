@@ -171,6 +171,23 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
+    ''' Two override players opened from the toolbar: closing the first leaves the second open.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingOneOverridePlayerLeavesTheOtherOpen()
+        Dim window = OpenMainWindow()
+        window.ToolStripButton1.PerformClick()
+        window.ToolStripButton1.PerformClick()
+        Dim players = Application.OpenForms.OfType(Of frmOverridePlayer)().ToList()
+        Assert.Equal(2, players.Count)
+
+        players(0).Close()
+        Assert.True(players(0).IsDisposed)
+        Assert.False(players(1).IsDisposed)
+        players(1).Close()
+    End Sub
+
+    ''' <summary>
     ''' Settings: a value edited in the settings grid is written to the program's settings when the
     ''' window closes, and the main window then offers to reset the players.
     ''' </summary>
