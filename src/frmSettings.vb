@@ -418,9 +418,10 @@ Public Class frmSettings
             My.Settings.studioIntroDB = .Cells("intro", 1).Value
             My.Settings.studioOutroDB = .Cells("outro", 1).Value
             My.Settings.Override_Player_Offset = .Cells("override_db", 1).Value
-            ' Guid.Parse throws for text that is not a GUID. The save stops here: the settings
-            ' after this line are not assigned and My.Settings.Save is not reached.
-            My.Settings.EndPointCode = Guid.Parse(.Cells("apikey", 1).Value)
+            ' Text that is not a GUID leaves the stored key as it was; the other settings are
+            ' still saved.
+            Dim apiKey As Guid
+            If Guid.TryParse(.Cells("apikey", 1).Value, apiKey) Then My.Settings.EndPointCode = apiKey
             ' This is stored encrypted and decrypted again in LoadSettings. The two calls must
             ' stay a matching pair.
             My.Settings.SecretKey = Encrypt.EncryptData(.Cells("secretkey", 1).Value)
@@ -886,8 +887,6 @@ Public Class frmSettings
 
     Private Sub Show_VST_Editor(vstEffectFile As String)
 
-        Stop
-
         ' 1. Init the VST addon
         BassVst.LoadMe() 'needs to be called only once
 
@@ -934,7 +933,6 @@ Public Class frmSettings
                         ' access violation here is caught and logged.
                         BassVst.BASS_VST_EmbedEditor(vstHandle, IntPtr.Zero)
                     Catch ex As AccessViolationException
-                        Stop
                         _logger.Error(ex)
                     End Try
 
@@ -1058,7 +1056,6 @@ Public Class frmSettings
                         Try
                             iGridZones.FillWithData(dbCommand, True)
                         Catch ex As Exception
-                            Stop
                             _logger.Error(ex)
                         End Try
 
@@ -1277,7 +1274,8 @@ Public Class frmSettings
     End Sub
 
     Private Sub ButtonSaveZoneConfig_Click(sender As Object, e As EventArgs) Handles ButtonSaveZoneConfig.Click
-        SaveZoneSettings()
+        ' Until a zone is chosen in the list there are no zone settings to save.
+        If mSettings IsNot Nothing Then SaveZoneSettings()
     End Sub
 
     Private Sub comboDevices_SelectedItemChanged(sender As Object, e As iGSelectedItemChangedEventArgs) Handles comboDevices.SelectedItemChanged

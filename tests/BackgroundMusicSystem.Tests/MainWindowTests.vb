@@ -222,6 +222,26 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
+    ''' Settings: an API key typed that is not a GUID keeps the stored key, and the other edited
+    ''' values are still saved when the window closes.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsWithAnApiKeyThatIsNoGuidSavesTheOtherValues()
+        Dim proxy As String = "proxy-" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".test"
+        Dim key = BackgroundMusicSystem.My.MySettings.Default.EndPointCode
+        Using settings As New frmSettings
+            settings.Show()
+            Dim rowOf = Function(name As String) Enumerable.Range(0, settings.IGrid1.Rows.Count).First(Function(i) settings.IGrid1.Rows(i).Key = name)
+            EditCell(settings.IGrid1, rowOf("apikey"), "Setting", "site key")
+            EditCell(settings.IGrid1, rowOf("proxyserver"), "Setting", proxy)
+            settings.Close()
+        End Using
+
+        Assert.Equal(proxy, BackgroundMusicSystem.My.MySettings.Default.ProxyHost)
+        Assert.Equal(key, BackgroundMusicSystem.My.MySettings.Default.EndPointCode)
+    End Sub
+
+    ''' <summary>
     ''' Manage Users: a user added and given a right straight away, without choosing them in the
     ''' list first, is one account that has the right and can log in.
     ''' </summary>
@@ -331,6 +351,17 @@ Public Class MainWindowTests
             End Using
             Assert.Null(mixins.Cells(mixins.Rows.Count - 1, "fk_channel_id").Value)
             Assert.Equal(0, Rows("SELECT id FROM seasonal_mixins WHERE fk_zone_id = @Id", "@Id", zone).Rows.Count)
+        End Using
+    End Sub
+
+    ''' <summary>Settings' zone tab: Save Zone Config before any zone is chosen saves nothing and fails nothing.</summary>
+    <Fact>
+    Public Sub ZoneTabSaveBeforeAZoneIsChosenDoesNothing()
+        Using settings As New frmSettings
+            settings.Show()
+            settings.TabControl1.SelectedTab = settings.TabPage2
+            settings.ButtonSaveZoneConfig.PerformClick()
+            Assert.Equal(0, settings.IGridZoneConfig.Rows.Count)
         End Using
     End Sub
 
