@@ -33,19 +33,24 @@ Public Class frmAudit
             Using Connection As New SqlClient.SqlConnection
                 If Open_Database_Connection(Connection) Then
                     Using ExportCommand = New SqlCommand(strQuery, Connection)
-                        ' BETWEEN includes both ends, and the picker values carry a time of day,
-                        ' so plays are matched against full timestamps.
-                        ExportCommand.Parameters.AddWithValue("@start", DateTimePickerStart.Value)
-                        ExportCommand.Parameters.AddWithValue("@finish", DateTimePickerEnd.Value)
+                        ' BETWEEN includes both ends, and the pickers carry a time of day: the range
+                        ' runs from the start day's midnight to the end day's last datetime instant
+                        ' (3 ms before the next midnight), so both days are whole.
+                        ExportCommand.Parameters.AddWithValue("@start", DateTimePickerStart.Value.Date)
+                        ExportCommand.Parameters.AddWithValue("@finish", DateTimePickerEnd.Value.Date.AddDays(1).AddMilliseconds(-3))
                         ExportCommand.Parameters.AddWithValue("@zone", Zone_Id)
 
                         Using da = New SqlDataAdapter(ExportCommand)
                             Using data = New DataSet
                                 da.Fill(data)
-                                ' When the query returns no rows, no CSV file is written.
+                                ' When the query returns no rows, no CSV file is written and no export
+                                ' is reported.
                                 If data.Tables(0).Rows.Count > 0 Then
                                     Try
                                         CommonEngine.DataTableToCsv(data.Tables(0), strFilePath, ","c)
+                                        MsgBox(String.Format("CSV has been exported to {0}", strFilePath),
+                                               MsgBoxStyle.OkOnly + MsgBoxStyle.Information,
+                                               "Export complete")
                                     Catch ex As Exception
                                         MsgBox(ex.Message)
                                     End Try
@@ -57,10 +62,6 @@ Public Class frmAudit
             End Using
 
             ButtonExport.Enabled = True
-
-            MsgBox(String.Format("CSV has been exported to {0}", strFilePath),
-                   MsgBoxStyle.OkOnly + MsgBoxStyle.Information,
-                   "Export complete")
         End If
     End Sub
 

@@ -614,4 +614,53 @@ Public Class ContentTests
         Assert.All(lines, Sub(l) Assert.EndsWith(",Audit zone", l))
     End Sub
 
+    ''' <summary>
+    ''' The audit dates are whole days, whatever time of day the pickers hold: a play just after
+    ''' midnight on the start day and one late on the end day are both exported.
+    ''' </summary>
+    <Fact>
+    Public Sub AuditExportTakesTheWholeStartAndEndDays()
+        Dim zoneId = NewZone(77, "Audit day zone")
+        Dim song = AddSong("Night Owl", "Rae")
+        Dim day As Date = Today.AddDays(-10)
+        For Each played In {day.AddMinutes(30), day.AddDays(1).AddHours(23)}
+            Exec("INSERT INTO song_history (Id, fk_song_id, fk_zone_id, playdate) VALUES (@Id, @Song, @Zone, @Played)",
+                 "@Id", Guid.NewGuid(), "@Song", song, "@Zone", zoneId, "@Played", played)
+        Next
+
+        Dim csv As String = Path.Combine(_sourceFolder, "days.csv")
+        Using audit As New frmAudit
+            audit.Show()
+            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
+            audit.DateTimePickerStart.Value = day.AddHours(12)
+            audit.DateTimePickerEnd.Value = day.AddDays(1).AddHours(12)
+            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
+                audit.ButtonExport.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            audit.Close()
+        End Using
+
+        Assert.Equal(2, File.ReadAllLines(csv).Length)
+    End Sub
+
+    ''' <summary>Dates with no plays in the zone write no file and report no export.</summary>
+    <Fact>
+    Public Sub AuditExportWithoutPlaysReportsNoExport()
+        Dim zoneId = NewZone(78, "Quiet zone")
+        Dim csv As String = Path.Combine(_sourceFolder, "quiet.csv")
+        Using audit As New frmAudit
+            audit.Show()
+            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
+            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
+                audit.ButtonExport.PerformClick()
+                Pump(200)
+                Assert.Equal(1, answers.Unanswered)
+            End Using
+            audit.Close()
+        End Using
+
+        Assert.False(File.Exists(csv))
+    End Sub
+
 End Class
