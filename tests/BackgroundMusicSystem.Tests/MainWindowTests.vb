@@ -176,6 +176,23 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
+    ''' Two override players opened from the toolbar: closing the first leaves the second open.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingOneOverridePlayerLeavesTheOtherOpen()
+        Dim window = OpenMainWindow()
+        window.ToolStripButton1.PerformClick()
+        window.ToolStripButton1.PerformClick()
+        Dim players = Application.OpenForms.OfType(Of frmOverridePlayer)().ToList()
+        Assert.Equal(2, players.Count)
+
+        players(0).Close()
+        Assert.True(players(0).IsDisposed)
+        Assert.False(players(1).IsDisposed)
+        players(1).Close()
+    End Sub
+
+    ''' <summary>
     ''' Settings: a value edited in the settings grid is written to the program's settings when the
     ''' window closes, and the main window then offers to reset the players.
     ''' </summary>
@@ -207,6 +224,26 @@ Public Class MainWindowTests
         Assert.True(players.IsDisposed)
         Assert.False(window.ZonePlayerForm.IsDisposed)
         Assert.Equal(_fixture.ConnectionString, BackgroundMusicSystem.My.MySettings.Default.Database_Connection_String)
+    End Sub
+
+    ''' <summary>
+    ''' Settings: an API key typed that is not a GUID keeps the stored key, and the other edited
+    ''' values are still saved when the window closes.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsWithAnApiKeyThatIsNoGuidSavesTheOtherValues()
+        Dim proxy As String = "proxy-" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".test"
+        Dim key = BackgroundMusicSystem.My.MySettings.Default.EndPointCode
+        Using settings As New frmSettings
+            settings.Show()
+            Dim rowOf = Function(name As String) Enumerable.Range(0, settings.IGrid1.Rows.Count).First(Function(i) settings.IGrid1.Rows(i).Key = name)
+            EditCell(settings.IGrid1, rowOf("apikey"), "Setting", "site key")
+            EditCell(settings.IGrid1, rowOf("proxyserver"), "Setting", proxy)
+            settings.Close()
+        End Using
+
+        Assert.Equal(proxy, BackgroundMusicSystem.My.MySettings.Default.ProxyHost)
+        Assert.Equal(key, BackgroundMusicSystem.My.MySettings.Default.EndPointCode)
     End Sub
 
     ''' <summary>
@@ -323,6 +360,17 @@ Public Class MainWindowTests
             End Using
             Assert.Null(mixins.Cells(mixins.Rows.Count - 1, "fk_channel_id").Value)
             Assert.Equal(0, Rows("SELECT id FROM seasonal_mixins WHERE fk_zone_id = @Id", "@Id", zone).Rows.Count)
+        End Using
+    End Sub
+
+    ''' <summary>Settings' zone tab: Save Zone Config before any zone is chosen saves nothing and fails nothing.</summary>
+    <Fact>
+    Public Sub ZoneTabSaveBeforeAZoneIsChosenDoesNothing()
+        Using settings As New frmSettings
+            settings.Show()
+            settings.TabControl1.SelectedTab = settings.TabPage2
+            settings.ButtonSaveZoneConfig.PerformClick()
+            Assert.Equal(0, settings.IGridZoneConfig.Rows.Count)
         End Using
     End Sub
 
