@@ -75,7 +75,14 @@ Public Class MonitorFolder
 
     Private Sub ImportFile(importFilePath As String)
         If File.Exists(importFilePath) Then
-            Dim jsonData = File.ReadAllText(importFilePath)
+            ' A description still held open by its writer is read again on the next pass.
+            Dim jsonData As String
+            Try
+                jsonData = File.ReadAllText(importFilePath)
+            Catch ex As Exception
+                _logger.Error(ex)
+                Exit Sub
+            End Try
             Dim importItem = ParseJson(jsonData)
             ' Malformed JSON gives Nothing, and the description is left in place.
             If importItem IsNot Nothing Then

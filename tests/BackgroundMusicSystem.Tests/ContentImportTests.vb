@@ -72,4 +72,16 @@ Public Class ContentImportTests
         Directory.Delete(importFolder, True)
     End Sub
 
+    <Fact>
+    Public Sub DescriptionStillHeldByItsWriterIsLeftForTheNextPass()
+        Dim importFolder As String = NewFolder("import")
+        Dim description As String = Path.Combine(importFolder, "spot.mxf")
+        Dim monitor As New Import.MonitorFolder With {.AudioFolder = _audioFolder, .FolderPath = importFolder}
+        Using writer As New FileStream(description, FileMode.Create, FileAccess.Write, FileShare.None)
+            CallPrivate(monitor, "ImportFile", description)
+        End Using
+        Assert.True(File.Exists(description))
+        Directory.Delete(importFolder, True)
+    End Sub
+
 End Class
