@@ -13,6 +13,8 @@ Public Class Downloader
     Public Property AudioFolder As String
     Public Property URL As String
     Public Property Filename As String
+    ' Set by the completion handlers when the request fails, is cancelled or can't be saved.
+    Private _downloadError As Exception
 
     Public Function DownloadFile() As Boolean
         ' Downloads the specfified file and notifies the callback on completion
@@ -49,6 +51,11 @@ Public Class Downloader
                     ' sync.
                     Threading.Monitor.Wait(sync)
                 End SyncLock
+                ' A failed download goes to the catches below, and no file is written.
+                If _downloadError IsNot Nothing Then
+                    IO.File.Delete(targetDownloadFile)
+                    Throw _downloadError
+                End If
                 ' Only the temp file branch is processed here, because the stream branch already
                 ' wrote targetFile in OpenReadComplete.
                 If My.Settings.EncryptionType = AudioEncryptionType.None Then
@@ -70,6 +77,7 @@ Public Class Downloader
     End Function
 
     Private Sub OpenReadComplete(sender As System.Object, e As System.Net.OpenReadCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then _downloadError = If(e.Error, New OperationCanceledException)
         If e.Error IsNot Nothing Then
             If GetHttpStatusCode(e.Error) = HttpStatusCode.NotFound Then
             End If
@@ -78,7 +86,7 @@ Public Class Downloader
             ' Now that the resource is here we can encrypt it and save to disk.
 
             Dim targetFile As String = IO.Path.Combine(AudioFolder, Filename)
-            EncryptionTools.SaveStreamToEncryptedFile(e.Result, targetFile)
+            If Not EncryptionTools.SaveStreamToEncryptedFile(e.Result, targetFile) Then _downloadError = New IO.IOException("Saving " & targetFile & " failed")
 
         End If
         ' Pulse on every outcome, including errors and cancellation, or DownloadFile stays blocked
@@ -89,6 +97,7 @@ Public Class Downloader
     End Sub
 
     Private Sub DownloadCompleted(sender As Object, e As AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then _downloadError = If(e.Error, New OperationCanceledException)
         SyncLock e.UserState
             Threading.Monitor.Pulse(e.UserState)
         End SyncLock

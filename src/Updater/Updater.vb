@@ -175,8 +175,7 @@ Public Class Updater
 
         Dim download As New Downloader With {.AudioFolder = AudioFolder, .URL = url, .Filename = filename}
         AddHandler download.DownloadFileProgress, Sub(file, percent) RaiseEvent DownloadingFile(file, percent, total)
-        ' DownloadFile also answers True when the request failed (leaving an empty file), so the
-        ' file is checked against the server's checksum.
+        ' The downloaded file is also checked against the server's checksum.
         If Not download.DownloadFile() OrElse getFileMd5(target) <> checksum Then Throw New IOException("Download of " & filename & " failed")
     End Sub
 

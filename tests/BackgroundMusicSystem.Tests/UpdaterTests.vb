@@ -74,6 +74,31 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub FailedDownloadAnswersFalseAndWritesNoFile()
+        Dim settings = Global.BackgroundMusicSystem.My.MySettings.Default
+        Dim previous = settings.EncryptionType
+        Dim url As String
+        Using web As New WebClient
+            web.Headers("X-Secret-Key") = _secretKey.ToString()
+            url = JsonConvert.DeserializeObject(Of List(Of Content.Song))(web.DownloadString(_endPoint & "sites/" & _siteId.ToString() & "/songs"))(0).PresignedURL
+        End Using
+        Try
+            ' A file the server doesn't have, in both the plain and the encrypted way.
+            For Each encryption As Byte In {0, 1}
+                settings.EncryptionType = encryption
+                Dim missing As New Global.BackgroundMusicSystem.Updater.Downloader With {.AudioFolder = _audioFolder, .URL = url.Replace(_songs(0).AudioFileName, "missing.wav"), .Filename = "missing.wav"}
+                Assert.False(missing.DownloadFile())
+                Assert.False(File.Exists(Path.Combine(_audioFolder, "missing.wav")))
+            Next
+            ' A file that can't be saved: its folder is gone.
+            Dim unsaved As New Global.BackgroundMusicSystem.Updater.Downloader With {.AudioFolder = Path.Combine(_audioFolder, "gone"), .URL = url, .Filename = _songs(0).AudioFileName}
+            Assert.False(unsaved.DownloadFile())
+        Finally
+            settings.EncryptionType = previous
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ScheduledUpdateWithAWrongSecretKeyChangesNothingAndIsLogged()
         Dim songsBefore As Object = Scalar("SELECT COUNT(*) FROM songs")
         Dim scheduleBefore As Object = Scalar("SELECT COUNT(*) FROM schedule")
