@@ -297,38 +297,41 @@ Public Class MessageLibrary
             ' get all rows for deletion
             ' run database command and delete the SQL entries
             ' run file deletion
-            Dim con As New SqlConnection
-            If DatabaseConnection.Open_Database_Connection(con) Then
-                Dim transaction As SqlTransaction = con.BeginTransaction()
-                For Each row As iGRow In IGrid1.SelectedRows
-                    ' The file name is read before the DELETE runs, because the record is gone
-                    ' afterwards. Cells(0) is the hidden Id column, since it is the first column
-                    ' added.
-                    Dim filename As String = NonMusicItems.Select_Message(CType(row.Cells(0).Value, Guid)).AudioFilename
-                    Dim sSql As String = "DELETE FROM messages WHERE Id = @id"
-                    Dim com As New SqlCommand(sSql, con, transaction)
-                    com.Parameters.Add(New SqlParameter("@id", row.Cells("Id").Value))
-                    Try
-                        com.ExecuteNonQuery()
-                    Catch ex As Exception
-                        Logger.Error(ex)
-                    End Try
-                    ' collect files which need to be deleted (after successful db deletion)
-                    Try
-                        ' Only the encrypted master copy is deleted, and it goes to the Recycle
-                        ' Bin. The file the clip was imported from is left alone.
-                        FileIO.FileSystem.DeleteFile(Path.Combine(FileLocator.Find_Master_Folder(), filename), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
-                    Catch ex As Exception
-                        Logger.Error(ex)
-                    End Try
-                    rowlist.Add(row.Index)
-                Next
+            Using con As New SqlConnection
+                If DatabaseConnection.Open_Database_Connection(con) Then
+                    Dim transaction As SqlTransaction = con.BeginTransaction()
+                    For Each row As iGRow In IGrid1.SelectedRows
+                        ' The file name is read before the DELETE runs, because the record is gone
+                        ' afterwards. Cells(0) is the hidden Id column, since it is the first column
+                        ' added.
+                        Dim filename As String = NonMusicItems.Select_Message(CType(row.Cells(0).Value, Guid)).AudioFilename
+                        Dim sSql As String = "DELETE FROM messages WHERE Id = @id"
+                        Dim com As New SqlCommand(sSql, con, transaction)
+                        com.Parameters.Add(New SqlParameter("@id", row.Cells("Id").Value))
+                        Try
+                            com.ExecuteNonQuery()
+                        Catch ex As Exception
+                            Logger.Error(ex)
+                            ' The clip stays: its file and grid row are kept with its record.
+                            Continue For
+                        End Try
+                        ' collect files which need to be deleted (after successful db deletion)
+                        Try
+                            ' Only the encrypted master copy is deleted, and it goes to the Recycle
+                            ' Bin. The file the clip was imported from is left alone.
+                            FileIO.FileSystem.DeleteFile(Path.Combine(FileLocator.Find_Master_Folder(), filename), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                        Catch ex As Exception
+                            Logger.Error(ex)
+                        End Try
+                        rowlist.Add(row.Index)
+                    Next
 
-                ' success ... as much as possible
-                transaction.Commit()
+                    ' success ... as much as possible
+                    transaction.Commit()
 
-                con.Close()
-            End If
+                    con.Close()
+                End If
+            End Using
 
             Dim dRemoved As Integer = 0
             For Each index As Integer In rowlist
