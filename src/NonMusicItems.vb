@@ -371,7 +371,7 @@ Module NonMusicItems
                         cm.Parameters.AddWithValue("@cueMarkerStart", cueMarkerStart)
                         cm.Parameters.AddWithValue("@levelReference", levelReference)
                         cm.Parameters.AddWithValue("@todStart", hhmmssToDbTime(message.StartTime))
-                        cm.Parameters.AddWithValue("@todEnd", hhmmssToDbTime(message.EndTime))
+                        cm.Parameters.AddWithValue("@todEnd", hhmmssToDbTime(message.EndTime, 2359))
                         cm.Parameters.AddWithValue("@AudioChecksum", GalmedexTools.getFileMd5(File_Handling.FileLocator.Find_File(message.AudioFilename)))
                         cm.Parameters.AddWithValue("@targetPlaysPerDay", message.TargetPlaysPerDay)
                         cm.Parameters.AddWithValue("@minimumSeperationMinutes", message.MinimumSeparationMinutes)
@@ -459,16 +459,16 @@ Module NonMusicItems
         End Try
     End Function
 
-    Private Function hhmmssToDbTime(hhmmss As String) As Integer
+    Private Function hhmmssToDbTime(hhmmss As String, Optional unparsed As Integer = 0) As Integer
         Try
             Dim span As TimeSpan = TimeSpan.Parse(hhmmss)
             ' Seconds and days are dropped: "14:05:30" becomes 1405, the same HHmm form the query
             ' compares against.
             Return Convert.ToInt32(String.Format("{0:00}{1:00}", span.Hours, span.Minutes))
         Catch ex As Exception
-            Debugger.Break()
-            ' An unparsable time becomes 0, which is midnight in the HHmm comparisons.
-            Return 0
+            ' A missing or unparsable time becomes unparsed: 0 (midnight) for a start, 2359 for an
+            ' end, so the message is not shut out of the day.
+            Return unparsed
         End Try
     End Function
 
