@@ -20,28 +20,29 @@ Module TrackArtwork
         'NOTE: TAGLIB-SHARP can deal with a stream instead of a file. This might be an option in future
         '      rather than decrypting to disk
 
+        ' TagLib tells the format by the extension, which the .tmp copy lacks, so it is taken from
+        ' the track's own name.
+        Dim mimeType As String = "taglib/" & Path.GetExtension(Filename).TrimStart("."c).ToLower()
         Dim DecryptFilename As String = System.IO.Path.GetTempFileName()
-        If Encrypted = True Then
-            System.IO.File.Copy(Filename, DecryptFilename, True)
-            AudioEncryption.EncryptFile(DecryptFilename)
-            Filename = DecryptFilename
-        End If
-
         Try
+            If Encrypted = True Then
+                System.IO.File.Copy(Filename, DecryptFilename, True)
+                AudioEncryption.EncryptFile(DecryptFilename)
+                Filename = DecryptFilename
+            End If
+
             Dim f As TagLib.File
-            f = TagLib.File.Create(Filename)
+            f = TagLib.File.Create(Filename, mimeType, TagLib.ReadStyle.Average)
 
             If f.Tag.Pictures.Count = 0 Then
                 'No pictures
 
             Else
-                ' Only the first picture is used. The temp file is deleted here because the Return
-                ' skips the cleanup below.
+                ' Only the first picture is used. Its stream stays open, as GDI+ reads from it for
+                ' the bitmap's whole life.
                 For Each p In f.Tag.Pictures
                     Dim oStream As New MemoryStream(p.Data.Data)
                     Dim bmp As New Bitmap(oStream)
-                    oStream.Close()
-                    File.Delete(DecryptFilename)
                     Return bmp
                 Next
             End If
@@ -50,9 +51,10 @@ Module TrackArtwork
             'Incorrectly uploaded file
         Catch ex As TagLib.UnsupportedFormatException
 
+        Finally
+            ' The temp file may hold decrypted audio, so it goes on every way out.
+            File.Delete(DecryptFilename)
         End Try
-
-        File.Delete(DecryptFilename)
 
         Return Nothing
 

@@ -62,6 +62,24 @@ Public Class AudioTests
     End Sub
 
     <Fact>
+    Public Sub ArtworkOfALibraryCopyIsRead()
+        ' A library copy, stored bit-inverted, with a picture in its tag.
+        Dim track = WriteWav(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".wav"), {0.1, 0.5})
+        Try
+            Using picture As New MemoryStream, image As New Drawing.Bitmap(4, 3), tagged = TagLib.File.Create(track)
+                image.Save(picture, Drawing.Imaging.ImageFormat.Png)
+                tagged.Tag.Pictures = {New TagLib.Picture(New TagLib.ByteVector(picture.ToArray()))}
+                tagged.Save()
+            End Using
+            AudioEncryption.EncryptFile(track)
+
+            Assert.Equal(New Drawing.Size(4, 3), TrackArtwork.LoadAndDisplayTrackGraphic(track, True).Size)
+        Finally
+            File.Delete(track)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UnreadableFileKeepsCuePointsAndReleasesTheFile()
         Dim mp3 = Path.GetTempFileName()
         Dim song = WriteWav(Path.GetTempFileName(), {1.0, 0}, {1.0, 0.8}, {0.25, 0})
