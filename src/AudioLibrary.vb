@@ -126,7 +126,7 @@ Public Class AudioLibrary
 
     End Sub
     ''' <summary>
-    ''' Splits at the first "-" and the first ".", so "Foo - Bar.mp3" gives sTitle "Foo" and sArtist
+    ''' Splits at the first "-" and the last ".", so "Foo - Bar.mp3" gives sArtist "Foo" and sTitle
     ''' "Bar". With no "-", Substring gets length -1 and throws. The catch then uses the whole file
     ''' name as title and leaves sArtist as passed in.
     ''' </summary>
@@ -136,8 +136,8 @@ Public Class AudioLibrary
             Dim sSongName As String
             sSongName = System.IO.Path.GetFileName(sFilename)
 
-            sTitle = sSongName.Substring(0, sSongName.IndexOf("-"))
-            sArtist = sSongName.Substring(sSongName.IndexOf("-") + 1, sSongName.IndexOf(".") - (sSongName.IndexOf("-") + 1))
+            sTitle = sSongName.Substring(sSongName.IndexOf("-") + 1, sSongName.LastIndexOf(".") - (sSongName.IndexOf("-") + 1))
+            sArtist = sSongName.Substring(0, sSongName.IndexOf("-"))
 
             sTitle = sTitle.Trim()
             sArtist = sArtist.Trim()
@@ -175,9 +175,14 @@ Public Class AudioLibrary
 
         'if the file is not in the update directory, make a copy
         If Not System.IO.Path.GetDirectoryName(sFilename) = My.Settings.updateBaseDirectory Then
-            ' File.Copy does not overwrite. If a file of the same name is already in the update
-            ' directory, this throws, and it is not caught in this method.
-            System.IO.File.Copy(sFilename, System.IO.Path.Combine(My.Settings.updateBaseDirectory, System.IO.Path.GetFileName(sFilename)))
+            ' File.Copy does not overwrite. A file of the same name already in the update
+            ' directory is kept, and this file is not imported.
+            Try
+                System.IO.File.Copy(sFilename, System.IO.Path.Combine(My.Settings.updateBaseDirectory, System.IO.Path.GetFileName(sFilename)))
+            Catch ex As Exception
+                Logger.Error(ex)
+                Exit Sub
+            End Try
             AudioEncryption.EncryptFile(System.IO.Path.Combine(My.Settings.updateBaseDirectory, System.IO.Path.GetFileName(sFilename)))
         End If
 
@@ -428,14 +433,14 @@ Public Class AudioLibrary
                             ' 0. The two must stay the same column.
                             oCmd.Parameters.Add(New SqlParameter("@song", igRow.Cells("Id").Value))
 
-                            ' A failed delete is only logged. The file is still recycled, the row
-                            ' is still removed from the grid, and the transaction is still
-                            ' committed.
+                            ' A failed delete is only logged, and the song's file and grid row
+                            ' are kept. The transaction is still committed.
                             Try
                                 oCmd.ExecuteNonQuery()
 
                             Catch ex As Exception
                                 Logger.Error(ex)
+                                Continue For
 
                             End Try
 

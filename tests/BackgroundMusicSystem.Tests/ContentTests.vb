@@ -267,7 +267,7 @@ Public Class ContentTests
 
     <Fact>
     Public Sub AddedSongFileIsFoundInView_SongsAndIsNotAddedTwice()
-        Dim wav = MakeWav(Path.Combine(_sourceFolder, "Harbour Lights - The Tide.wav"), 1)
+        Dim wav = MakeWav(Path.Combine(_sourceFolder, "Harbour Lights - The Tide Vol. 2.wav"), 1)
         ' The main window starts the audio engine before any library opens.
         CommonAudioFunctions.Init_Audio_Engine()
 
@@ -283,11 +283,12 @@ Public Class ContentTests
 
             Dim found = Rows("View_Songs", "@searchValue", "Harbour Lights")
             Assert.Equal(1, found.Rows.Count)
-            Assert.Equal("The Tide", found.Rows(0)("Artist1"))
-            Assert.Contains(library.IGrid1.Rows.Cast(Of iGRow)(), Function(r) Equals(r.Cells("Title").Value, "Harbour Lights"))
-            Assert.True(File.Exists(Path.Combine(_audioFolder, "Harbour Lights - The Tide.wav")))
+            ' An untagged file's name is read as "artist - title".
+            Assert.Equal("Harbour Lights", found.Rows(0)("Artist1"))
+            Assert.Contains(library.IGrid1.Rows.Cast(Of iGRow)(), Function(r) Equals(r.Cells("Title").Value, "The Tide Vol. 2"))
+            Assert.True(File.Exists(Path.Combine(_audioFolder, "Harbour Lights - The Tide Vol. 2.wav")))
             ' Cue points and gain come from the file's samples: a quarter second of silence at each end.
-            Dim song = Rows("SELECT CueMarkerStart, CueMarkerMix, LevelReference FROM songs WHERE Title = @Title", "@Title", "Harbour Lights").Rows(0)
+            Dim song = Rows("SELECT CueMarkerStart, CueMarkerMix, LevelReference FROM songs WHERE Title = @Title", "@Title", "The Tide Vol. 2").Rows(0)
             Assert.InRange(CDbl(song("CueMarkerStart")), 0.2, 0.3)
             Assert.InRange(CDbl(song("CueMarkerMix")), 0.7, 1.0)
             Assert.InRange(CDbl(song("LevelReference")), 2.5, 3.0)
@@ -299,6 +300,25 @@ Public Class ContentTests
             End Using
             Pump(300)
             Assert.Equal("iTunes Sync status: 3 files", library.StatusLabel1.Text)
+            library.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddedFileWhoseNameTheUpdateFolderHoldsIsSkipped()
+        ' The update folder holds a file of that name that the library has no row for.
+        Dim held As String = Path.Combine(_audioFolder, "Shore - Gulls.wav")
+        File.WriteAllText(held, "held")
+        Dim wav = MakeWav(Path.Combine(_sourceFolder, "Shore - Gulls.wav"), 1)
+        CommonAudioFunctions.Init_Audio_Engine()
+
+        Using library As New AudioLibrary
+            library.Show()
+            Using answers As New ModalAnswers(ChooseFile(library.OpenFileDialogImport, wav))
+                library.ToolStripButton2.PerformClick()
+            End Using
+            Assert.Equal("held", File.ReadAllText(held))
+            Assert.Equal(0, Rows("View_Songs", "@searchValue", "Gulls").Rows.Count)
             library.Close()
         End Using
     End Sub
