@@ -41,7 +41,7 @@ Module EncryptionTools
         'Save media content to an encrypted file
         Try
 
-            Using unencrypted_stream As FileStream = New FileStream(localFile, FileMode.OpenOrCreate)
+            Using unencrypted_stream As FileStream = New FileStream(localFile, FileMode.Create)
                 Using mediafile As XtsStream = New XtsStream(unencrypted_stream, RetrieveSecretKey())
                     contentStream.CopyTo(mediafile)
                 End Using

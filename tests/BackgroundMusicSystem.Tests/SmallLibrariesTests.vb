@@ -17,6 +17,12 @@ Public Class SmallLibrariesTests
                 stream.CopyTo(copy)
                 Assert.Equal(audio, copy.ToArray())
             End Using
+            ' A shorter file saved over it leaves none of the old bytes behind.
+            Assert.True(EncryptionTools.SaveStreamToEncryptedFile(New MemoryStream(audio, 0, 3000), path))
+            Using stream = EncryptionTools.OpenFileStream(path), copy As New MemoryStream
+                stream.CopyTo(copy)
+                Assert.Equal(audio.Take(3000), copy.ToArray())
+            End Using
         Finally
             settings.EncryptionType = previous
             File.Delete(path)
