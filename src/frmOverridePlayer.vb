@@ -630,8 +630,8 @@ Public Class frmOverridePlayer
         _logger.Debug("Starting playback")
 
         ' lHandleID alternates between the two decks: -1 on the first call gives 0, then 1, 0, 1
-        ' and so on. Every call flips it, including the recursive calls that skip a missing or
-        ' unreadable file.
+        ' and so on. A call that skips a missing or unreadable file flips it back before calling
+        ' itself, so the next file goes on the same deck and the other deck can finish its fade.
         If lHandleID = -1 Then
             lHandleID = 0
         ElseIf lHandleID = 0 Then
@@ -674,6 +674,7 @@ Public Class frmOverridePlayer
 
                 ' Skip to the next item
                 iPlaybackListIndex += 1
+                lHandleID = 1 - lHandleID
                 StartPlayback()
                 Exit Sub
             End If
@@ -743,6 +744,7 @@ Public Class frmOverridePlayer
             Else
                 ' Skip if there's a problem with the file
                 iPlaybackListIndex += 1
+                lHandleID = 1 - lHandleID
                 StartPlayback()
             End If
         End If

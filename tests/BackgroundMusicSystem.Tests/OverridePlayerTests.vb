@@ -75,6 +75,48 @@ Partial Public Class ZonePlayerTests
     End Sub
 
     ''' <summary>
+    ''' A song whose file is missing, met at a crossfade, is skipped without cutting off the song
+    ''' that is fading out.
+    ''' </summary>
+    <Fact>
+    Public Sub MissingSongAtACrossfadeLeavesTheFadingSongPlaying()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
+        Dim missing = NewSong("Gone", 2)
+        IO.File.Delete(Path.Combine(_folder, missing.ToString("N") & ".wav"))
+        Dim playlist As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
+        Dim songs = {NewSong("Alarm", 3, mix:=1, peak:=0.1), missing, NewSong("All Clear", 6, peak:=0.1)}
+        For position As Integer = 0 To 2
+            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
+                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", songs(position), "@Position", position)
+        Next
+        Dim player = OpenPlayers().Single()
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Try
+            GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            Dim overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            overridePlayer.UltraComboChannels.Value = playlist
+            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
+                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
+            Next
+            overridePlayer.btnLaunch.PerformClick()
+            Dim first As Integer = CType(GetType(frmOverridePlayer).GetField("lOutputHandle", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(overridePlayer), Integer())(0)
+
+            ' At its mix point (1 s) the first song fades out over 2 s while the third starts.
+            Assert.True(WaitFor(Function() overridePlayer.IGrid1.Rows(2).CellStyle.BackColor = Drawing.Color.Red, 5), "the third song did not start")
+            Assert.Equal(Un4seen.Bass.BASSActive.BASS_ACTIVE_PLAYING, Un4seen.Bass.Bass.BASS_ChannelIsActive(first))
+
+            overridePlayer.btnLaunch.PerformClick()
+            Assert.True(WaitFor(Function() overridePlayer.IsDisposed OrElse Not overridePlayer.Visible, 10), "the override did not close")
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Stopping the override brings the zone's music back at once; the song that was faded under the
     ''' override ends unheard and starts nothing, so the zone plays one song at a time again.
     ''' </summary>
