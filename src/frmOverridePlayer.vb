@@ -913,12 +913,13 @@ Public Class frmOverridePlayer
     End Sub
 
     ''' <summary>
-    ''' Only copy drops are taken, which is what StartDragCell and DragOver set. The new row carries
+    ''' Only copy drops are taken, which is what StartDragCell and DragOver set, and only over the
+    ''' rows: fDstIndex is -1 outside the cell area. The new row carries
     ''' just the song Id; SaveSet rewrites the playlist and reloads the grid to fill the other
     ''' columns.
     ''' </summary>
     Private Sub IGrid1_DragDrop(sender As Object, e As DragEventArgs) Handles IGrid1.DragDrop
-        If e.AllowedEffect = DragDropEffects.Copy Then
+        If e.AllowedEffect = DragDropEffects.Copy AndAlso fDstIndex >= 0 Then
             Dim songId As Guid = CType(e.Data.GetData(GetType(Guid)), Guid)
 
             IGrid1.PerformAction(iGActions.PasteCurrentItem)
@@ -1028,6 +1029,10 @@ Public Class frmOverridePlayer
 
         ' Do the actual dragdrop                
         IGrid1.DoDragDrop(songId, DragDropEffects.Copy)
+
+        ' A drag dropped elsewhere or cancelled put nothing back, so the grid shows the stored list
+        ' again (a drop on the rows has saved and reloaded it already)
+        loadOverridePlaylist(SelectedPlaybackChannel)
     End Sub
 
 

@@ -116,6 +116,32 @@ Partial Public Class ZonePlayerTests
         End Try
     End Sub
 
+    ''' <summary>A playlist row dropped on the grid's header leaves the playlist as it was.</summary>
+    <Fact>
+    Public Sub PlaylistRowDroppedOnTheHeaderLeavesTheList()
+        Dim playlist As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Drill " & playlist.ToString("N"))
+        Dim songs = {NewSong("Drill", 1), NewSong("All Clear", 1)}
+        For position As Integer = 0 To 1
+            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
+                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", songs(position), "@Position", position)
+        Next
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Using overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            overridePlayer.UltraComboChannels.Value = playlist
+            Dim grid = overridePlayer.IGrid1
+            Dim header = grid.PointToScreen(New Drawing.Point(10, 2))
+            Dim dragged As New DataObject(songs(1))
+            CallPrivate(grid, "OnDragOver", New DragEventArgs(dragged, 0, header.X, header.Y, DragDropEffects.Copy, DragDropEffects.None))
+            CallPrivate(grid, "OnDragDrop", New DragEventArgs(dragged, 0, header.X, header.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+
+            Assert.Equal(2, grid.Rows.Count)
+            Assert.Equal(2, Rows("SELECT id FROM override_channel_songs WHERE fk_override_channel_id = @Id", "@Id", playlist).Rows.Count)
+        End Using
+        main.Dispose()
+    End Sub
+
     ''' <summary>
     ''' Stopping the override brings the zone's music back at once; the song that was faded under the
     ''' override ends unheard and starts nothing, so the zone plays one song at a time again.
