@@ -1127,6 +1127,7 @@ Public Class frmOverridePlayer
         Using DBconnection As New SqlConnection()
             If Open_Database_Connection(DBconnection) Then
                 Dim SQLTrans As SqlTransaction = DBconnection.BeginTransaction()
+                Dim bSavedOK As Boolean = True
 
                 Dim sSQL As String = "DELETE FROM override_channel_songs WHERE fk_override_channel_id = @ID"
 
@@ -1136,6 +1137,7 @@ Public Class frmOverridePlayer
                         objCommand.ExecuteNonQuery()
                     Catch ex As Exception
                         _logger.Error(ex)
+                        bSavedOK = False
                     End Try
                 End Using
 
@@ -1156,13 +1158,15 @@ Public Class frmOverridePlayer
 
                             Catch ex As Exception
                                 _logger.Error(ex)
+                                bSavedOK = False
                             End Try
                         End Using
 
                     Next
                 End If
+                ' A failed delete or insert rolls the whole playlist back, so it is never saved in part
                 Try
-                    SQLTrans.Commit()
+                    If bSavedOK Then SQLTrans.Commit() Else SQLTrans.Rollback()
                 Catch ex As Exception
                     _logger.Error(ex)
                 End Try
