@@ -277,6 +277,8 @@ Namespace UI
                 ' Any style change empties the RMS window and resets ValueRMS. Through the setter,
                 ' this clamps to Minimum when Minimum is 0 or more.
                 _showRms = value
+                _valueSquareSumRMS = 0
+                _valueSumRMS = 0
                 _runningCount = 0
                 Select Case _showRms
                     Case ShowRMSStyle.AutoShort
@@ -485,6 +487,8 @@ Namespace UI
                     _peakHoldValue = _value
                     ValueRMS = _value
 
+                    _valueSquareSumRMS = 0
+                    _valueSumRMS = 0
                     _runningCount = 0
 
                     _peakHoldCount = 0
@@ -535,12 +539,12 @@ Namespace UI
                     _valueSquareSumRMS += CDbl(_value) * _value
                     _runningCount += 1
 
-                    ' This is the sample standard deviation of the values in the window plus 1:
-                    ' sqrt((n·Σx² − (Σx)²) / (n(n − 1))). Example: values 100 and 200 give
-                    ' sqrt((100000 − 90000) / 2) ≈ 70.7, rounded to 71, result 72. It needs at
-                    ' least two samples, so the first update after a window restart leaves
-                    ' ValueRMS as it was. A constant signal gives CInt(0) + 1 = 1.
-                    If _runningCount > 1 Then ValueRMS = CInt(Math.Sqrt((_runningCount * _valueSquareSumRMS - _valueSumRMS * _valueSumRMS) / (_runningCount * (_runningCount - 1.0)))) + 1
+                    ' This is the root mean square of the values in the window plus 1:
+                    ' sqrt(Σx² / n). Example: values 100 and 200 give sqrt(50000 / 2) ≈ 158.1,
+                    ' rounded to 158, result 159. It needs at least two samples, so the first
+                    ' update after a window restart leaves ValueRMS as it was. A constant signal
+                    ' x gives x + 1.
+                    If _runningCount > 1 Then ValueRMS = CInt(Math.Sqrt(_valueSquareSumRMS / _runningCount)) + 1
                 End If
 
                 ' Positions are recomputed before Invalidate so the next paint sees them. The RMS

@@ -184,6 +184,31 @@ Public Class ZonePlayerTests
         Assert.True(WaitFor(Function() Plays(zone).Count > stopped AndAlso player.PeakMeterLeft.ValueDB > -10, 5), "Play did not start the zone again")
     End Sub
 
+    ''' <summary>
+    ''' A level meter's automatic RMS is the root mean square of the latest values; silence, or a
+    ''' change of style, starts its window afresh.
+    ''' </summary>
+    <Fact>
+    Public Sub MeterRmsFollowsTheLatestLevels()
+        Using meter As New UI.PeakMeter With {.ShowRMS = UI.PeakMeter.ShowRMSStyle.AutoShort, .SmoothMove = False}
+            For i As Integer = 1 To 3
+                meter.Value = 20000
+            Next
+            Assert.InRange(meter.ValueRMS, 19990, 20010)
+
+            meter.Value = 0
+            meter.Value = 100
+            meter.Value = 100
+            Assert.InRange(meter.ValueRMS, 80, 85)
+
+            meter.Value = 20000
+            meter.ShowRMS = UI.PeakMeter.ShowRMSStyle.AutoLong
+            meter.Value = 100
+            meter.Value = 100
+            Assert.InRange(meter.ValueRMS, 95, 105)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FifteenMinuteButtonSetsTheManualChannelAndItsExpiry()
         Dim zone = NewZone(1)
