@@ -27,8 +27,9 @@ Module ASIO_Output
         ' Stops the device
         BassAsio.BASS_ASIO_Stop()
 
-        ' Frees the devices resources
-        BassAsio.BASS_ASIO_Free()
+        ' Starts it again: the device stays initialised with its enabled channels, as
+        ' AsioDevicesInit says, so the output plays on
+        StartASIOOutput(device)
     End Sub
 
     ' Callback for an ASIO Device error

@@ -146,6 +146,25 @@ Public Class ZonePlayerTests
         Assert.InRange((played(1).Item2 - played(0).Item2).TotalSeconds, 1.2, 4.0)
     End Sub
 
+    ''' <summary>A zone on the ASIO device plays on after the driver asks for a reset.</summary>
+    <Fact>
+    Public Sub AsioZonePlaysOnAfterTheDriverAsksForAReset()
+        Dim zone = NewZone(1)
+        Exec("UPDATE zones SET Endpoint_Type = 2, Endpoint_Device = 0 WHERE Id = @Id", "@Id", zone)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 1.5), NewSong("Second Song", 1.5)))
+        OpenPlayers()
+        Try
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            ' The driver calls the notification the program set, with the device number it gave.
+            Dim notify = CType(GetType(Un4seen.BassAsio.BassAsio).GetField("_notify", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Un4seen.BassAsio.ASIONOTIFYPROC)
+            notify(Un4seen.BassAsio.BASSASIONotify.BASS_ASIO_NOTIFY_RESET, IntPtr.Zero)
+            Dim played As Integer = Plays(zone).Count
+            Assert.True(WaitFor(Function() Plays(zone).Count >= played + 2, 10), "the zone fell silent after the reset")
+        Finally
+            ASIO_Output.Reset_Outputs_ASIO()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NextMovesOnToTheNextSong()
         Dim zone = NewZone(1)
