@@ -14,7 +14,8 @@ Public Class RS232Interface
 
     End Property
 
-    Private _Port As Int32
+    ' COM port number; the first port unless Port is set
+    Private _Port As Int32 = 1
 
     Public Sub New()
 
@@ -37,7 +38,7 @@ Public Class RS232Interface
 
         Logger.Info("OpeningSerialPort")
 
-        Connection = New SerialPort("COM1")
+        Connection = New SerialPort("COM" & _Port)
         Connection.BaudRate = 9600
         Connection.Parity = Parity.None
         Connection.DataBits = 8
