@@ -164,9 +164,10 @@ Public Class frmOverridePlayer
 
     ''' <summary>
     ''' Callable from any thread. Disabling swaps Launch for Stop, and Tag 0 or 1 tells
-    ''' btnLaunch_Click which action to take.
+    ''' btnLaunch_Click which action to take. Nothing is left to set once the form has closed.
     ''' </summary>
     Private Sub SetButtonsStatus(bEnabled As Boolean)
+        If IsDisposed Then Return
         If InvokeRequired Then
             Dim d As New SetButtonCallback(AddressOf btnStatus)
             Invoke(d, bEnabled)
@@ -189,7 +190,12 @@ Public Class frmOverridePlayer
 
     Delegate Sub CloseFormCallback()
 
+    ''' <summary>
+    ''' A stop near the end of the list closes the form twice, at the end of the list and at the
+    ''' end of the fade; the later one finds it closed already.
+    ''' </summary>
     Private Sub CloseForm()
+        If Me.IsDisposed Then Return
         If Me.InvokeRequired Then
             Dim d As New CloseFormCallback(AddressOf CloseTheForm)
             Invoke(d)

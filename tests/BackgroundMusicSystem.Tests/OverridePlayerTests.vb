@@ -186,4 +186,40 @@ Partial Public Class ZonePlayerTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Stopped during its last song, the override closes once: the end of its list, reached while
+    ''' it fades, and the end of the fade each close it, and the later one finds it closed.
+    ''' </summary>
+    <Fact>
+    Public Sub OverrideStoppedInItsLastSongClosesOnce()
+        Dim zone = NewZone(1)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
+        Dim playlist As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
+        Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, 0)",
+             "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", NewSong("Alarm", 2, peak:=0.1))
+        Dim player = OpenPlayers().Single()
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Try
+            GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            Dim overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            overridePlayer.UltraComboChannels.Value = playlist
+            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
+                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
+            Next
+            overridePlayer.btnLaunch.PerformClick()
+            WaitFor(Function() False, 1)
+
+            ' The song ends 1 s into the stop's 3.8 s fade; the list's end closes the form 3 s later.
+            overridePlayer.btnLaunch.PerformClick()
+            Assert.True(WaitFor(Function() overridePlayer.IsDisposed OrElse Not overridePlayer.Visible, 10), "the override did not close")
+            Dim playsBefore As Integer = Plays(zone).Count
+            Assert.True(WaitFor(Function() Plays(zone).Count >= playsBefore + 2, 10), "the zone's music did not play on")
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
 End Class
