@@ -164,9 +164,10 @@ Public Class frmOverridePlayer
 
     ''' <summary>
     ''' Callable from any thread. Disabling swaps Launch for Stop, and Tag 0 or 1 tells
-    ''' btnLaunch_Click which action to take.
+    ''' btnLaunch_Click which action to take. Nothing is left to set once the form has closed.
     ''' </summary>
     Private Sub SetButtonsStatus(bEnabled As Boolean)
+        If IsDisposed Then Return
         If InvokeRequired Then
             Dim d As New SetButtonCallback(AddressOf btnStatus)
             Invoke(d, bEnabled)
@@ -189,7 +190,12 @@ Public Class frmOverridePlayer
 
     Delegate Sub CloseFormCallback()
 
+    ''' <summary>
+    ''' A stop near the end of the list closes the form twice, at the end of the list and at the
+    ''' end of the fade; the later one finds it closed already.
+    ''' </summary>
     Private Sub CloseForm()
+        If Me.IsDisposed Then Return
         If Me.InvokeRequired Then
             Dim d As New CloseFormCallback(AddressOf CloseTheForm)
             Invoke(d)
@@ -630,8 +636,8 @@ Public Class frmOverridePlayer
         _logger.Debug("Starting playback")
 
         ' lHandleID alternates between the two decks: -1 on the first call gives 0, then 1, 0, 1
-        ' and so on. Every call flips it, including the recursive calls that skip a missing or
-        ' unreadable file.
+        ' and so on. A call that skips a missing or unreadable file flips it back before calling
+        ' itself, so the next file goes on the same deck and the other deck can finish its fade.
         If lHandleID = -1 Then
             lHandleID = 0
         ElseIf lHandleID = 0 Then
@@ -674,6 +680,7 @@ Public Class frmOverridePlayer
 
                 ' Skip to the next item
                 iPlaybackListIndex += 1
+                lHandleID = 1 - lHandleID
                 StartPlayback()
                 Exit Sub
             End If
@@ -743,6 +750,7 @@ Public Class frmOverridePlayer
             Else
                 ' Skip if there's a problem with the file
                 iPlaybackListIndex += 1
+                lHandleID = 1 - lHandleID
                 StartPlayback()
             End If
         End If
@@ -911,12 +919,13 @@ Public Class frmOverridePlayer
     End Sub
 
     ''' <summary>
-    ''' Only copy drops are taken, which is what StartDragCell and DragOver set. The new row carries
+    ''' Only copy drops are taken, which is what StartDragCell and DragOver set, and only over the
+    ''' rows: fDstIndex is -1 outside the cell area. The new row carries
     ''' just the song Id; SaveSet rewrites the playlist and reloads the grid to fill the other
     ''' columns.
     ''' </summary>
     Private Sub IGrid1_DragDrop(sender As Object, e As DragEventArgs) Handles IGrid1.DragDrop
-        If e.AllowedEffect = DragDropEffects.Copy Then
+        If e.AllowedEffect = DragDropEffects.Copy AndAlso fDstIndex >= 0 Then
             Dim songId As Guid = CType(e.Data.GetData(GetType(Guid)), Guid)
 
             IGrid1.PerformAction(iGActions.PasteCurrentItem)
@@ -1026,6 +1035,10 @@ Public Class frmOverridePlayer
 
         ' Do the actual dragdrop                
         IGrid1.DoDragDrop(songId, DragDropEffects.Copy)
+
+        ' A drag dropped elsewhere or cancelled put nothing back, so the grid shows the stored list
+        ' again (a drop on the rows has saved and reloaded it already)
+        loadOverridePlaylist(SelectedPlaybackChannel)
     End Sub
 
 
@@ -1120,6 +1133,7 @@ Public Class frmOverridePlayer
         Using DBconnection As New SqlConnection()
             If Open_Database_Connection(DBconnection) Then
                 Dim SQLTrans As SqlTransaction = DBconnection.BeginTransaction()
+                Dim bSavedOK As Boolean = True
 
                 Dim sSQL As String = "DELETE FROM override_channel_songs WHERE fk_override_channel_id = @ID"
 
@@ -1129,6 +1143,7 @@ Public Class frmOverridePlayer
                         objCommand.ExecuteNonQuery()
                     Catch ex As Exception
                         _logger.Error(ex)
+                        bSavedOK = False
                     End Try
                 End Using
 
@@ -1149,13 +1164,15 @@ Public Class frmOverridePlayer
 
                             Catch ex As Exception
                                 _logger.Error(ex)
+                                bSavedOK = False
                             End Try
                         End Using
 
                     Next
                 End If
+                ' A failed delete or insert rolls the whole playlist back, so it is never saved in part
                 Try
-                    SQLTrans.Commit()
+                    If bSavedOK Then SQLTrans.Commit() Else SQLTrans.Rollback()
                 Catch ex As Exception
                     _logger.Error(ex)
                 End Try

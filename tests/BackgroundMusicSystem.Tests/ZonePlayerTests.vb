@@ -146,6 +146,25 @@ Public Class ZonePlayerTests
         Assert.InRange((played(1).Item2 - played(0).Item2).TotalSeconds, 1.2, 4.0)
     End Sub
 
+    ''' <summary>A zone on the ASIO device plays on after the driver asks for a reset.</summary>
+    <Fact>
+    Public Sub AsioZonePlaysOnAfterTheDriverAsksForAReset()
+        Dim zone = NewZone(1)
+        Exec("UPDATE zones SET Endpoint_Type = 2, Endpoint_Device = 0 WHERE Id = @Id", "@Id", zone)
+        Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 1.5), NewSong("Second Song", 1.5)))
+        OpenPlayers()
+        Try
+            Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
+            ' The driver calls the notification the program set, with the device number it gave.
+            Dim notify = CType(GetType(Un4seen.BassAsio.BassAsio).GetField("_notify", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Un4seen.BassAsio.ASIONOTIFYPROC)
+            notify(Un4seen.BassAsio.BASSASIONotify.BASS_ASIO_NOTIFY_RESET, IntPtr.Zero)
+            Dim played As Integer = Plays(zone).Count
+            Assert.True(WaitFor(Function() Plays(zone).Count >= played + 2, 10), "the zone fell silent after the reset")
+        Finally
+            ASIO_Output.Reset_Outputs_ASIO()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NextMovesOnToTheNextSong()
         Dim zone = NewZone(1)
@@ -182,6 +201,31 @@ Public Class ZonePlayerTests
 
         player.btnPlay.PerformClick()
         Assert.True(WaitFor(Function() Plays(zone).Count > stopped AndAlso player.PeakMeterLeft.ValueDB > -10, 5), "Play did not start the zone again")
+    End Sub
+
+    ''' <summary>
+    ''' A level meter's automatic RMS is the root mean square of the latest values; silence, or a
+    ''' change of style, starts its window afresh.
+    ''' </summary>
+    <Fact>
+    Public Sub MeterRmsFollowsTheLatestLevels()
+        Using meter As New UI.PeakMeter With {.ShowRMS = UI.PeakMeter.ShowRMSStyle.AutoShort, .SmoothMove = False}
+            For i As Integer = 1 To 3
+                meter.Value = 20000
+            Next
+            Assert.InRange(meter.ValueRMS, 19990, 20010)
+
+            meter.Value = 0
+            meter.Value = 100
+            meter.Value = 100
+            Assert.InRange(meter.ValueRMS, 80, 85)
+
+            meter.Value = 20000
+            meter.ShowRMS = UI.PeakMeter.ShowRMSStyle.AutoLong
+            meter.Value = 100
+            meter.Value = 100
+            Assert.InRange(meter.ValueRMS, 95, 105)
+        End Using
     End Sub
 
     <Fact>
