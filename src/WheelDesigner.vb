@@ -169,69 +169,70 @@ Public Class WheelDesigner
 
     End Sub
 
-    Private Sub DeleteOldSpokes(ID As Guid)
+    Private Sub DeleteOldSpokes(ID As Guid, mySQLConnection As SqlConnection, trans As SqlTransaction)
         Dim strSQL As String = "DELETE FROM message_wheel_spokes WHERE fk_message_wheel_id = @ID"
-        Dim mySQLConnection As New SqlConnection
-        If Open_Database_Connection(mySQLConnection) Then
-            Using Command = New SqlCommand(strSQL, mySQLConnection)
-                Command.Parameters.Add(New SqlParameter("@ID", ID))
-                Try
-                    Command.ExecuteNonQuery()
-                Catch ex As Exception
-                    Logger.Error(ex)
-                End Try
-            End Using
-
-            mySQLConnection.Close()
-        End If
+        Using Command = New SqlCommand(strSQL, mySQLConnection, trans)
+            Command.Parameters.Add(New SqlParameter("@ID", ID))
+            Try
+                Command.ExecuteNonQuery()
+            Catch ex As Exception
+                Logger.Error(ex)
+                Throw
+            End Try
+        End Using
 
     End Sub
 
     ''' <summary>
-    ''' The old spokes are deleted on a separate connection, outside the transaction below, so that
-    ''' delete is committed before any insert runs.
+    ''' The old spokes are deleted in the transaction below, with the inserts, so a failed save is
+    ''' rolled back whole and shown in a message box, and the stored spokes are kept.
     ''' </summary>
     Private Sub ButtonSave_Click(sender As Object, e As EventArgs) Handles ButtonSave.Click
         Dim Position As Integer = 0
         Dim WheelID As Guid = comboWheels.SelectedValue
 
-        DeleteOldSpokes(WheelID)
-
         Dim mySQLConnection As New SqlConnection
         If Open_Database_Connection(mySQLConnection) Then
-            ' One transaction covers all the inserts. An insert that throws SqlException is only
-            ' logged, and the remaining rows are still committed.
+            ' One transaction covers the delete and all the inserts. An insert that throws
+            ' SqlException is logged, and nothing of the save is committed.
             Dim trans As SqlTransaction = mySQLConnection.BeginTransaction
-            ' Grid order, including any drag-and-drop reordering, becomes Position. For example,
-            ' three rows are saved as 0, 1 and 2.
-            For Each row As iGRow In IGrid1.Rows
-                Dim strSQL As String = "INSERT INTO message_wheel_spokes 
+            Try
+                DeleteOldSpokes(WheelID, mySQLConnection, trans)
+                ' Grid order, including any drag-and-drop reordering, becomes Position. For example,
+                ' three rows are saved as 0, 1 and 2.
+                For Each row As iGRow In IGrid1.Rows
+                    Dim strSQL As String = "INSERT INTO message_wheel_spokes 
                                         (Id, fk_message_wheel_id, fk_message_categories_id, fk_channel_Id, 
                                         Position, ConditionColumn, ConditionArgs, ConditionPrevious, ConditionOperator) 
                                         VALUES (@Id, @fk_message_wheel_id, @fk_message_categories_id, @fk_channel_Id, 
                                         @Position, @ConditionColumn, @ConditionArgs, @ConditionPrevious, @ConditionOperator)"
-                Using spokeCommand = New SqlCommand(strSQL, mySQLConnection, trans)
-                    ' Every saved spoke gets a new Id, so the grid's Id cell, including Guid.Empty
-                    ' on new rows, is never written.
-                    spokeCommand.Parameters.Add(New SqlParameter("@Id", Guid.NewGuid))
-                    spokeCommand.Parameters.Add(New SqlParameter("@fk_message_wheel_id", comboWheels.SelectedValue))
-                    spokeCommand.Parameters.Add(New SqlParameter("@fk_message_categories_id", row.Cells("fk_message_categories_id").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@fk_channel_Id", row.Cells("fk_channel_Id").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@ConditionColumn", row.Cells("ConditionColumn").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@ConditionArgs", row.Cells("ConditionArgs").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@ConditionPrevious", row.Cells("ConditionPrevious").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@ConditionOperator", row.Cells("ConditionOperator").Value))
-                    spokeCommand.Parameters.Add(New SqlParameter("@Position", Position))
-                    Position = Position + 1
-                    Try
-                        spokeCommand.ExecuteNonQuery()
-                    Catch Sqlex As SqlException
-                        Logger.Error(Sqlex)
-                    End Try
-                End Using
+                    Using spokeCommand = New SqlCommand(strSQL, mySQLConnection, trans)
+                        ' Every saved spoke gets a new Id, so the grid's Id cell, including Guid.Empty
+                        ' on new rows, is never written.
+                        spokeCommand.Parameters.Add(New SqlParameter("@Id", Guid.NewGuid))
+                        spokeCommand.Parameters.Add(New SqlParameter("@fk_message_wheel_id", comboWheels.SelectedValue))
+                        spokeCommand.Parameters.Add(New SqlParameter("@fk_message_categories_id", row.Cells("fk_message_categories_id").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@fk_channel_Id", row.Cells("fk_channel_Id").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@ConditionColumn", row.Cells("ConditionColumn").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@ConditionArgs", row.Cells("ConditionArgs").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@ConditionPrevious", row.Cells("ConditionPrevious").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@ConditionOperator", row.Cells("ConditionOperator").Value))
+                        spokeCommand.Parameters.Add(New SqlParameter("@Position", Position))
+                        Position = Position + 1
+                        Try
+                            spokeCommand.ExecuteNonQuery()
+                        Catch Sqlex As SqlException
+                            Logger.Error(Sqlex)
+                            Throw
+                        End Try
+                    End Using
 
-            Next
-            trans.Commit()
+                Next
+                trans.Commit()
+            Catch ex As Exception
+                trans.Rollback()
+                MsgBox(ex.Message)
+            End Try
             mySQLConnection.Close()
         End If
 

@@ -541,6 +541,23 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub WheelSaveThatFailsIsShown()
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            Dim wheelName = AddWheel(designer)
+            designer.ToolStripButton3.PerformClick()
+            ' The wheel is deleted at another workstation, so its spokes cannot be stored.
+            Exec("DELETE FROM message_wheels WHERE Name = @Name", "@Name", wheelName)
+            Using answers As New ModalAnswers(Press("OK"))
+                designer.ButtonSave.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            designer.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RenamedSetListIsSavedUnderItsNewName()
         Dim newName As String = "Lounge " & Guid.NewGuid().ToString("N").Substring(0, 6)
         Using editor As New frmSetListEditor
