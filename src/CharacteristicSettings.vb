@@ -23,8 +23,8 @@ Public Class CharacteristicSettings
         End Get
         Set(value As Integer)
             ' NumericUpDown throws outside its Minimum to Maximum range, which the designer leaves
-            ' at 0 to 100.
-            NumericUpMax.Value = value
+            ' at 0 to 100, so a stored value outside it is shown at the nearer end.
+            NumericUpMax.Value = Math.Max(NumericUpMax.Minimum, Math.Min(NumericUpMax.Maximum, value))
         End Set
     End Property
 

@@ -156,8 +156,8 @@ Public Class frmSetListEditor
         showSongs(channelId)
 
         Dim thisChannel As channel = DBRoutines.Select_Channel(channelId)
-        ' Save, rename and delete all act on this object. It is set only here, so each of them
-        ' relies on a channel having been selected first.
+        ' Save, rename and delete all act on this object. It is set only here, so rename and
+        ' delete rely on a channel having been selected first, and save does nothing until then.
         _loadedChannelId = thisChannel
 
         ' A failure partway through leaves the later controls showing the previous channel's
@@ -232,6 +232,7 @@ Public Class frmSetListEditor
 
     Private Sub ButtonSaveChannel_Click(sender As Object, e As EventArgs) Handles ButtonSaveChannel.Click
         ' Attempt to save channel
+        If _loadedChannelId Is Nothing Then Exit Sub
 
         _loadedChannelId.setAttrib_1_amount = CharacteristicSettings1.MaxSequence
         ' Negated again to undo the inversion applied on load. Dropping either Not flips the

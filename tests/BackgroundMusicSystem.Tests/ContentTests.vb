@@ -577,6 +577,30 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub SetListSaveKeepsTheSelectedChannelsOwnRules()
+        Dim first As Guid = Guid.NewGuid(), second As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(first, "Rules first")
+        DBRoutines.Insert_Channel(second, "Rules second")
+        Exec("UPDATE channel SET last_play_song_rule_days = 5 WHERE Id = @Id", "@Id", first)
+        ' A stored run length beyond the editor's 0 to 100.
+        Exec("UPDATE channel SET last_play_song_rule_days = 20, setAttrib_1_amount = 150 WHERE Id = @Id", "@Id", second)
+        Using editor As New frmSetListEditor
+            editor.Show()
+            Pump(100)
+            editor.TabChannelSettings.SelectedTab = editor.TabPage1
+            ' Save before any channel is selected.
+            editor.ButtonSaveChannel.PerformClick()
+            Dim sets = AllControls(editor).OfType(Of iGrid)().First(Function(g) g.Name = "iGridSets")
+            For Each id In {first, second}
+                sets.SetCurRow(sets.Rows.Cast(Of iGRow)().First(Function(r) id.Equals(r.Cells("Id").Value)).Index)
+            Next
+            editor.ButtonSaveChannel.PerformClick()
+            editor.Close()
+        End Using
+        Assert.Equal(20, DBRoutines.Select_Channel(second).last_play_song_rule_days)
+    End Sub
+
+    <Fact>
     Public Sub ExactTimeEventIsAddedForItsZoneAndDay()
         Dim zoneId = NewZone(73, "Exact zone")
         Using manager As New ExactManager
