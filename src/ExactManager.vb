@@ -48,7 +48,6 @@ Public Class ExactManager
                     Try
                         _categoryCombo.FillWithData(cmd, "Id", "Name")
                     Catch ex As Exception
-                        Stop
                     End Try
                     ' A blank entry holding DBNull is added after the loaded categories, so a
                     ' row's category can be cleared to NULL.
@@ -66,7 +65,6 @@ Public Class ExactManager
                     Try
                         _messageCombo.FillWithData(cmd, "Id", "Title")
                     Catch ex As Exception
-                        Stop
                     End Try
                     ' A blank entry holding DBNull is added after the loaded messages, so a row's
                     ' message can be cleared to NULL.
@@ -107,6 +105,9 @@ Public Class ExactManager
                         Try
                             cmd.ExecuteNonQuery()
                         Catch ex As Exception
+                            ' A row whose delete failed stays in the grid.
+                            MsgBox("Unable to perform the requested delete, please try again", MsgBoxStyle.Exclamation, "Error!")
+                            Continue For
                         End Try
                     End Using
                     ' Rows are only recorded here and removed after the loop, so the selection
@@ -196,9 +197,9 @@ Public Class ExactManager
         If IGridTimes.Cells(rowIndex, "event_time").Value Is Nothing Then Return False
         Dim eventTime As TimeSpan
         If Not TimeSpan.TryParse(IGridTimes.Cells(rowIndex, "event_time").Value, eventTime) Then Return False
-        If eventTime.Hours < 0 AndAlso eventTime.Hours > 23 Then Return False
-        If eventTime.Minutes < 0 AndAlso eventTime.Minutes > 59 Then Return False
-        If eventTime.Seconds < 0 AndAlso eventTime.Seconds > 59 Then Return False
+        If eventTime.Hours < 0 OrElse eventTime.TotalHours >= 24 Then Return False
+        If eventTime.Minutes < 0 OrElse eventTime.Minutes > 59 Then Return False
+        If eventTime.Seconds < 0 OrElse eventTime.Seconds > 59 Then Return False
 
         'All tests passed
         Return True
@@ -239,9 +240,6 @@ Public Class ExactManager
                          @fk_message_category, @background_fade_dB, @pad_message_seconds,
                          @day_of_week, @immediate)"
             uuid = Guid.NewGuid
-            ' The new id is written back so that later edits to this row run the UPDATE instead of
-            ' inserting a second copy.
-            IGridTimes.Cells(e.RowIndex, "id").Value = uuid
         Else
             'Update row
             sql = "UPDATE exact_timed_events SET 
@@ -279,6 +277,9 @@ Public Class ExactManager
 
                     Try
                         cmd.ExecuteNonQuery()
+                        ' The id is written back only once the row is stored, so that later edits
+                        ' to this row run the UPDATE instead of inserting a second copy.
+                        IGridTimes.Cells(e.RowIndex, "id").Value = uuid
                     Catch ex As Exception
                         MsgBox("Unable to perform the requested edit, please try again", MsgBoxStyle.Exclamation, "Error!")
                     End Try

@@ -625,6 +625,33 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub ExactTimeEventRefusedOnceIsAddedOnceItsRowIsPutRight()
+        Dim zoneId = NewZone(79, "Exact retry zone")
+        Using manager As New ExactManager
+            manager.Show()
+            Pump(100)
+            manager.ToolStripButtonNewUpdate.PerformClick()
+            Dim r As Integer = manager.IGridTimes.Rows.Count - 1
+            manager.IGridTimes.Cells(r, "fk_zone_id").Value = zoneId
+            manager.IGridTimes.Cells(r, "day_of_week").Value = CInt(Today.DayOfWeek)
+            manager.IGridTimes.Cells(r, "event_time").Value = "09:15"
+            ' A cleared fade is refused by the database.
+            manager.IGridTimes.Cells(r, "background_fade_dB").Value = Nothing
+            Using answers As New ModalAnswers(Press("OK"))
+                EditCell(manager.IGridTimes, r, "name", "Doors open")
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            manager.IGridTimes.Cells(r, "background_fade_dB").Value = -20.0!
+            EditCell(manager.IGridTimes, r, "name", "Doors open")
+            manager.Close()
+        End Using
+
+        Dim events = Database.ExactTimes.Select_Exact_Events_For_Day_Zone(zoneId)
+        Assert.Single(events)
+        Assert.Equal(-20.0, events(0).background_fade_dB)
+    End Sub
+
+    <Fact>
     Public Sub AuditExportWritesTheZonesPlaysBetweenTheDates()
         Dim zoneId = NewZone(74, "Audit zone")
         Dim otherZone = NewZone(76, "Other zone")
