@@ -67,9 +67,14 @@ Public Class DialogCopyDay
         End If
     End Sub
     ''' <summary>
-    ''' DialogResult is OK whether or not CopyDay inserted any rows.
+    ''' DialogResult is OK whether or not CopyDay inserted any rows. The day combos start with no
+    ''' selection, so OK asks for a zone and both days first.
     ''' </summary>
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
+        If comboZone.SelectedItem Is Nothing OrElse comboDay.SelectedItem Is Nothing OrElse comboDestination.SelectedItem Is Nothing Then
+            MsgBox("Please select a zone and the days to copy from and to", MsgBoxStyle.Exclamation, "Day error")
+            Exit Sub
+        End If
         CopyDay()
         DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()

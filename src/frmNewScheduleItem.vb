@@ -60,7 +60,9 @@ Public Class frmNewScheduleItem
                         command.ExecuteNonQuery()
 
                     Catch ex As Exception
-                        ' do nothing
+                        ' The dialog stays open with the entries, so the user can try again.
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Insert error")
+                        Exit Sub
                     End Try
 
                 End Using
@@ -69,8 +71,8 @@ Public Class frmNewScheduleItem
 
         End Using
 
-        ' This line runs whether or not the connection opened or the insert succeeded, so the
-        ' dialog always closes after Insert.
+        ' This line runs whether or not the connection opened, so the dialog closes after Insert
+        ' unless the insert itself failed.
         Me.Close()
 
     End Sub
@@ -86,7 +88,7 @@ Public Class frmNewScheduleItem
                 txtTime.SelectAll()
                 txtTime.Focus()
             Else
-                If CInt(txtTime.Text) < 0 Then
+                If CInt(txtTime.Text) < 0 OrElse CInt(txtTime.Text) Mod 100 > 59 Then
                     MsgBox("Invalid time entered")
                     txtTime.SelectAll()
                     txtTime.Focus()

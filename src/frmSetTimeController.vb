@@ -60,10 +60,12 @@ Public Class frmSetTimeController
                         Next
                     End Using
                     Try
-                        ' The commit runs even when some row updates failed.
+                        ' The commit runs even when some row updates failed. A failed commit is
+                        ' logged and thrown on to the caller, which then does not go on as saved.
                         thisTransaction.Commit()
                     Catch ex As Exception
                         _logger.Error(ex)
+                        Throw
                     End Try
                 End Using
                 Try

@@ -478,6 +478,45 @@ Public Class ContentTests
         Assert.Equal(0, current.startminute)
     End Sub
 
+    <Fact>
+    Public Sub ScheduleItemRefusesMinutesPast59AndStaysOpenWhenTheInsertFails()
+        Dim zoneId = NewZone(78, "Refused zone")
+        Using item As New frmNewScheduleItem
+            item.Show()
+            Pump(100)
+            item.txtTime.Focus()
+            item.txtTime.Text = "1275"
+            Using answers As New ModalAnswers(Press("OK"))
+                item.comboZone.Focus()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+
+            item.txtTime.Text = "1230"
+            item.comboZone.SelectedValue = zoneId
+            item.comboDay.SelectedIndex = 0
+            item.comboSet.SelectedIndex = 0
+            ' The zone is removed at another workstation before Insert is pressed.
+            Exec("DELETE FROM zones WHERE Id = @Id", "@Id", zoneId)
+            Using answers As New ModalAnswers(Press("OK"))
+                item.btnInsert.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            Assert.True(item.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyDayAsksForTheDaysInsteadOfFailing()
+        Using dialog As New DialogCopyDay
+            dialog.Show()
+            Using answers As New ModalAnswers(Press("OK"))
+                dialog.OK_Button.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            Assert.True(dialog.Visible)
+        End Using
+    End Sub
+
     ''' <summary>Makes a wheel with the designer's New button, named in its dialog, and selects it.</summary>
     Private Shared Function AddWheel(designer As WheelDesigner) As String
         Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
