@@ -498,6 +498,45 @@ Public Class ContentTests
         Assert.Equal(0, current.startminute)
     End Sub
 
+    <Fact>
+    Public Sub ScheduleItemRefusesMinutesPast59AndStaysOpenWhenTheInsertFails()
+        Dim zoneId = NewZone(78, "Refused zone")
+        Using item As New frmNewScheduleItem
+            item.Show()
+            Pump(100)
+            item.txtTime.Focus()
+            item.txtTime.Text = "1275"
+            Using answers As New ModalAnswers(Press("OK"))
+                item.comboZone.Focus()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+
+            item.txtTime.Text = "1230"
+            item.comboZone.SelectedValue = zoneId
+            item.comboDay.SelectedIndex = 0
+            item.comboSet.SelectedIndex = 0
+            ' The zone is removed at another workstation before Insert is pressed.
+            Exec("DELETE FROM zones WHERE Id = @Id", "@Id", zoneId)
+            Using answers As New ModalAnswers(Press("OK"))
+                item.btnInsert.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            Assert.True(item.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyDayAsksForTheDaysInsteadOfFailing()
+        Using dialog As New DialogCopyDay
+            dialog.Show()
+            Using answers As New ModalAnswers(Press("OK"))
+                dialog.OK_Button.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            Assert.True(dialog.Visible)
+        End Using
+    End Sub
+
     ''' <summary>Makes a wheel with the designer's New button, named in its dialog, and selects it.</summary>
     Private Shared Function AddWheel(designer As WheelDesigner) As String
         Dim wheelName As String = "Wheel " & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -561,6 +600,23 @@ Public Class ContentTests
     End Sub
 
     <Fact>
+    Public Sub WheelSaveThatFailsIsShown()
+        Using designer As New WheelDesigner
+            designer.Show()
+            Pump(100)
+            Dim wheelName = AddWheel(designer)
+            designer.ToolStripButton3.PerformClick()
+            ' The wheel is deleted at another workstation, so its spokes cannot be stored.
+            Exec("DELETE FROM message_wheels WHERE Name = @Name", "@Name", wheelName)
+            Using answers As New ModalAnswers(Press("OK"))
+                designer.ButtonSave.PerformClick()
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            designer.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RenamedSetListIsSavedUnderItsNewName()
         Dim newName As String = "Lounge " & Guid.NewGuid().ToString("N").Substring(0, 6)
         Using editor As New frmSetListEditor
@@ -577,6 +633,30 @@ Public Class ContentTests
             Assert.Equal(newName, DBRoutines.Select_Channel(channelId).Name)
             editor.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SetListSaveKeepsTheSelectedChannelsOwnRules()
+        Dim first As Guid = Guid.NewGuid(), second As Guid = Guid.NewGuid()
+        DBRoutines.Insert_Channel(first, "Rules first")
+        DBRoutines.Insert_Channel(second, "Rules second")
+        Exec("UPDATE channel SET last_play_song_rule_days = 5 WHERE Id = @Id", "@Id", first)
+        ' A stored run length beyond the editor's 0 to 100.
+        Exec("UPDATE channel SET last_play_song_rule_days = 20, setAttrib_1_amount = 150 WHERE Id = @Id", "@Id", second)
+        Using editor As New frmSetListEditor
+            editor.Show()
+            Pump(100)
+            editor.TabChannelSettings.SelectedTab = editor.TabPage1
+            ' Save before any channel is selected.
+            editor.ButtonSaveChannel.PerformClick()
+            Dim sets = AllControls(editor).OfType(Of iGrid)().First(Function(g) g.Name = "iGridSets")
+            For Each id In {first, second}
+                sets.SetCurRow(sets.Rows.Cast(Of iGRow)().First(Function(r) id.Equals(r.Cells("Id").Value)).Index)
+            Next
+            editor.ButtonSaveChannel.PerformClick()
+            editor.Close()
+        End Using
+        Assert.Equal(20, DBRoutines.Select_Channel(second).last_play_song_rule_days)
     End Sub
 
     <Fact>
@@ -601,6 +681,33 @@ Public Class ContentTests
         Assert.Equal("Lunch announcement", events(0).name)
         Assert.Equal(12.5 * 3600, events(0).event_time_seconds)
         Assert.Equal(-30.0, events(0).background_fade_dB)
+    End Sub
+
+    <Fact>
+    Public Sub ExactTimeEventRefusedOnceIsAddedOnceItsRowIsPutRight()
+        Dim zoneId = NewZone(79, "Exact retry zone")
+        Using manager As New ExactManager
+            manager.Show()
+            Pump(100)
+            manager.ToolStripButtonNewUpdate.PerformClick()
+            Dim r As Integer = manager.IGridTimes.Rows.Count - 1
+            manager.IGridTimes.Cells(r, "fk_zone_id").Value = zoneId
+            manager.IGridTimes.Cells(r, "day_of_week").Value = CInt(Today.DayOfWeek)
+            manager.IGridTimes.Cells(r, "event_time").Value = "09:15"
+            ' A cleared fade is refused by the database.
+            manager.IGridTimes.Cells(r, "background_fade_dB").Value = Nothing
+            Using answers As New ModalAnswers(Press("OK"))
+                EditCell(manager.IGridTimes, r, "name", "Doors open")
+                Assert.Equal(0, answers.Unanswered)
+            End Using
+            manager.IGridTimes.Cells(r, "background_fade_dB").Value = -20.0!
+            EditCell(manager.IGridTimes, r, "name", "Doors open")
+            manager.Close()
+        End Using
+
+        Dim events = Database.ExactTimes.Select_Exact_Events_For_Day_Zone(zoneId)
+        Assert.Single(events)
+        Assert.Equal(-20.0, events(0).background_fade_dB)
     End Sub
 
     <Fact>
