@@ -177,8 +177,16 @@ Partial Public Class ZonePlayer
 
         Try
             ' StartPlayback runs on a pool thread, not on the BASS callback thread or the caller's
-            ' stack. If the queue call throws, the error is only logged and nothing advances.
-            ThreadPool.QueueUserWorkItem(Sub() StartPlayback())
+            ' stack. If the queue call throws, the error is only logged and nothing advances. A
+            ' player disposed meanwhile (the zone players closed or reset) fails to show the item,
+            ' and that is logged too, as the scheduling pass does.
+            ThreadPool.QueueUserWorkItem(Sub()
+                                             Try
+                                                 StartPlayback()
+                                             Catch ex As InvalidOperationException
+                                                 _logger.Error(ex)
+                                             End Try
+                                         End Sub)
         Catch ex As Exception
             _logger.Error(ex)
         End Try
