@@ -710,6 +710,25 @@ Public Class ContentTests
         Assert.Equal(-20.0, events(0).background_fade_dB)
     End Sub
 
+    ''' <summary>
+    ''' Exports the zone's plays between the dates to the file through the audit window, answering
+    ''' its file dialog and its message, and gives how many of those two went unasked.
+    ''' </summary>
+    Private Function ExportAudit(zoneId As Guid, start As Date, finish As Date, csv As String) As Integer
+        Using audit As New frmAudit
+            audit.Show()
+            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
+            audit.DateTimePickerStart.Value = start
+            audit.DateTimePickerEnd.Value = finish
+            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
+                audit.ButtonExport.PerformClick()
+                Pump(200)
+                ExportAudit = answers.Unanswered
+            End Using
+            audit.Close()
+        End Using
+    End Function
+
     <Fact>
     Public Sub AuditExportWritesTheZonesPlaysBetweenTheDates()
         Dim zoneId = NewZone(74, "Audit zone")
@@ -721,17 +740,7 @@ Public Class ContentTests
         DBRoutines.LogSongPlayed(second, otherZone)
 
         Dim csv As String = Path.Combine(_sourceFolder, "audit.csv")
-        Using audit As New frmAudit
-            audit.Show()
-            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
-            audit.DateTimePickerStart.Value = Now.AddHours(-1)
-            audit.DateTimePickerEnd.Value = Now.AddHours(1)
-            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
-                audit.ButtonExport.PerformClick()
-                Assert.Equal(0, answers.Unanswered)
-            End Using
-            audit.Close()
-        End Using
+        Assert.Equal(0, ExportAudit(zoneId, Now.AddHours(-1), Now.AddHours(1), csv))
 
         ' One line a play, oldest first: song Id, title, artist, play date, zone.
         Dim lines = File.ReadAllLines(csv)
@@ -756,17 +765,7 @@ Public Class ContentTests
         Next
 
         Dim csv As String = Path.Combine(_sourceFolder, "days.csv")
-        Using audit As New frmAudit
-            audit.Show()
-            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
-            audit.DateTimePickerStart.Value = day.AddHours(12)
-            audit.DateTimePickerEnd.Value = day.AddDays(1).AddHours(12)
-            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
-                audit.ButtonExport.PerformClick()
-                Assert.Equal(0, answers.Unanswered)
-            End Using
-            audit.Close()
-        End Using
+        Assert.Equal(0, ExportAudit(zoneId, day.AddHours(12), day.AddDays(1).AddHours(12), csv))
 
         Assert.Equal(2, File.ReadAllLines(csv).Length)
     End Sub
@@ -776,16 +775,7 @@ Public Class ContentTests
     Public Sub AuditExportWithoutPlaysReportsNoExport()
         Dim zoneId = NewZone(78, "Quiet zone")
         Dim csv As String = Path.Combine(_sourceFolder, "quiet.csv")
-        Using audit As New frmAudit
-            audit.Show()
-            audit.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) zoneId.Equals(r.Cells("Id").Value)).Selected = True
-            Using answers As New ModalAnswers(ChooseFile(audit.SaveFileDialog1, csv), Press("OK"))
-                audit.ButtonExport.PerformClick()
-                Pump(200)
-                Assert.Equal(1, answers.Unanswered)
-            End Using
-            audit.Close()
-        End Using
+        Assert.Equal(1, ExportAudit(zoneId, Now, Now, csv))
 
         Assert.False(File.Exists(csv))
     End Sub

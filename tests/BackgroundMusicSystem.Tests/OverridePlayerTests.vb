@@ -12,6 +12,29 @@ Partial Public Class ZonePlayerTests
         timer.Start()
     End Sub
 
+    ''' <summary>An override playlist of these songs, in this order.</summary>
+    Private Function NewOverridePlaylist(name As String, ParamArray songs As Guid()) As Guid
+        Dim playlist As Guid = Guid.NewGuid()
+        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", name)
+        For position As Integer = 0 To songs.Length - 1
+            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
+                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", songs(position), "@Position", position)
+        Next
+        Return playlist
+    End Function
+
+    ''' <summary>Opens the override player and launches the playlist on the zone.</summary>
+    Private Shared Function LaunchOverride(playlist As Guid, zone As Guid) As frmOverridePlayer
+        Dim overridePlayer As New frmOverridePlayer
+        overridePlayer.Show()
+        overridePlayer.UltraComboChannels.Value = playlist
+        For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
+            row.Selected = CType(row.Cells("ID").Value, Guid) = zone
+        Next
+        overridePlayer.btnLaunch.PerformClick()
+        Return overridePlayer
+    End Function
+
     <Fact>
     Public Sub OverrideLaunchedOnOneZoneFadesItAndPlaysItsList()
         Dim zone = NewZone(1)
@@ -84,25 +107,13 @@ Partial Public Class ZonePlayerTests
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
         Dim missing = NewSong("Gone", 2)
         IO.File.Delete(Path.Combine(_folder, missing.ToString("N") & ".wav"))
-        Dim playlist As Guid = Guid.NewGuid()
-        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
-        Dim songs = {NewSong("Alarm", 3, mix:=1, peak:=0.1), missing, NewSong("All Clear", 6, peak:=0.1)}
-        For position As Integer = 0 To 2
-            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
-                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", songs(position), "@Position", position)
-        Next
+        Dim playlist = NewOverridePlaylist("Alarm " & zone.ToString("N"), NewSong("Alarm", 3, mix:=1, peak:=0.1), missing, NewSong("All Clear", 6, peak:=0.1))
         Dim player = OpenPlayers().Single()
         Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
         Try
             GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
             Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
-            Dim overridePlayer As New frmOverridePlayer
-            overridePlayer.Show()
-            overridePlayer.UltraComboChannels.Value = playlist
-            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
-                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
-            Next
-            overridePlayer.btnLaunch.PerformClick()
+            Dim overridePlayer = LaunchOverride(playlist, zone)
             Dim first As Integer = CType(GetType(frmOverridePlayer).GetField("lOutputHandle", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(overridePlayer), Integer())(0)
 
             ' At its mix point (1 s) the first song fades out over 2 s while the third starts.
@@ -119,13 +130,8 @@ Partial Public Class ZonePlayerTests
     ''' <summary>A playlist row dropped on the grid's header leaves the playlist as it was.</summary>
     <Fact>
     Public Sub PlaylistRowDroppedOnTheHeaderLeavesTheList()
-        Dim playlist As Guid = Guid.NewGuid()
-        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Drill " & playlist.ToString("N"))
         Dim songs = {NewSong("Drill", 1), NewSong("All Clear", 1)}
-        For position As Integer = 0 To 1
-            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
-                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", songs(position), "@Position", position)
-        Next
+        Dim playlist = NewOverridePlaylist("Drill " & Guid.NewGuid().ToString("N"), songs)
         Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
         Using overridePlayer As New frmOverridePlayer
             overridePlayer.Show()
@@ -150,12 +156,7 @@ Partial Public Class ZonePlayerTests
     Public Sub StoppedOverrideBringsTheZoneBackOneSongAtATime()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
-        Dim playlist As Guid = Guid.NewGuid()
-        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
-        For position As Integer = 0 To 1
-            Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, @Position)",
-                 "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", NewSong("Alarm " & position, 3, peak:=0.1), "@Position", position)
-        Next
+        Dim playlist = NewOverridePlaylist("Alarm " & zone.ToString("N"), NewSong("Alarm 0", 3, peak:=0.1), NewSong("Alarm 1", 3, peak:=0.1))
         Dim player = OpenPlayers().Single()
         Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
         Try
@@ -163,13 +164,7 @@ Partial Public Class ZonePlayerTests
             Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
             ' Launch and stop also hand the zones to the message-queue server when one is set.
             BackgroundMusicSystem.My.MySettings.Default.QueueServer = "127.0.0.1:5672"
-            Dim overridePlayer As New frmOverridePlayer
-            overridePlayer.Show()
-            overridePlayer.UltraComboChannels.Value = playlist
-            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
-                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
-            Next
-            overridePlayer.btnLaunch.PerformClick()
+            Dim overridePlayer = LaunchOverride(playlist, zone)
             Assert.Equal("INFO: Override player active!", player.ProgressBarAudio.Text)
             WaitFor(Function() False, 1)
 
@@ -194,22 +189,13 @@ Partial Public Class ZonePlayerTests
     Public Sub OverrideStoppedInItsLastSongClosesOnce()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
-        Dim playlist As Guid = Guid.NewGuid()
-        Exec("INSERT INTO override_channel (Id, Name) VALUES (@Id, @Name)", "@Id", playlist, "@Name", "Alarm " & zone.ToString("N"))
-        Exec("INSERT INTO override_channel_songs (id, fk_override_channel_id, fk_song_id, position) VALUES (@Id, @Playlist, @Song, 0)",
-             "@Id", Guid.NewGuid(), "@Playlist", playlist, "@Song", NewSong("Alarm", 2, peak:=0.1))
+        Dim playlist = NewOverridePlaylist("Alarm " & zone.ToString("N"), NewSong("Alarm", 2, peak:=0.1))
         Dim player = OpenPlayers().Single()
         Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
         Try
             GetType(frmMDI).GetField("_frmZonePlayer", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(main, _players)
             Assert.True(WaitFor(Function() Plays(zone).Count >= 1, 30), "the zone did not start")
-            Dim overridePlayer As New frmOverridePlayer
-            overridePlayer.Show()
-            overridePlayer.UltraComboChannels.Value = playlist
-            For Each row As TenTec.Windows.iGridLib.iGRow In overridePlayer.iGridZones.Rows
-                row.Selected = CType(row.Cells("ID").Value, Guid) = zone
-            Next
-            overridePlayer.btnLaunch.PerformClick()
+            Dim overridePlayer = LaunchOverride(playlist, zone)
             WaitFor(Function() False, 1)
 
             ' The song ends 1 s into the stop's 3.8 s fade; the list's end closes the form 3 s later.

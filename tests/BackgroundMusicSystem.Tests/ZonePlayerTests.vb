@@ -74,6 +74,16 @@ Public Class ZonePlayerTests
         Return id
     End Function
 
+    ''' <summary>A quiet 2 s announcement, 20 dB under the songs, in a category of its own.</summary>
+    Private Function NewAnnouncement() As Guid
+        Dim category As Guid = Guid.NewGuid(), message As Guid = Guid.NewGuid()
+        Exec("INSERT INTO message_categories (Id, Name, VolumeOffset) VALUES (@Id, 'Announcements', 0)", "@Id", category)
+        MakeWav("announcement.wav", 2, 0.05)
+        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Announcement', 'announcement.wav', 0, 2)",
+             "@Id", message, "@Category", category)
+        Return message
+    End Function
+
     Private Function NewChannel(name As String, ParamArray songs() As Guid) As Guid
         Dim id As Guid = Guid.NewGuid()
         DBRoutines.Insert_Channel(id, name)
@@ -260,11 +270,7 @@ Public Class ZonePlayerTests
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 1.5), NewSong("Second Song", 1.5)))
         ' A quiet announcement, 20 dB under the music; the event holds the music 30 dB down while it
         ' plays, so the zone's level meter shows the announcement alone.
-        Dim category As Guid = Guid.NewGuid(), message As Guid = Guid.NewGuid()
-        Exec("INSERT INTO message_categories (Id, Name, VolumeOffset) VALUES (@Id, 'Announcements', 0)", "@Id", category)
-        MakeWav("announcement.wav", 2, 0.05)
-        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Announcement', 'announcement.wav', 0, 2)",
-             "@Id", message, "@Category", category)
+        Dim message = NewAnnouncement()
         Dim player = OpenPlayers().Single()
         Assert.True(WaitFor(Function() Plays(zone).Count >= 1 AndAlso player.PeakMeterLeft.ValueDB > -10, 30), "the music did not start")
 
@@ -292,11 +298,7 @@ Public Class ZonePlayerTests
     Public Sub ExactTimeItemTheMixerRefusesLeavesTheNextOnePlaying()
         Dim zone = NewZone(1)
         Schedule(zone, NewChannel("Lobby " & zone.ToString("N"), NewSong("First Song", 3), NewSong("Second Song", 3)))
-        Dim category As Guid = Guid.NewGuid(), message As Guid = Guid.NewGuid()
-        Exec("INSERT INTO message_categories (Id, Name, VolumeOffset) VALUES (@Id, 'Announcements', 0)", "@Id", category)
-        MakeWav("announcement.wav", 2, 0.05)
-        Exec("INSERT INTO messages (Id, fk_message_categories_id, Title, AudioFilename, CueMarkerStart, CueMarkerMix) VALUES (@Id, @Category, 'Announcement', 'announcement.wav', 0, 2)",
-             "@Id", message, "@Category", category)
+        Dim message = NewAnnouncement()
         Dim player = OpenPlayers().Single()
         Assert.True(WaitFor(Function() Plays(zone).Count >= 1 AndAlso player.PeakMeterLeft.ValueDB > -10, 30), "the music did not start")
         Dim playNow = Sub() GetType(ZonePlayer).GetMethod("PlayExactItemNow", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(player,
