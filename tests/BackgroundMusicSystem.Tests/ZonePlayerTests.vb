@@ -107,6 +107,16 @@ Public Class ZonePlayerTests
         Return _players.FlowPanel1.Controls.Cast(Of ZonePlayer)().ToList()
     End Function
 
+    ''' <summary>The loudest level the player's meter shows over the next seconds.</summary>
+    Private Shared Function LoudestLevel(player As ZonePlayer, seconds As Double) As Double
+        Dim levels As New List(Of Double)
+        WaitFor(Function()
+                    levels.Add(player.PeakMeterLeft.ValueDB)
+                    Return False
+                End Function, seconds)
+        Return levels.Max()
+    End Function
+
     ''' <summary>Runs the window's messages until the condition holds, and gives whether it did.</summary>
     Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Double) As Boolean
         Dim until As Date = Date.Now.AddSeconds(seconds)
@@ -284,12 +294,7 @@ Public Class ZonePlayerTests
 
         ' From the pad after the due second the announcement plays over the held-down music...
         Assert.True(WaitFor(Function() Date.Now > due.AddSeconds(1.0), 10))
-        Dim levels As New List(Of Double)
-        WaitFor(Function()
-                    levels.Add(player.PeakMeterLeft.ValueDB)
-                    Return False
-                End Function, 0.9)
-        Assert.InRange(levels.Max(), -40, -12)
+        Assert.InRange(LoudestLevel(player, 0.9), -40, -12)
         ' ...and the music comes back at full level once it has ended.
         Assert.True(WaitFor(Function() player.PeakMeterLeft.ValueDB > -10, 5), "the music did not come back")
     End Sub
@@ -315,12 +320,7 @@ Public Class ZonePlayerTests
         WaitFor(Function() False, 1.0)
         playNow()
         WaitFor(Function() False, 1.0)
-        Dim levels As New List(Of Double)
-        WaitFor(Function()
-                    levels.Add(player.PeakMeterLeft.ValueDB)
-                    Return False
-                End Function, 0.9)
-        Assert.InRange(levels.Max(), -40, -12)
+        Assert.InRange(LoudestLevel(player, 0.9), -40, -12)
     End Sub
 
     <Fact>
