@@ -61,7 +61,7 @@ Partial Class MyApplication
             If MessageBox.Show(My.Resources.Languages.MyApplication_MyApplication_Startup_Unable_to_connect_to_the_SQL_database__click_Yes_to_configure_connection_string, My.Resources.Languages.MyApplication_MyApplication_Startup_Unable_to_connect, MessageBoxButtons.YesNo, MessageBoxIcon.Error) = Windows.Forms.DialogResult.Yes Then
                 ' The connection is not checked again after configuring, and startup moves on to
                 ' the licence check.
-                Database.ConfigManager.InitialCheckcs.CheckDbIsConfigured(True)
+                Database.ConfigManager.InitialCheck.CheckDbIsConfigured(True)
             Else
                 ' quit the application
                 e.Cancel = True

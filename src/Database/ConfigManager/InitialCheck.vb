@@ -1,7 +1,7 @@
 Imports Microsoft.Data.ConnectionUI
 
 Namespace Database.ConfigManager
-Module InitialCheckcs
+Module InitialCheck
 
     ''' <summary>
     ''' Prompts for any missing or unreachable connection string, then saves the settings. A
