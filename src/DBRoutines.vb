@@ -43,9 +43,7 @@ Module DBRoutines
                 Try
                     ' Nothing means no such song, a duplicate Id, a failed query or no connection.
                     ' Callers cannot tell these apart.
-                    Dim s = (Database.Query(Of song)(sSql, New With {.Id = songId})).SingleOrDefault
-
-                    Return s
+                    Return (Database.Query(Of song)(sSql, New With {.Id = songId})).SingleOrDefault
 
                 Catch ex As Exception
                     Logger.Error(ex)
@@ -68,9 +66,7 @@ Module DBRoutines
 
                 Try
                     ' Nothing on failure, but an empty list when the table has no rows.
-                    Dim channels = (Database.Query(Of channel)(sSql)).ToList
-
-                    Return channels
+                    Return (Database.Query(Of channel)(sSql)).ToList
 
                 Catch ex As Exception
                     Logger.Error(ex)
@@ -92,9 +88,7 @@ Module DBRoutines
 
                 Try
                     ' Nothing on failure, an empty list when there are no zones.
-                    Dim zones = (Database.Query(Of SimpleZone)(sSql)).ToList
-
-                    Return zones
+                    Return (Database.Query(Of SimpleZone)(sSql)).ToList
 
                 Catch ex As Exception
                     Logger.Error(ex)
@@ -510,11 +504,9 @@ Module DBRoutines
                     Dim mixins = (Database.Query(Of Mixin)(sSQL,
                                                New With {.zoneID = zoneId, .start = _time, .date = Now}))
 
-                    Dim valid = mixins
-
                     ' The query has no ORDER BY, so when several mix-ins match, which one comes
                     ' first is up to the server.
-                    Return valid.FirstOrDefault
+                    Return mixins.FirstOrDefault
 
 
                 Catch ex As Exception

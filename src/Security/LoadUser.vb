@@ -13,11 +13,9 @@ Module LoadUser
             Try
                 ' SingleOrDefault gives Nothing for no match and throws for duplicates, which the
                 ' catch turns into Nothing too.
-                Dim user As User =
-                    con.Query(Of User)(sql,
+                Return con.Query(Of User)(sql,
                         New With {.name = username}
                         ).SingleOrDefault
-                Return user
             Catch ex As Exception
                 Return Nothing
             End Try

@@ -16,8 +16,7 @@ Namespace Database.Model
                 Dim ts As TimeSpan
                 ' A string that fails to parse leaves event_time_seconds unchanged. That is 0 on a
                 ' new instance, or the last valid value after an earlier set.
-                Dim x As Boolean = TimeSpan.TryParse(value, ts)
-                If x Then
+                If TimeSpan.TryParse(value, ts) Then
                     ' For example, "08:30" parses to 8 h 30 min, giving 30600 seconds.
                     _event_time_seconds = ts.TotalSeconds()
                 End If
