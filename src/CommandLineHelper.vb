@@ -23,7 +23,7 @@ Friend Class CommandLineHelper
         Return arguments
     End Function
 
-    Private Shared Function ClearQuotes(ByVal stringWithQuotes As [String]) As String
+    Private Shared Function ClearQuotes(ByVal stringWithQuotes As String) As String
         Dim quotePos As Integer = stringWithQuotes.IndexOf(""""c)
         If quotePos = -1 Then
             Return stringWithQuotes
@@ -37,9 +37,11 @@ Friend Class CommandLineHelper
                         i += 1
                     End If
                 End If
-                ' Decrement runs before i + 1 is read, so this removes the current quote. For a
-                ' doubled quote the second is removed and the first kept, e.g. a""b gives a"b.
-                sb.Remove(Math.Max(System.Threading.Interlocked.Decrement(i), i + 1), 1)
+                ' This removes the current quote; stepping back makes the loop read the character
+                ' that moves into its place next. For a doubled quote the second is removed and the first kept,
+                ' e.g. a""b gives a"b.
+                sb.Remove(i, 1)
+                i -= 1
             End If
             i += 1
         End While
