@@ -6,7 +6,7 @@ Namespace Security
     Public NotInheritable Class PasswordHasher
 
         ' Must match the iteration count User.SetPassword hashes with.
-        Private Const Iterations As Integer = 10101
+        Friend Const Iterations As Integer = 10101
 
         Public Shared Function GenerateSalt(length As Integer) As Byte()
             Dim salt(length - 1) As Byte

@@ -41,10 +41,10 @@ Namespace Security
             Return IsValidated
         End Function
 
-        Public Function SetPermission(feature As Integer, flag As Boolean) As Boolean
+        Public Function SetPermission(feature As Integer, granted As Boolean) As Boolean
 
             Dim res As New BitField(BitField.Flag.Clear) With {.Mask = Rights}
-            If flag Then
+            If granted Then
                 res.SetOn(feature)
             Else
                 res.SetOff(feature)
@@ -55,7 +55,7 @@ Namespace Security
 
         Public Function SetPassword(password As String) As Boolean
             Dim salt As Byte() = PasswordHasher.GenerateSalt(24)
-            Dim hash As Byte() = PasswordHasher.ComputeHash(password, salt, 10101, 24)
+            Dim hash As Byte() = PasswordHasher.ComputeHash(password, salt, PasswordHasher.Iterations, 24)
             PasswordSalt = Convert.ToBase64String(salt)
             Me.Password = Convert.ToBase64String(hash)
         End Function
