@@ -303,7 +303,7 @@ Module DBRoutines
         ' Int16. Unlike Select_CurrentSchedule, this only looks at today. Before the first entry
         ' of the day it returns Guid.Empty rather than falling back to yesterday.
         Dim _time As Integer = Convert.ToInt16(Format$(Now.Hour, "00") + Format$(Now.Minute, "00"))
-        Dim Val As Object = DBNull.Value
+        Dim channelId As Object = DBNull.Value
 
         Using Database As SqlConnection = New SqlConnection
             If Open_Database_Connection(Database) Then
@@ -314,7 +314,7 @@ Module DBRoutines
                     _command.Parameters.AddWithValue("@start", _time)
 
                     Try
-                        Val = _command.ExecuteScalar
+                        channelId = _command.ExecuteScalar
                     Catch ex As Exception
                         Logger.Error(ex)
 
@@ -324,8 +324,8 @@ Module DBRoutines
             End If
         End Using
 
-        If Is_Null_Or_Nothing(Val) = False Then
-            Return CType(Val, Guid)
+        If Is_Null_Or_Nothing(channelId) = False Then
+            Return CType(channelId, Guid)
         End If
 
         ' Guid.Empty means either no entry for the zone today at or before now, or a failed query.
@@ -358,15 +358,15 @@ Module DBRoutines
 
         Dim sSql = "SELECT AudioFilename FROM songs WHERE Id = @ID"
         Dim Filename As String = String.Empty
-        Dim ClosedDatabase = False
+        Dim OpenedHere = False
 
         ' A caller's connection and transaction are used as given, and stay the caller's to close.
         ' A connection is opened and disposed here only when none is passed, and that is tracked
-        ' by ClosedDatabase.
+        ' by OpenedHere.
         If Database Is Nothing Then
             Database = New SqlConnection
             Open_Database_Connection(Database)
-            ClosedDatabase = True
+            OpenedHere = True
         End If
         Using command As New SqlCommand(sSql, Database)
             ' The transaction must belong to Database. When it does, the read sees that
@@ -387,7 +387,7 @@ Module DBRoutines
             End Try
         End Using
 
-        If ClosedDatabase Then
+        If OpenedHere Then
             Database.Close()
             Database.Dispose()
         End If
@@ -406,7 +406,7 @@ Module DBRoutines
     End Function
     Public Function doesFileExist(ByVal sFileName As String) As Boolean
         Dim sSql = "SELECT COUNT(AudioFilename) FROM songs WHERE AudioFilename = @File"
-        Dim iNum As Object = Nothing
+        Dim count As Object = Nothing
 
         Using Database As SqlConnection = New SqlConnection
 
@@ -414,19 +414,19 @@ Module DBRoutines
                 Using command As New SqlCommand(sSql, Database)
                     command.Parameters.Add(New SqlParameter("@File", sFileName))
                     Try
-                        iNum = command.ExecuteScalar
+                        count = command.ExecuteScalar
                     Catch ex As Exception
                         Logger.Error(ex)
                     End Try
                 End Using
             End If
         End Using
-        If Is_Null_Or_Nothing(iNum) = True Then
+        If Is_Null_Or_Nothing(count) = True Then
             Return False
         Else
             ' COUNT is turned into a Boolean: any non-zero count is True. A failed query or no
             ' connection gives False, the same as "not found".
-            Return Convert.ToBoolean(iNum)
+            Return Convert.ToBoolean(count)
         End If
     End Function
     ''' <summary>
@@ -435,7 +435,7 @@ Module DBRoutines
     Public Function doesArtistExist(ByVal sArtistName As String, Database As SqlConnection,
                                     Optional Transaction As SqlTransaction = Nothing) As Boolean
         Dim sSql = "SELECT COUNT(Name) FROM artist WHERE Name = @Name"
-        Dim iNum As Object = Nothing
+        Dim count As Object = Nothing
 
         Using command As New SqlCommand(sSql, Database)
             If IsNothing(Transaction) = False Then
@@ -444,17 +444,17 @@ Module DBRoutines
 
             command.Parameters.Add(New SqlParameter("@Name", sArtistName))
             Try
-                iNum = command.ExecuteScalar
+                count = command.ExecuteScalar
             Catch ex As Exception
                 Logger.Error(ex)
             End Try
         End Using
 
 
-        If Is_Null_Or_Nothing(iNum) = True Then
+        If Is_Null_Or_Nothing(count) = True Then
             Return False
         Else
-            Return Convert.ToBoolean(iNum)
+            Return Convert.ToBoolean(count)
         End If
     End Function
 
@@ -498,11 +498,11 @@ Module DBRoutines
                 ' ------------------------------------------------------
                 ' Get valid mixin for current date
                 ' ------------------------------------------------------
-                Dim _time = Convert.ToInt32(Now.ToString("MMdd"))
+                Dim monthDay = Convert.ToInt32(Now.ToString("MMdd"))
 
                 Try
                     Dim mixins = (Database.Query(Of Mixin)(sSQL,
-                                               New With {.zoneID = zoneId, .start = _time, .date = Now}))
+                                               New With {.zoneID = zoneId, .start = monthDay, .date = Now}))
 
                     ' The query has no ORDER BY, so when several mix-ins match, which one comes
                     ' first is up to the server.

@@ -15,10 +15,10 @@ Namespace Database
                     Try
                         Dim sql As String = "SELECT Id FROM [machines] WHERE [name] = @name"
                         Dim p As New With {.name = machineName}
-                        Dim gs As IEnumerable(Of Guid) = db.Query(Of Guid)(sql, p)
+                        Dim ids As IEnumerable(Of Guid) = db.Query(Of Guid)(sql, p)
                         ' With duplicate names, the first row returned is used. No ORDER BY is
                         ' given, so which row comes first is not fixed.
-                        Return gs.FirstOrDefault()
+                        Return ids.FirstOrDefault()
                     Catch ex As Exception
                     End Try
 
