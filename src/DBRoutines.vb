@@ -352,7 +352,7 @@ Module DBRoutines
 
         End Using
     End Sub
-    Public Function getFilenameFromID(iID As Guid, Optional Database As SqlClient.SqlConnection = Nothing,
+    Public Function getFilenameFromID(songId As Guid, Optional Database As SqlClient.SqlConnection = Nothing,
                                       Optional Transaction As SqlTransaction = Nothing) As String
 
 
@@ -375,7 +375,7 @@ Module DBRoutines
                 command.Transaction = Transaction
             End If
 
-            command.Parameters.Add(New SqlParameter("@ID", iID))
+            command.Parameters.Add(New SqlParameter("@ID", songId))
             Try
                 If Is_Null_Or_Nothing(command.ExecuteScalar) = False Then
                     Filename = Convert.ToString(command.ExecuteScalar)
