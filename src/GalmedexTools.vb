@@ -6,40 +6,40 @@ Module GalmedexTools
 
     'Code for reading the OS architecture (32 or 64 bit)
     Public Function GetOSArchitecture() As String
-        Dim s As ManagementClass = Nothing
-        Dim mc As ManagementObjectCollection = Nothing
-        Dim mo As ManagementObject
-        Dim pd As PropertyData
-        Dim ad As String = "32-bit"
+        Dim osClass As ManagementClass = Nothing
+        Dim instances As ManagementObjectCollection = Nothing
+        Dim instance As ManagementObject
+        Dim prop As PropertyData
+        Dim architecture As String = "32-bit"
 
         Try
-            s = New ManagementClass("Win32_OperatingSystem")
-            mc = s.GetInstances
-            For Each mo In mc
-                For Each pd In mo.Properties
-                    If pd.Name = "OSArchitecture" Then
-                        ad = pd.Value.ToString
+            osClass = New ManagementClass("Win32_OperatingSystem")
+            instances = osClass.GetInstances
+            For Each instance In instances
+                For Each prop In instance.Properties
+                    If prop.Name = "OSArchitecture" Then
+                        architecture = prop.Value.ToString
                         Exit For
                     End If
                 Next
             Next
         Catch ex As Exception
 
-            ad = String.Empty
+            architecture = String.Empty
         Finally
-            s?.Dispose()
+            osClass?.Dispose()
         End Try
 
-        Return ad
+        Return architecture
 
     End Function
 
     Public Function getFileMd5(ByVal filePath As String) As String
 
-        Dim MD5 As Byte()
+        Dim fileBytes As Byte()
 
         Try
-            MD5 = File.ReadAllBytes(filePath)
+            fileBytes = File.ReadAllBytes(filePath)
         Catch ex As Exception
             Return String.Empty
         End Try
@@ -47,7 +47,7 @@ Module GalmedexTools
 
         Dim HashProvider As New MD5CryptoServiceProvider
 
-        getFileMd5 = Convert.ToBase64String(HashProvider.ComputeHash(MD5))
+        getFileMd5 = Convert.ToBase64String(HashProvider.ComputeHash(fileBytes))
 
     End Function
 
