@@ -31,8 +31,8 @@ Module AudioEncryption
 
                     While read < totalBytes
                         bytesRead = InputFileStream.Read(buffer, 0, 4096)
-                        Dim B As BitArray = New BitArray(buffer)
-                        B.[Not]().CopyTo(buffer, 0)
+                        Dim bits As BitArray = New BitArray(buffer)
+                        bits.[Not]().CopyTo(buffer, 0)
                         OutputFileStream.Write(buffer, 0, bytesRead)
                         read += bytesRead
                     End While
@@ -69,8 +69,8 @@ Module AudioEncryption
 
                     While read < totalBytes
                         bytesRead = InputFileStream.Read(buffer, 0, 4096)
-                        Dim B As BitArray = New BitArray(buffer)
-                        B.[Not]().CopyTo(buffer, 0)
+                        Dim bits As BitArray = New BitArray(buffer)
+                        bits.[Not]().CopyTo(buffer, 0)
                         OutputFileStream.Write(buffer, 0, bytesRead)
                         read += bytesRead
                     End While
