@@ -13,19 +13,19 @@ Module UpdateLog
 
     Public Sub CreateUpdateLogEvent(ByVal update_type As update_type, ByVal result As Int16, ByVal object_id As String)
 
-        Using SQLConnection As New SqlConnection
+        Using connection As New SqlConnection
 
-            If Open_Database_Connection(SQLConnection) Then
-                Dim SQLQuery As String = "INSERT INTO updateLog (update_type, result, object_id, update_time) VALUES (@update_type, @result, @object_id, @update_time)"
+            If Open_Database_Connection(connection) Then
+                Dim query As String = "INSERT INTO updateLog (update_type, result, object_id, update_time) VALUES (@update_type, @result, @object_id, @update_time)"
 
-                Using SQLCommand As New SqlCommand(SQLQuery, SQLConnection)
-                    SQLCommand.Parameters.AddWithValue("@update_type", update_type)
-                    SQLCommand.Parameters.AddWithValue("@result", result)
-                    SQLCommand.Parameters.AddWithValue("@object_id", object_id)
-                    SQLCommand.Parameters.AddWithValue("@update_time", DateTime.Now)
+                Using command As New SqlCommand(query, connection)
+                    command.Parameters.AddWithValue("@update_type", update_type)
+                    command.Parameters.AddWithValue("@result", result)
+                    command.Parameters.AddWithValue("@object_id", object_id)
+                    command.Parameters.AddWithValue("@update_time", DateTime.Now)
 
                     Try
-                        SQLCommand.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                     Catch ex As Exception
                     End Try
                 End Using
