@@ -164,20 +164,20 @@ Module NonMusicItems
                         For Each item As DataRow In ds.Tables(0).Rows
                             Dim candidate As New Message
                             candidate.ID = item("Id")
-                            Dim history1 = From historyItem In history
+                            Dim messageHistory = From historyItem In history
                                            Where historyItem.Id = candidate.ID
                                            Order By historyItem.PlayDate Descending
                             Dim index As Integer = 0
                             ' ReDim takes an upper bound, so History gets Count + 1 slots; the
                             ' last slot stays Nothing and only indexes 0 to Count - 1 hold
                             ' entries, newest first.
-                            ReDim candidate.History(history1.Count)
-                            For Each historyItem1 In history1
-                                candidate.History(index) = historyItem1
+                            ReDim candidate.History(messageHistory.Count)
+                            For Each play In messageHistory
+                                candidate.History(index) = play
                                 index += 1
                             Next
                             ' see if we have history or not
-                            If history1.Count > 0 Then
+                            If messageHistory.Count > 0 Then
                                 candidate.LastPlay = candidate.History(0).PlayDate
                             Else
                                 ' we don't have a last play so set it to some date primative!
@@ -266,13 +266,13 @@ Module NonMusicItems
                        Order By Candidate.LastPlay
                        Select Candidate
         If lastPlay.Count > 0 Then
-            Dim mh As New CommercialMessageHistory
-            mh.Id = lastPlay.First.ID
-            mh.PlayDate = Now()
-            mh.Zone = zone
+            Dim pick As New CommercialMessageHistory
+            pick.Id = lastPlay.First.ID
+            pick.PlayDate = Now()
+            pick.Zone = zone
             ' The pick is cached with the current time, so GetMessageHistory returns it as the
             ' newest play for this zone until it is purged.
-            TempHistoryCache.Add(mh)
+            TempHistoryCache.Add(pick)
             Return lastPlay.First.ID
         End If
         Return Guid.Empty
