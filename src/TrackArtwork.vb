@@ -31,18 +31,18 @@ Module TrackArtwork
                 Filename = DecryptFilename
             End If
 
-            Dim f As TagLib.File
-            f = TagLib.File.Create(Filename, mimeType, TagLib.ReadStyle.Average)
+            Dim tagFile As TagLib.File
+            tagFile = TagLib.File.Create(Filename, mimeType, TagLib.ReadStyle.Average)
 
-            If f.Tag.Pictures.Count = 0 Then
+            If tagFile.Tag.Pictures.Count = 0 Then
                 'No pictures
 
             Else
                 ' Only the first picture is used. Its stream stays open, as GDI+ reads from it for
                 ' the bitmap's whole life.
-                For Each p In f.Tag.Pictures
-                    Dim oStream As New MemoryStream(p.Data.Data)
-                    Dim bmp As New Bitmap(oStream)
+                For Each picture In tagFile.Tag.Pictures
+                    Dim pictureStream As New MemoryStream(picture.Data.Data)
+                    Dim bmp As New Bitmap(pictureStream)
                     Return bmp
                 Next
             End If
