@@ -302,8 +302,8 @@ Public Class AudioLibrary
         End Try
 
         ' Use base class to populate DataSet
-        Dim da As New SqlDataAdapter("SELECT AudioFilename, Title, Artist1 FROM songs", oSqlConnection)
-        da.Fill(oDataset)
+        Dim adapter As New SqlDataAdapter("SELECT AudioFilename, Title, Artist1 FROM songs", oSqlConnection)
+        adapter.Fill(oDataset)
 
         Logger.Info("There are {0} songs to scan", oDataset.Tables(0).Rows.Count)
 
@@ -366,7 +366,7 @@ Public Class AudioLibrary
 
     End Sub
 
-    Private Sub listener_MessageReceived(ByVal sener As Object, ByVal e As XDMessaging.XDMessageEventArgs)
+    Private Sub listener_MessageReceived(ByVal sender As Object, ByVal e As XDMessaging.XDMessageEventArgs)
         Dim channel = e.DataGram.Channel
         ' Only "scanner" is registered, but the check keeps other channels from overwriting the
         ' status text.
@@ -377,12 +377,12 @@ Public Class AudioLibrary
 
     End Sub
 
-    Private Sub frmAudioLibrary_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub AudioLibrary_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         GridLayout.Save_Grid_Settings(IGrid1)
 
     End Sub
 
-    Private Sub frmAudioLibrary_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub AudioLibrary_Load(sender As Object, e As EventArgs) Handles Me.Load
         setupGrid()
         OpenInitialView()
         SubscribeToMessages()

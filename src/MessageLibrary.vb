@@ -118,7 +118,7 @@ Public Class MessageLibrary
     End Sub
 
     Private Sub AddFolder()
-        Dim songlist As List(Of String)
+        Dim files As List(Of String)
 
         Logging.WriteAudit("Import folder")
 
@@ -134,12 +134,12 @@ Public Class MessageLibrary
             End Using
 
             ' select all files recursively
-            songlist = FileHelper.GetFilesRecursive(FolderBrowserDialog.SelectedPath)
+            files = FileHelper.GetFilesRecursive(FolderBrowserDialog.SelectedPath)
             ' The bar goes from 0 to the file count and advances before each import, so it reaches
             ' its maximum on the last file.
-            ProgressBar1.Maximum = songlist.Count
+            ProgressBar1.Maximum = files.Count
             ProgressBar1.Value = 0
-            For Each clip In songlist
+            For Each clip In files
                 StatusLabel1.Text = String.Format("Importing {0}", clip)
                 ProgressBar1.Value += 1
                 AddFileToDatabase(clip, Category)
@@ -243,12 +243,12 @@ Public Class MessageLibrary
     ''' <summary>
     ''' The layout is saved here so that setupGrid can restore it the next time the form is shown.
     ''' </summary>
-    Private Sub frmMessageLibrary_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub MessageLibrary_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' save any grid settings
         GridLayout.Save_Grid_Settings(IGrid1)
     End Sub
 
-    Private Sub frmAudioLibrary_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub MessageLibrary_Load(sender As Object, e As EventArgs) Handles Me.Load
 
     End Sub
 
@@ -333,13 +333,13 @@ Public Class MessageLibrary
                 End If
             End Using
 
-            Dim dRemoved As Integer = 0
+            Dim removed As Integer = 0
             For Each index As Integer In rowlist
                 ' Each earlier removal shifts the later rows up by one, so the stored index is
                 ' reduced by the number already removed. For example, rows 2, 5 and 7 are removed
                 ' at 2, 4 and 5.
-                IGrid1.Rows.RemoveAt(index - dRemoved)
-                dRemoved += 1
+                IGrid1.Rows.RemoveAt(index - removed)
+                removed += 1
             Next
         End If
     End Sub
