@@ -26,10 +26,10 @@ Public Class Downloader
 
         _logger.Info("Downloading {0} from {1}", Filename, URL)
 
-        Using w As New WebClient
-            AddHandler w.DownloadProgressChanged, AddressOf DownloadProgress
-            AddHandler w.DownloadFileCompleted, AddressOf DownloadCompleted
-            AddHandler w.OpenReadCompleted, AddressOf OpenReadComplete
+        Using client As New WebClient
+            AddHandler client.DownloadProgressChanged, AddressOf DownloadProgress
+            AddHandler client.DownloadFileCompleted, AddressOf DownloadCompleted
+            AddHandler client.OpenReadCompleted, AddressOf OpenReadComplete
             ' GetTempFileName creates an empty file on disk, even when the stream branch is taken.
             Dim targetDownloadFile As String = IO.Path.GetTempFileName
             Dim targetFile As String = IO.Path.Combine(AudioFolder, Filename)
@@ -42,9 +42,9 @@ Public Class Downloader
                 ' same lock to pulse, so no pulse can arrive before Wait releases the lock.
                 SyncLock sync
                     If My.Settings.EncryptionType = AudioEncryptionType.None Then
-                        w.DownloadFileAsync(New Uri(URL), targetDownloadFile, sync)
+                        client.DownloadFileAsync(New Uri(URL), targetDownloadFile, sync)
                     Else
-                        w.OpenReadAsync(New Uri(URL), sync)
+                        client.OpenReadAsync(New Uri(URL), sync)
                     End If
 
                     ' Waits with no timeout until DownloadCompleted or OpenReadComplete pulses
