@@ -145,7 +145,7 @@ Public Class frmSetListEditor
         LoadChannels()
     End Sub
 
-    Private _loadedChannelId As channel
+    Private _loadedChannel As channel
 
     Private Sub iGridSets_SelectionChanged(sender As Object, e As EventArgs) Handles iGridSets.SelectionChanged
         If Me.iGridSets.SelectedRows.Count = 0 Then Exit Sub
@@ -158,7 +158,7 @@ Public Class frmSetListEditor
         Dim thisChannel As channel = DBRoutines.Select_Channel(channelId)
         ' Save, rename and delete all act on this object. It is set only here, so rename and
         ' delete rely on a channel having been selected first, and save does nothing until then.
-        _loadedChannelId = thisChannel
+        _loadedChannel = thisChannel
 
         ' A failure partway through leaves the later controls showing the previous channel's
         ' values. Trackbar ranges: yesterday minutes 10–360, last-play days 1–28, last-play
@@ -232,36 +232,36 @@ Public Class frmSetListEditor
 
     Private Sub ButtonSaveChannel_Click(sender As Object, e As EventArgs) Handles ButtonSaveChannel.Click
         ' Attempt to save channel
-        If _loadedChannelId Is Nothing Then Exit Sub
+        If _loadedChannel Is Nothing Then Exit Sub
 
-        _loadedChannelId.setAttrib_1_amount = CharacteristicSettings1.MaxSequence
+        _loadedChannel.setAttrib_1_amount = CharacteristicSettings1.MaxSequence
         ' Negated again to undo the inversion applied on load. Dropping either Not flips the
         ' stored flag on every save.
-        _loadedChannelId.setAttrib_1_breakable = Not CharacteristicSettings1.Breakable
-        _loadedChannelId.setAttrib_2_amount = CharacteristicSettings2.MaxSequence
-        _loadedChannelId.setAttrib_2_breakable = Not CharacteristicSettings2.Breakable
-        _loadedChannelId.setAttrib_3_amount = CharacteristicSettings3.MaxSequence
-        _loadedChannelId.setAttrib_3_breakable = Not CharacteristicSettings3.Breakable
-        _loadedChannelId.setAttrib_4_amount = CharacteristicSettings4.MaxSequence
-        _loadedChannelId.setAttrib_4_breakable = Not CharacteristicSettings4.Breakable
+        _loadedChannel.setAttrib_1_breakable = Not CharacteristicSettings1.Breakable
+        _loadedChannel.setAttrib_2_amount = CharacteristicSettings2.MaxSequence
+        _loadedChannel.setAttrib_2_breakable = Not CharacteristicSettings2.Breakable
+        _loadedChannel.setAttrib_3_amount = CharacteristicSettings3.MaxSequence
+        _loadedChannel.setAttrib_3_breakable = Not CharacteristicSettings3.Breakable
+        _loadedChannel.setAttrib_4_amount = CharacteristicSettings4.MaxSequence
+        _loadedChannel.setAttrib_4_breakable = Not CharacteristicSettings4.Breakable
         ' Unlike the characteristic flags, these restriction checkboxes map straight onto the
         ' *_breakable fields with no inversion.
-        _loadedChannelId.seasonalRestriction_breakable = UltraCheckEditorSeasonal.Checked
-        _loadedChannelId.dayRestrictions_breakable = UltraCheckEditorDay.Checked
-        _loadedChannelId.timeRestrictions_breakable = UltraCheckEditorTime.Checked
+        _loadedChannel.seasonalRestriction_breakable = UltraCheckEditorSeasonal.Checked
+        _loadedChannel.dayRestrictions_breakable = UltraCheckEditorDay.Checked
+        _loadedChannel.timeRestrictions_breakable = UltraCheckEditorTime.Checked
 
-        _loadedChannelId.yesterday_artist_rule_on = RuleYesterdayArtistActive.Checked
-        _loadedChannelId.yesterday_song_rule_on = RuleYesterdaySongActive.Checked
-        _loadedChannelId.last_play_song_rule_on = RuleLastPlaySongActive.Checked
+        _loadedChannel.yesterday_artist_rule_on = RuleYesterdayArtistActive.Checked
+        _loadedChannel.yesterday_song_rule_on = RuleYesterdaySongActive.Checked
+        _loadedChannel.last_play_song_rule_on = RuleLastPlaySongActive.Checked
 
-        _loadedChannelId.yesterday_artist_rule_mins = YesterdayArtistMinutes.Value
-        _loadedChannelId.yesterday_song_rule_mins = YesterdaySongMinutes.Value
+        _loadedChannel.yesterday_artist_rule_mins = YesterdayArtistMinutes.Value
+        _loadedChannel.yesterday_song_rule_mins = YesterdaySongMinutes.Value
 
-        _loadedChannelId.last_play_song_rule_days = LastPlayDays.Value
-        _loadedChannelId.last_play_song_rule_mins = LastPlayDaysMinutes.Value
+        _loadedChannel.last_play_song_rule_days = LastPlayDays.Value
+        _loadedChannel.last_play_song_rule_mins = LastPlayDaysMinutes.Value
 
         ' Writes every rule field taken from the controls, not just the ones changed.
-        DBRoutines.Save_Channel(_loadedChannelId)
+        DBRoutines.Save_Channel(_loadedChannel)
 
     End Sub
 
@@ -280,23 +280,23 @@ Public Class frmSetListEditor
     End Sub
 
     ''' <summary>
-    ''' Assumes the edited row is the selected one, whose channel was loaded into _loadedChannelId
+    ''' Assumes the edited row is the selected one, whose channel was loaded into _loadedChannel
     ''' by SelectionChanged.
     ''' </summary>
     Private Sub iGridSets_AfterCommitEdit(sender As Object, e As TenTec.Windows.iGridLib.iGAfterCommitEditEventArgs) Handles iGridSets.AfterCommitEdit
         ' Save changes to channel name
-        _loadedChannelId.Name = CStr(iGridSets.Cells(e.RowIndex, "Name").Value)
+        _loadedChannel.Name = CStr(iGridSets.Cells(e.RowIndex, "Name").Value)
 
-        DBRoutines.Save_Channel(_loadedChannelId)
+        DBRoutines.Save_Channel(_loadedChannel)
 
     End Sub
 
     Private Sub ToolStripButtonRemoveChannel_Click(sender As Object, e As EventArgs) Handles ToolStripButtonRemoveChannel.Click
         If iGridSets.SelectedRows.Count = 1 Then
-            ' The name shown and the ID deleted both come from _loadedChannelId, not from the
+            ' The name shown and the ID deleted both come from _loadedChannel, not from the
             ' selected row itself.
-            If MsgBox($"Delete channel '{_loadedChannelId.Name}'?", MsgBoxStyle.YesNo, "Delete?") = MsgBoxResult.Yes Then
-                DBRoutines.Delete_Channel(_loadedChannelId.Id)
+            If MsgBox($"Delete channel '{_loadedChannel.Name}'?", MsgBoxStyle.YesNo, "Delete?") = MsgBoxResult.Yes Then
+                DBRoutines.Delete_Channel(_loadedChannel.Id)
                 ' The row is removed only after the database delete call returns.
                 iGridSets.Rows.RemoveAt(iGridSets.SelectedRows(0).Index)
 
