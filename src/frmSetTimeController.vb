@@ -96,7 +96,7 @@ Public Class frmSetTimeController
             With .Cols.Add("dow", "Day", 60)
             End With
             With .Cols.Add("startminute", "Start Minute", 50)
-                .CellStyle.Type = CType(1, iGCellType)
+                .CellStyle.Type = iGCellType.Text
                 ' Pads start minutes to four digits: 90 shows as 0090.
                 .CellStyle.FormatString = "{0:0000}"
             End With
@@ -113,7 +113,7 @@ Public Class frmSetTimeController
                 End With
             End If
 
-            .GridLines.Mode = 0
+            .GridLines.Mode = iGGridLinesMode.None
             .RowMode = True
             .Header.AllowPress = False
             ' Rows are grouped by zone and then by day, and sorted by start minute within each
@@ -171,7 +171,7 @@ Public Class frmSetTimeController
         If (Open_Database_Connection(openConnection)) Then
             Using Sqlcommand As New SqlCommand("ViewSchedule", openConnection)
                 Sqlcommand.CommandType = CommandType.StoredProcedure
-                IGrid1.FillWithData(Sqlcommand, 1)
+                IGrid1.FillWithData(Sqlcommand, True)
 
                 ' Keeps the numeric day in AuxValue and shows a label instead. The "(n)" prefix
                 ' makes the labels sort Monday to Sunday as text. A day outside 1 to 7 keeps its
@@ -231,12 +231,12 @@ Public Class frmSetTimeController
 
     Private Sub DeleteScheduleItem()
 
-        ' 4 + 64 is a Yes/No box with an information icon, so only No cancels.
-        If MsgBox("Delete selected channel schedules", 4 + 64, "Delete schedule") = vbNo Then Exit Sub
+        ' A Yes/No box with an information icon, so only No cancels.
+        If MsgBox("Delete selected channel schedules", MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Delete schedule") = vbNo Then Exit Sub
         _logger.Info("Deleting channel schedules (user confirmed OK on messagebox)")
         ' Step 1. Delete all selected rows from the DB
 
-        Dim RowStoDelete As ArrayList = New ArrayList
+        Dim rowsToDelete As ArrayList = New ArrayList
         If (IGrid1.Rows.Count > 0) Then
             Dim thisConnection As New SqlConnection
             If (Open_Database_Connection(thisConnection)) Then
@@ -253,7 +253,7 @@ Public Class frmSetTimeController
 
                     End Using
                     ' Step 2. Remove the rows from the grid - can't do this here as it breaks the loop.  So get a list of row indexes to delete and delete them when we've finished deleting from the DB
-                    RowStoDelete.Add(aRow.Index)
+                    rowsToDelete.Add(aRow.Index)
 
                 Next
                 ' There is one commit after all the deletes. A row is removed from the grid even
@@ -264,9 +264,9 @@ Public Class frmSetTimeController
             End If
 
             ' Remove from the highest index down so the remaining indexes stay valid
-            RowStoDelete.Sort()
-            RowStoDelete.Reverse()
-            For Each rowno As Integer In RowStoDelete
+            rowsToDelete.Sort()
+            rowsToDelete.Reverse()
+            For Each rowno As Integer In rowsToDelete
                 IGrid1.Rows.RemoveAt(rowno)
             Next
         End If
