@@ -103,11 +103,11 @@ Public Class frmMDI
     ''' When the splash is on another thread, the call is routed through the two-argument overload
     ''' below.
     ''' </summary>
-    Private Sub UpdateSpashMessage(Text As String)
+    Private Sub UpdateSplashMessage(Text As String)
         Dim frmSplash As SplashScreen = My.Application.SplashScreen
         If Not frmSplash Is Nothing Then
             If frmSplash.InvokeRequired Then
-                Dim d As SetTextCallback = New SetTextCallback(AddressOf UpdateSpashMessage)
+                Dim d As SetTextCallback = New SetTextCallback(AddressOf UpdateSplashMessage)
                 frmSplash.Invoke(d, New Object() {frmSplash, Text})
             Else
                 frmSplash.UpdateStatus = Text
@@ -115,7 +115,7 @@ Public Class frmMDI
         End If
     End Sub
 
-    Private Sub UpdateSpashMessage(splash As SplashScreen, text As String)
+    Private Sub UpdateSplashMessage(splash As SplashScreen, text As String)
         If Not splash Is Nothing Then
             splash.UpdateStatus = text
         End If
@@ -329,23 +329,23 @@ Public Class frmMDI
 
         _initialTick = Date.Now.Ticks
 
-        UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Loading_____)
-        UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Registering_machine_on_the_network)
+        UpdateSplashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Loading_____)
+        UpdateSplashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Registering_machine_on_the_network)
 
         ' Registers this workstation and adds its licensed zones that are missing, before the audio engine starts.
         Register_Workstation(Get_HotSpareFlag, Get_Start_Zone, Get_End_Zone)
         Zones.Zones_Configure_Zones_FirstTime()
 
-        UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Starting_audio_engine)
+        UpdateSplashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Starting_audio_engine)
         Init_Audio_Engine()
 
-        UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Creating_zone_players)
+        UpdateSplashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Creating_zone_players)
         CreatePlayerForm()
 
-        UpdateSpashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Setting_up_cron_scheduler_for_updates)
+        UpdateSplashMessage(My.Resources.Languages.frmMDI_frmMDI_Load_Setting_up_cron_scheduler_for_updates)
         SetupScheduleJob()
 
-        UpdateSpashMessage("Starting to monitor folders for import audio")
+        UpdateSplashMessage("Starting to monitor folders for import audio")
         SetupFolderMonitoring()
         SetupUpdatedSubscription()
 
