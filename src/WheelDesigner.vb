@@ -13,7 +13,7 @@ Public Class WheelDesigner
     Private ReadOnly _comboChannels As New iGDropDownList
     Private ReadOnly _comboOperators As New iGDropDownList
     Private ReadOnly _comboSongColumns As New iGDropDownList
-    Private _fManager As New iGDragDropManager
+    Private _dragDropManager As New iGDragDropManager
     Private bLoading As Boolean = False
     Private Logger As Logger = LogManager.GetLogger("WheelManager")
 
@@ -59,9 +59,9 @@ Public Class WheelDesigner
         Dim wheels As New SortedList()
         Using mySQLConnection As New SqlConnection
             If Open_Database_Connection(mySQLConnection) Then
-                Using myCommand As New SqlDataAdapter(strSQL, mySQLConnection)
+                Using adapter As New SqlDataAdapter(strSQL, mySQLConnection)
                     Using Data As New DataSet
-                        myCommand.Fill(Data)
+                        adapter.Fill(Data)
                         For Each row As DataRow In Data.Tables(0).Rows
                             wheels.Add(row.Item("Id"), row.Item("Name"))
                         Next
@@ -157,11 +157,11 @@ Public Class WheelDesigner
 
         ' Rows can be moved within this grid but not copied. The resulting order is what
         ' ButtonSave_Click saves as Position.
-        _fManager.AllowMoveWithinOneGrid = True
-        _fManager.AllowCopy = False
-        _fManager.AllowInsert = True
-        _fManager.AllowMove = True
-        _fManager.Manage(IGrid1, True, True)
+        _dragDropManager.AllowMoveWithinOneGrid = True
+        _dragDropManager.AllowCopy = False
+        _dragDropManager.AllowInsert = True
+        _dragDropManager.AllowMove = True
+        _dragDropManager.Manage(IGrid1, True, True)
 
     End Sub
 
