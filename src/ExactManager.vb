@@ -137,9 +137,9 @@ Public Class ExactManager
             .Cols.Add("name", "Name")
             .Cols.Add("event_time", "Event Time")
             ' The dropdown stores the zone ID in the cell and shows the zone name.
-            .Cols.Add("fk_zone_id", "Zone").CellStyle.DropDownControl = CType(_zoneCombo, IiGDropDownControl)
-            .Cols.Add("fk_message_id", "Message").CellStyle.DropDownControl = CType(_messageCombo, IiGDropDownControl)
-            .Cols.Add("fk_message_category", "Category").CellStyle.DropDownControl = CType(_categoryCombo, IiGDropDownControl)
+            .Cols.Add("fk_zone_id", "Zone").CellStyle.DropDownControl = _zoneCombo
+            .Cols.Add("fk_message_id", "Message").CellStyle.DropDownControl = _messageCombo
+            .Cols.Add("fk_message_category", "Category").CellStyle.DropDownControl = _categoryCombo
 
             With .Cols.Add("background_fade_dB", "Music fade dB")
                 .ColHdrStyle.TextAlign = iGContentAlignment.MiddleRight
@@ -154,7 +154,7 @@ Public Class ExactManager
                 .CellStyle.TextAlign = iGContentAlignment.MiddleRight
             End With
 
-            .Cols.Add("day_of_week", "Day").CellStyle.DropDownControl = CType(_dayCombo, IiGDropDownControl)
+            .Cols.Add("day_of_week", "Day").CellStyle.DropDownControl = _dayCombo
 
             With .Cols.Add("immediate", "Immediate")
                 .CellStyle.Type = iGCellType.Check
