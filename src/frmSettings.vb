@@ -78,9 +78,9 @@ Public Class frmSettings
 
                 If dSet.Tables(0).Rows.Count > 0 Then
 
-                    For Each column As DataRow In dSet.Tables(0).Rows
+                    For Each row As DataRow In dSet.Tables(0).Rows
 
-                        comboChannels.Items.Add(column("ID"), column("Name"))
+                        comboChannels.Items.Add(row("ID"), row("Name"))
 
                     Next
 
@@ -840,8 +840,8 @@ Public Class frmSettings
 
                     If dSet.Tables(0).Rows.Count > 0 Then
 
-                        For Each column As DataRow In dSet.Tables(0).Rows
-                            _setDropDown.Items.Add(column("ID"), column("Name"))
+                        For Each row As DataRow In dSet.Tables(0).Rows
+                            _setDropDown.Items.Add(row("ID"), row("Name"))
                         Next
 
                     End If
@@ -1307,7 +1307,7 @@ Public Class frmSettings
 
     End Sub
 
-    Private LoadedZoneIndex As Guid = Guid.Empty
+    Private LoadedZoneId As Guid = Guid.Empty
 
     Private Sub iGridZones_CellClick(sender As Object, e As iGCellClickEventArgs) Handles iGridZones.CellClick
 
@@ -1321,7 +1321,7 @@ Public Class frmSettings
         Load_Mixins(iGridZones.Cells(e.RowIndex, "ID").Value)
 
         ' If a value has changed, notify the user that it needs to be saved.
-        LoadedZoneIndex = iGridZones.Cells(e.RowIndex, "ID").Value
+        LoadedZoneId = iGridZones.Cells(e.RowIndex, "ID").Value
 
     End Sub
 
@@ -1350,7 +1350,7 @@ Public Class frmSettings
 
     Private Sub RemoveMixins()
 
-        Dim deletedNames As New List(Of Integer)
+        Dim deletedIndexes As New List(Of Integer)
 
         If iGridMixins.Rows.Count > 0 Then
 
@@ -1382,17 +1382,17 @@ Public Class frmSettings
                     ' Rows are only recorded here and removed after the loop, so SelectedRows is
                     ' not changed while it is being enumerated. A row is removed from the grid
                     ' even if its DELETE failed; the failure is only logged.
-                    deletedNames.Add(row.Index)
+                    deletedIndexes.Add(row.Index)
 
                 Next
 
                 Dim deletedRows = 0
 
-                For Each row As Integer In deletedNames
+                For Each index As Integer In deletedIndexes
                     ' Each earlier removal shifts the later rows up by one, so the stored index is
                     ' reduced by the number already removed. For example, stored indices 2 and 5
                     ' become RemoveAt(2) and then RemoveAt(4).
-                    iGridMixins.Rows.RemoveAt(row - deletedRows)
+                    iGridMixins.Rows.RemoveAt(index - deletedRows)
                     deletedRows += 1
                 Next
 
@@ -1440,8 +1440,8 @@ Public Class frmSettings
                 Using dbCommand As New SqlCommand(sSQL, dbConnection)
 
                     ' Mixins are stored against the zone last clicked in iGridZones.
-                    ' LoadedZoneIndex is Guid.Empty until a zone has been clicked.
-                    dbCommand.Parameters.AddWithValue("@zoneID", LoadedZoneIndex)
+                    ' LoadedZoneId is Guid.Empty until a zone has been clicked.
+                    dbCommand.Parameters.AddWithValue("@zoneID", LoadedZoneId)
                     dbCommand.Parameters.AddWithValue("@fk_channel_id", iGridMixins.Cells(e.RowIndex, "fk_channel_id").Value)
                     dbCommand.Parameters.AddWithValue("@interval", iGridMixins.Cells(e.RowIndex, "interval").Value)
                     dbCommand.Parameters.AddWithValue("@mmdd_start", iGridMixins.Cells(e.RowIndex, "mmdd_start").Value)
@@ -1917,7 +1917,7 @@ Public Class frmSettings
 
     Private Sub RemoveUpdateConfig()
 
-        Dim deletedNames As New List(Of Integer)
+        Dim deletedIndexes As New List(Of Integer)
 
         If IGridUpdateSchedule.Rows.Count > 0 Then
 
@@ -1942,17 +1942,17 @@ Public Class frmSettings
 
                     End Using
 
-                    deletedNames.Add(row.Index)
+                    deletedIndexes.Add(row.Index)
 
                 Next
 
                 Dim deletedRows = 0
 
-                For Each row As Integer In deletedNames
+                For Each index As Integer In deletedIndexes
 
                     ' Same index shifting as in RemoveMixins: stored indices 2 and 5 become
                     ' RemoveAt(2) and then RemoveAt(4).
-                    IGridUpdateSchedule.Rows.RemoveAt(row - deletedRows)
+                    IGridUpdateSchedule.Rows.RemoveAt(index - deletedRows)
                     deletedRows += 1
 
                 Next
