@@ -5,7 +5,7 @@ Imports NLog
 Public Class DialogCopyDay
     Private Logger As Logger = LogManager.GetLogger("Copy schedule")
     Private Sub CopyDay()
-        Dim table As New DataSet
+        Dim data As New DataSet
 
         Dim dow As Integer = comboDay.SelectedItem.DataValue
         Dim destination As Integer = Convert.ToInt32(comboDestination.SelectedItem.DataValue)
@@ -19,7 +19,7 @@ Public Class DialogCopyDay
                 cmd.Parameters.AddWithValue("@dow", dow)
                 cmd.Parameters.AddWithValue("@player", comboZone.SelectedItem.DataValue)
                 Dim adapter As New SqlDataAdapter(cmd)
-                adapter.Fill(table)
+                adapter.Fill(data)
                 ' The read above runs outside the transaction; only the inserts are committed
                 ' together.
                 Using transaction As SqlTransaction = con.BeginTransaction()
@@ -38,7 +38,7 @@ Public Class DialogCopyDay
                         command.Parameters("@dow").Value = destination
                         command.Parameters("@fk_zone_id").Value = comboZone.SelectedItem.DataValue
 
-                        For Each dr As DataRow In table.Tables(0).Rows
+                        For Each dr As DataRow In data.Tables(0).Rows
                             ' Each copy gets a new Id, so it never reuses the Id of the source row
                             ' it came from.
                             command.Parameters("@Id").Value = Guid.NewGuid()
