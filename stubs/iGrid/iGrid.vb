@@ -748,13 +748,13 @@ Namespace TenTec.Windows.iGridLib
         Friend Shared Function CheckStateOf(value As Object) As iGCheckState
             If value Is Nothing OrElse TypeOf value Is DBNull Then Return iGCheckState.Unchecked
             If TypeOf value Is iGCheckState Then Return DirectCast(value, iGCheckState)
-            Dim flag As Boolean
+            Dim isChecked As Boolean
             If TypeOf value Is String Then
-                If Not Boolean.TryParse(CStr(value), flag) Then Return iGCheckState.Unchecked
+                If Not Boolean.TryParse(CStr(value), isChecked) Then Return iGCheckState.Unchecked
             Else
-                flag = Convert.ToDouble(value) <> 0
+                isChecked = Convert.ToDouble(value) <> 0
             End If
-            Return If(flag, iGCheckState.Checked, iGCheckState.Unchecked)
+            Return If(isChecked, iGCheckState.Checked, iGCheckState.Unchecked)
         End Function
 
         Private Shared Function EllipsisBounds(cell As Rectangle) As Rectangle
