@@ -393,9 +393,9 @@ Public Class frmMDI
             ToolStripStatusLabel1.Text = String.Format(My.Resources.Languages.frmMDI_tmrMemoryReduce_Tick_Connected_to_database___0_, DatabaseConnection.ConnectedDbServerName)
         End If
 
-        ' Type 0 shows BASS CPU only. Any other value also reads the ASIO CPU, which assumes the
-        ' ASIO engine is in use.
-        If My.Settings.AudioSystemType = 0 Then
+        ' The Windows driver shows BASS CPU only. Any other value also reads the ASIO CPU, which
+        ' assumes the ASIO engine is in use.
+        If My.Settings.AudioSystemType = PlayerSettings.OutputDriver.Windows Then
             Me.Text = String.Format("{0} {1}.  Current CPU Usage {2:0.0}%", Get_Product_Name, GetLicenseeName, Un4seen.Bass.Bass.BASS_GetCPU)
         Else
             Me.Text = String.Format("{0} {1}.  Current CPU Usage {2:0.0}%, ASIO Engine Usage {3:0.0}%", Get_Product_Name, GetLicenseeName, Un4seen.Bass.Bass.BASS_GetCPU, Un4seen.BassAsio.BassAsio.BASS_ASIO_GetCPU)
