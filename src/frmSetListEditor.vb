@@ -206,21 +206,21 @@ Public Class frmSetListEditor
 #Region "Set Rule Editor"
 
     ' Set rules
-    Private Sub LastPlayDaysMinutes_Scroll(sender As Object, e As EventArgs) Handles LastPlayDaysMinutes.ValueChanged
+    Private Sub LastPlayDaysMinutes_ValueChanged(sender As Object, e As EventArgs) Handles LastPlayDaysMinutes.ValueChanged
         ' These ValueChanged handlers only refresh tooltip text. The values are read back at save
         ' time.
         ToolTip1.SetToolTip(LastPlayDaysMinutes, $"{LastPlayDaysMinutes.Value.ToString()} minutes")
     End Sub
 
-    Private Sub YesterdayArtistMinutes_Scroll(sender As Object, e As EventArgs) Handles YesterdayArtistMinutes.ValueChanged
+    Private Sub YesterdayArtistMinutes_ValueChanged(sender As Object, e As EventArgs) Handles YesterdayArtistMinutes.ValueChanged
         ToolTip1.SetToolTip(YesterdayArtistMinutes, $"{YesterdayArtistMinutes.Value.ToString()} minutes")
     End Sub
 
-    Private Sub LastPlayDays_Scroll(sender As Object, e As EventArgs) Handles LastPlayDays.ValueChanged
+    Private Sub LastPlayDays_ValueChanged(sender As Object, e As EventArgs) Handles LastPlayDays.ValueChanged
         ToolTip1.SetToolTip(LastPlayDays, $"{LastPlayDays.Value.ToString()} days")
     End Sub
 
-    Private Sub YesterdaySongMinutes_Scroll(sender As Object, e As EventArgs) Handles YesterdaySongMinutes.ValueChanged
+    Private Sub YesterdaySongMinutes_ValueChanged(sender As Object, e As EventArgs) Handles YesterdaySongMinutes.ValueChanged
         ToolTip1.SetToolTip(YesterdaySongMinutes, $"{YesterdaySongMinutes.Value.ToString()} minutes")
     End Sub
 

@@ -298,7 +298,7 @@ Public Class frmSetTimeController
         loadZones()
     End Sub
 
-    Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDelete.Click
+    Private Sub ToolStripButtonDelete_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDelete.Click
         DeleteScheduleItem()
     End Sub
 

@@ -1002,7 +1002,7 @@ Public Class frmSettings
 
     End Sub
 
-    Private Sub IGrid1_EllipsisButtonClick(sender As Object, e As iGEllipsisButtonClickEventArgs) Handles IGrid1.CellEllipsisButtonClick
+    Private Sub IGrid1_CellEllipsisButtonClick(sender As Object, e As iGEllipsisButtonClickEventArgs) Handles IGrid1.CellEllipsisButtonClick
 
         Select Case IGrid1.Rows(e.RowIndex).Key
 
