@@ -1566,28 +1566,28 @@ Public Class frmSettings
             fCell.EnsureVisible()
 
             ' Get the cell bounds but removing the space occupied by the gridlines
-            Dim RMCBounds As Rectangle = fCell.Bounds
+            Dim editorBounds As Rectangle = fCell.Bounds
             ' The editor is shrunk by the grid line widths so that it covers only the cell's
             ' content.
-            RMCBounds.Width -= iGridMixins.GridLines.Vertical.Width
-            RMCBounds.Height -= iGridMixins.GridLines.Horizontal.Width
+            editorBounds.Width -= iGridMixins.GridLines.Vertical.Width
+            editorBounds.Height -= iGridMixins.GridLines.Horizontal.Width
 
-            If (RMCBounds.Width > 0) AndAlso (RMCBounds.Height > 0) Then
+            If (editorBounds.Width > 0) AndAlso (editorBounds.Height > 0) Then
 
                 ' And make sure it is visible in the cells area
                 Dim cellsAreaBounds As Rectangle = iGridMixins.CellsAreaBounds
                 ' The editor is clipped to the cells area so it never covers the scroll bars or
                 ' sits outside the visible cells.
-                If (RMCBounds.Right > cellsAreaBounds.Right) Then
-                    RMCBounds.Width -= (RMCBounds.Right - cellsAreaBounds.Right)
+                If (editorBounds.Right > cellsAreaBounds.Right) Then
+                    editorBounds.Width -= (editorBounds.Right - cellsAreaBounds.Right)
                 End If
-                If (RMCBounds.Bottom > cellsAreaBounds.Bottom) Then
-                    RMCBounds.Height -= (RMCBounds.Bottom - cellsAreaBounds.Bottom)
+                If (editorBounds.Bottom > cellsAreaBounds.Bottom) Then
+                    editorBounds.Height -= (editorBounds.Bottom - cellsAreaBounds.Bottom)
                 End If
 
                 ' Set the bounds of the control to the bounds of fCell
-                RMCBounds.Offset(iGridMixins.Location)
-                UltraDateTimeEditor.Bounds = RMCBounds
+                editorBounds.Offset(iGridMixins.Location)
+                UltraDateTimeEditor.Bounds = editorBounds
 
                 If Is_Null_Or_Nothing(fCell.Value) = False Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
@@ -1612,24 +1612,24 @@ Public Class frmSettings
             fCell.EnsureVisible()
 
             ' Get the cell bounds but removing the space occupied by the gridlines
-            Dim RMCBounds As Rectangle = fCell.Bounds
-            RMCBounds.Width -= iGridMixins.GridLines.Vertical.Width
-            RMCBounds.Height -= iGridMixins.GridLines.Horizontal.Width
+            Dim editorBounds As Rectangle = fCell.Bounds
+            editorBounds.Width -= iGridMixins.GridLines.Vertical.Width
+            editorBounds.Height -= iGridMixins.GridLines.Horizontal.Width
 
-            If (RMCBounds.Width > 0) AndAlso (RMCBounds.Height > 0) Then
+            If (editorBounds.Width > 0) AndAlso (editorBounds.Height > 0) Then
 
                 ' And make sure it is visible in the cells area
                 Dim cellsAreaBounds As Rectangle = iGridMixins.CellsAreaBounds
-                If (RMCBounds.Right > cellsAreaBounds.Right) Then
-                    RMCBounds.Width -= (RMCBounds.Right - cellsAreaBounds.Right)
+                If (editorBounds.Right > cellsAreaBounds.Right) Then
+                    editorBounds.Width -= (editorBounds.Right - cellsAreaBounds.Right)
                 End If
-                If (RMCBounds.Bottom > cellsAreaBounds.Bottom) Then
-                    RMCBounds.Height -= (RMCBounds.Bottom - cellsAreaBounds.Bottom)
+                If (editorBounds.Bottom > cellsAreaBounds.Bottom) Then
+                    editorBounds.Height -= (editorBounds.Bottom - cellsAreaBounds.Bottom)
                 End If
 
                 ' Set the bounds of the control to the bounds of fCell
-                RMCBounds.Offset(iGridMixins.Location)
-                UltraDateTimeEditor.Bounds = RMCBounds
+                editorBounds.Offset(iGridMixins.Location)
+                UltraDateTimeEditor.Bounds = editorBounds
 
                 If Is_Null_Or_Nothing(fCell.Value) = False Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
