@@ -78,9 +78,9 @@ Public Class frmSettings
 
                 If dSet.Tables(0).Rows.Count > 0 Then
 
-                    For Each column As DataRow In dSet.Tables(0).Rows
+                    For Each row As DataRow In dSet.Tables(0).Rows
 
-                        comboChannels.Items.Add(column("ID"), column("Name"))
+                        comboChannels.Items.Add(row("ID"), row("Name"))
 
                     Next
 
@@ -840,8 +840,8 @@ Public Class frmSettings
 
                     If dSet.Tables(0).Rows.Count > 0 Then
 
-                        For Each column As DataRow In dSet.Tables(0).Rows
-                            _setDropDown.Items.Add(column("ID"), column("Name"))
+                        For Each row As DataRow In dSet.Tables(0).Rows
+                            _setDropDown.Items.Add(row("ID"), row("Name"))
                         Next
 
                     End If
@@ -1002,7 +1002,7 @@ Public Class frmSettings
 
     End Sub
 
-    Private Sub IGrid1_EllipsisButtonClick(sender As Object, e As iGEllipsisButtonClickEventArgs) Handles IGrid1.CellEllipsisButtonClick
+    Private Sub IGrid1_CellEllipsisButtonClick(sender As Object, e As iGEllipsisButtonClickEventArgs) Handles IGrid1.CellEllipsisButtonClick
 
         Select Case IGrid1.Rows(e.RowIndex).Key
 
@@ -1307,7 +1307,7 @@ Public Class frmSettings
 
     End Sub
 
-    Private LoadedZoneIndex As Guid = Guid.Empty
+    Private LoadedZoneId As Guid = Guid.Empty
 
     Private Sub iGridZones_CellClick(sender As Object, e As iGCellClickEventArgs) Handles iGridZones.CellClick
 
@@ -1321,7 +1321,7 @@ Public Class frmSettings
         Load_Mixins(iGridZones.Cells(e.RowIndex, "ID").Value)
 
         ' If a value has changed, notify the user that it needs to be saved.
-        LoadedZoneIndex = iGridZones.Cells(e.RowIndex, "ID").Value
+        LoadedZoneId = iGridZones.Cells(e.RowIndex, "ID").Value
 
     End Sub
 
@@ -1350,7 +1350,7 @@ Public Class frmSettings
 
     Private Sub RemoveMixins()
 
-        Dim deletedNames As New List(Of Integer)
+        Dim deletedIndexes As New List(Of Integer)
 
         If iGridMixins.Rows.Count > 0 Then
 
@@ -1382,17 +1382,17 @@ Public Class frmSettings
                     ' Rows are only recorded here and removed after the loop, so SelectedRows is
                     ' not changed while it is being enumerated. A row is removed from the grid
                     ' even if its DELETE failed; the failure is only logged.
-                    deletedNames.Add(row.Index)
+                    deletedIndexes.Add(row.Index)
 
                 Next
 
                 Dim deletedRows = 0
 
-                For Each row As Integer In deletedNames
+                For Each index As Integer In deletedIndexes
                     ' Each earlier removal shifts the later rows up by one, so the stored index is
                     ' reduced by the number already removed. For example, stored indices 2 and 5
                     ' become RemoveAt(2) and then RemoveAt(4).
-                    iGridMixins.Rows.RemoveAt(row - deletedRows)
+                    iGridMixins.Rows.RemoveAt(index - deletedRows)
                     deletedRows += 1
                 Next
 
@@ -1440,8 +1440,8 @@ Public Class frmSettings
                 Using dbCommand As New SqlCommand(sSQL, dbConnection)
 
                     ' Mixins are stored against the zone last clicked in iGridZones.
-                    ' LoadedZoneIndex is Guid.Empty until a zone has been clicked.
-                    dbCommand.Parameters.AddWithValue("@zoneID", LoadedZoneIndex)
+                    ' LoadedZoneId is Guid.Empty until a zone has been clicked.
+                    dbCommand.Parameters.AddWithValue("@zoneID", LoadedZoneId)
                     dbCommand.Parameters.AddWithValue("@fk_channel_id", iGridMixins.Cells(e.RowIndex, "fk_channel_id").Value)
                     dbCommand.Parameters.AddWithValue("@interval", iGridMixins.Cells(e.RowIndex, "interval").Value)
                     dbCommand.Parameters.AddWithValue("@mmdd_start", iGridMixins.Cells(e.RowIndex, "mmdd_start").Value)
@@ -1566,28 +1566,28 @@ Public Class frmSettings
             fCell.EnsureVisible()
 
             ' Get the cell bounds but removing the space occupied by the gridlines
-            Dim RMCBounds As Rectangle = fCell.Bounds
+            Dim editorBounds As Rectangle = fCell.Bounds
             ' The editor is shrunk by the grid line widths so that it covers only the cell's
             ' content.
-            RMCBounds.Width -= iGridMixins.GridLines.Vertical.Width
-            RMCBounds.Height -= iGridMixins.GridLines.Horizontal.Width
+            editorBounds.Width -= iGridMixins.GridLines.Vertical.Width
+            editorBounds.Height -= iGridMixins.GridLines.Horizontal.Width
 
-            If (RMCBounds.Width > 0) AndAlso (RMCBounds.Height > 0) Then
+            If (editorBounds.Width > 0) AndAlso (editorBounds.Height > 0) Then
 
                 ' And make sure it is visible in the cells area
                 Dim cellsAreaBounds As Rectangle = iGridMixins.CellsAreaBounds
                 ' The editor is clipped to the cells area so it never covers the scroll bars or
                 ' sits outside the visible cells.
-                If (RMCBounds.Right > cellsAreaBounds.Right) Then
-                    RMCBounds.Width -= (RMCBounds.Right - cellsAreaBounds.Right)
+                If (editorBounds.Right > cellsAreaBounds.Right) Then
+                    editorBounds.Width -= (editorBounds.Right - cellsAreaBounds.Right)
                 End If
-                If (RMCBounds.Bottom > cellsAreaBounds.Bottom) Then
-                    RMCBounds.Height -= (RMCBounds.Bottom - cellsAreaBounds.Bottom)
+                If (editorBounds.Bottom > cellsAreaBounds.Bottom) Then
+                    editorBounds.Height -= (editorBounds.Bottom - cellsAreaBounds.Bottom)
                 End If
 
                 ' Set the bounds of the control to the bounds of fCell
-                RMCBounds.Offset(iGridMixins.Location)
-                UltraDateTimeEditor.Bounds = RMCBounds
+                editorBounds.Offset(iGridMixins.Location)
+                UltraDateTimeEditor.Bounds = editorBounds
 
                 If Is_Null_Or_Nothing(fCell.Value) = False Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
@@ -1612,24 +1612,24 @@ Public Class frmSettings
             fCell.EnsureVisible()
 
             ' Get the cell bounds but removing the space occupied by the gridlines
-            Dim RMCBounds As Rectangle = fCell.Bounds
-            RMCBounds.Width -= iGridMixins.GridLines.Vertical.Width
-            RMCBounds.Height -= iGridMixins.GridLines.Horizontal.Width
+            Dim editorBounds As Rectangle = fCell.Bounds
+            editorBounds.Width -= iGridMixins.GridLines.Vertical.Width
+            editorBounds.Height -= iGridMixins.GridLines.Horizontal.Width
 
-            If (RMCBounds.Width > 0) AndAlso (RMCBounds.Height > 0) Then
+            If (editorBounds.Width > 0) AndAlso (editorBounds.Height > 0) Then
 
                 ' And make sure it is visible in the cells area
                 Dim cellsAreaBounds As Rectangle = iGridMixins.CellsAreaBounds
-                If (RMCBounds.Right > cellsAreaBounds.Right) Then
-                    RMCBounds.Width -= (RMCBounds.Right - cellsAreaBounds.Right)
+                If (editorBounds.Right > cellsAreaBounds.Right) Then
+                    editorBounds.Width -= (editorBounds.Right - cellsAreaBounds.Right)
                 End If
-                If (RMCBounds.Bottom > cellsAreaBounds.Bottom) Then
-                    RMCBounds.Height -= (RMCBounds.Bottom - cellsAreaBounds.Bottom)
+                If (editorBounds.Bottom > cellsAreaBounds.Bottom) Then
+                    editorBounds.Height -= (editorBounds.Bottom - cellsAreaBounds.Bottom)
                 End If
 
                 ' Set the bounds of the control to the bounds of fCell
-                RMCBounds.Offset(iGridMixins.Location)
-                UltraDateTimeEditor.Bounds = RMCBounds
+                editorBounds.Offset(iGridMixins.Location)
+                UltraDateTimeEditor.Bounds = editorBounds
 
                 If Is_Null_Or_Nothing(fCell.Value) = False Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
@@ -1917,7 +1917,7 @@ Public Class frmSettings
 
     Private Sub RemoveUpdateConfig()
 
-        Dim deletedNames As New List(Of Integer)
+        Dim deletedIndexes As New List(Of Integer)
 
         If IGridUpdateSchedule.Rows.Count > 0 Then
 
@@ -1942,17 +1942,17 @@ Public Class frmSettings
 
                     End Using
 
-                    deletedNames.Add(row.Index)
+                    deletedIndexes.Add(row.Index)
 
                 Next
 
                 Dim deletedRows = 0
 
-                For Each row As Integer In deletedNames
+                For Each index As Integer In deletedIndexes
 
                     ' Same index shifting as in RemoveMixins: stored indices 2 and 5 become
                     ' RemoveAt(2) and then RemoveAt(4).
-                    IGridUpdateSchedule.Rows.RemoveAt(row - deletedRows)
+                    IGridUpdateSchedule.Rows.RemoveAt(index - deletedRows)
                     deletedRows += 1
 
                 Next
