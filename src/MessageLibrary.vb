@@ -289,7 +289,7 @@ Public Class MessageLibrary
         End Using
     End Sub
 
-    Private Sub DeleteSelectedSongs()
+    Private Sub DeleteSelectedMessages()
         ' CHECK the files indicated for deletion here ...
         If MsgBox("Delete selected audio clips", MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Delete files") = MsgBoxResult.Yes Then
             Dim rowlist As New ArrayList
@@ -347,7 +347,7 @@ Public Class MessageLibrary
     Private Sub IGrid1_KeyUp(sender As Object, e As KeyEventArgs) Handles IGrid1.KeyUp
         ' delete pressed ... delete any selected files
         If e.KeyCode = Keys.Delete Then
-            DeleteSelectedSongs()
+            DeleteSelectedMessages()
         End If
     End Sub
 

@@ -365,7 +365,7 @@ Public Class ContentTests
             Dim row = library.IGrid1.Rows.Cast(Of iGRow)().First(Function(r) messageId.Equals(r.Cells("Id").Value))
             row.Selected = True
             Using answers As New ModalAnswers(Press("Yes"))
-                CallPrivate(library, "DeleteSelectedSongs")
+                CallPrivate(library, "DeleteSelectedMessages")
             End Using
 
             Assert.Equal(0, Rows("SELECT Id FROM messages WHERE Id = @Id", "@Id", messageId).Rows.Count)
