@@ -1,5 +1,4 @@
 Imports System.Threading
-Imports BackgroundMusicSystem.Bass_Net
 Imports NLog
 Imports System.Timers
 Imports Un4seen.Bass
