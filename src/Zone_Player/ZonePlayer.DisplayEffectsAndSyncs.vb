@@ -38,25 +38,25 @@ Partial Public Class ZonePlayer
                 ' below, in the same order as _playlist.
                 IGridPlaylist.Rows.Count = CountPlaylist()
                 iCounter = 0
-                For Each deckLayoutObj In _playlist
-                    If deckLayoutObj.isScheduled Then
-                        Dim artists As String() = {deckLayoutObj.Artist1, deckLayoutObj.Artist2, deckLayoutObj.Artist3}
+                For Each spoke In _playlist
+                    If spoke.isScheduled Then
+                        Dim artists As String() = {spoke.Artist1, spoke.Artist2, spoke.Artist3}
                         ' Write the line to the grid
-                        If deckLayoutObj.songID.HasValue Then
+                        If spoke.songID.HasValue Then
                             IGridPlaylist.Cells(iCounter, "Type").Value = "Song"
                             IGridPlaylist.Cells(iCounter, "Type").ImageIndex = 0
-                        ElseIf deckLayoutObj.messageID.HasValue Then
+                        ElseIf spoke.messageID.HasValue Then
                             IGridPlaylist.Cells(iCounter, "Type").Value = "Message"
                             IGridPlaylist.Cells(iCounter, "Type").ImageIndex = 1
                         End If
 
-                        If deckLayoutObj.isDropIn Then
+                        If spoke.isDropIn Then
                             IGridPlaylist.Rows(iCounter).CellStyle.BackColor = Color.Crimson
                             IGridPlaylist.Rows(iCounter).CellStyle.ForeColor = Color.Beige
                         End If
 
                         'Title
-                        IGridPlaylist.Cells(iCounter, "Title").Value = deckLayoutObj.Title
+                        IGridPlaylist.Cells(iCounter, "Title").Value = spoke.Title
 
                         'Artist
                         IGridPlaylist.Cells(iCounter, "Artists").Value = _

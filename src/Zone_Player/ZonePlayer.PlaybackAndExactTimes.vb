@@ -45,7 +45,7 @@ Partial Public Class ZonePlayer
             _logger.Error(st.ToString())
             Return False
         End If
-        Dim nextItem As BackgroundMusicSystem.Database.Models.WheelSpoke = getNextValidPlaylistItem()
+        Dim nextItem As BackgroundMusicSystem.Database.Models.WheelSpoke = GetNextValidPlaylistItem()
         If nextItem Is Nothing Then
             _logger.Debug("StartPlayback: zone {0}.  Unable to play anything in the playlist - items were either not scheduled or audio didn't exist", ZoneId)
             Return False
@@ -57,7 +57,7 @@ Partial Public Class ZonePlayer
         UpdatePlaylistGrid()
         ' Keeps the current slot so it can be restored at 111 if the stream for the new slot can't
         ' be created.
-        Dim offlineHandle As Integer = _playerHandleIndex
+        Dim previousHandleIndex As Integer = _playerHandleIndex
         _playerHandleIndex = Switch_Handle(_playerHandleIndex)
         'check to see if there isn't something in this handle.... (resume / freeze perhaps) if so, we have to free it up so we can use it later
         If Not _audioChannelHandle(_playerHandleIndex) = 0 Then
@@ -72,10 +72,9 @@ Partial Public Class ZonePlayer
             Loop Until _audioChannelHandle(_playerHandleIndex) = 0
             _logger.Debug("Zone {0}, previously playing item has now been freed properly", ZoneId)
         End If
-        Dim curThreadId As Integer = Thread.CurrentThread.ManagedThreadId
         Dim audioHandle = GetValidAudioHandle(_playerHandleIndex, nextItem)
         If audioHandle = 0 Then
-            _playerHandleIndex = offlineHandle
+            _playerHandleIndex = previousHandleIndex
             PlaybackStartError($"Could not create audio handle, error: {CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode())}")
             Return False
         End If
@@ -164,13 +163,13 @@ Partial Public Class ZonePlayer
             _hasMixedOk(_playerHandleIndex) = 0
             ' ONETIME makes the mix callback fire once per item. If the sync can't be set, the
             ' failure is only logged and the item plays without a mix trigger.
-            Dim r As Integer = Bass.BASS_ChannelSetSync(audioHandle, BASSSync.BASS_SYNC_POS Or BASSSync.BASS_SYNC_ONETIME, Bass.BASS_ChannelSeconds2Bytes(audioHandle, nextItem.CueMarkerMix), _mySyncProcMix, IntPtr.Zero)
-            If r = 0 Then
+            Dim syncHandle As Integer = Bass.BASS_ChannelSetSync(audioHandle, BASSSync.BASS_SYNC_POS Or BASSSync.BASS_SYNC_ONETIME, Bass.BASS_ChannelSeconds2Bytes(audioHandle, nextItem.CueMarkerMix), _mySyncProcMix, IntPtr.Zero)
+            If syncHandle = 0 Then
                 _logger.Error("Unable to set the mix marker on channel {0} on zone {1}, last error reported is {2}", audioHandle, ZoneId, CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
             End If
 
-            r = Bass.BASS_ChannelSetSync(audioHandle, BASSSync.BASS_SYNC_STALL, 0, _mySyncProcStall, IntPtr.Zero)
-            If r = 0 Then
+            syncHandle = Bass.BASS_ChannelSetSync(audioHandle, BASSSync.BASS_SYNC_STALL, 0, _mySyncProcStall, IntPtr.Zero)
+            If syncHandle = 0 Then
                 _logger.Error("Unable to set the stall marker on channel {0} on zone {1}, last error reported is {2}", audioHandle, ZoneId, CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
             End If
 
@@ -217,7 +216,7 @@ Partial Public Class ZonePlayer
 
         Dim curPosition As Double = Bass.BASS_ChannelBytes2Seconds(_outputMixerHandle, Bass.BASS_ChannelGetPosition(_outputMixerHandle))
 
-        Dim voly As BASS_BFX_VOLUME_ENV = New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE() {
+        Dim envelope As BASS_BFX_VOLUME_ENV = New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE() {
                                                       New BASS_BFX_ENV_NODE(0.0, 1.0F),
                                                       New BASS_BFX_ENV_NODE(curPosition, 1.0F),
                                                       New BASS_BFX_ENV_NODE(curPosition + 0.5, 0.0F),
@@ -225,7 +224,7 @@ Partial Public Class ZonePlayer
                                                       New BASS_BFX_ENV_NODE(curPosition + seconds + 1.0, 1.0F)
                                                   })
         Dim fx_handle As Integer = Bass.BASS_ChannelSetFX(_outputMixerHandle, BASSFXType.BASS_FX_BFX_VOLUME_ENV, 1)
-        Dim setVol As Boolean = Bass.BASS_FXSetParameters(fx_handle, voly)
+        Dim setVol As Boolean = Bass.BASS_FXSetParameters(fx_handle, envelope)
         Return setVol
     End Function
     Public Sub FadePlayer(bFadeOut As Boolean)

@@ -20,9 +20,9 @@ Partial Public Class ZonePlayer
             If _currentPlaylistItem IsNot Nothing Then
                 nowPlaying.Title = _currentPlaylistItem.Title
 
-                Dim jj As String() = {_currentPlaylistItem.Artist1, _currentPlaylistItem.Artist2, _currentPlaylistItem.Artist3}
+                Dim artists As String() = {_currentPlaylistItem.Artist1, _currentPlaylistItem.Artist2, _currentPlaylistItem.Artist3}
                 ' Empty artist fields are skipped: "A", "", "C" gives "A/C".
-                nowPlaying.Artist = String.Join("/", Array.FindAll(jj, Function(s) Not String.IsNullOrEmpty(s)))
+                nowPlaying.Artist = String.Join("/", Array.FindAll(artists, Function(s) Not String.IsNullOrEmpty(s)))
 
                 nowPlaying.RemainingDuration = GetCurrentRemainingDuration()
 
@@ -162,7 +162,7 @@ Partial Public Class ZonePlayer
 
     Private Function ScheduleChannel(schedule As Schedule) As Boolean
 
-        If Not schedule.fk_channel_Id.Equals(_currentChanelId) Then
+        If Not schedule.fk_channel_Id.Equals(_currentChannelId) Then
             _playlist.Clear()
         End If
 
@@ -178,16 +178,16 @@ Partial Public Class ZonePlayer
 
         'clear old schedules
         _currentWheelId = Guid.Empty
-        _currentChanelId = schedule.fk_channel_Id.Value
+        _currentChannelId = schedule.fk_channel_Id.Value
 
         'rebuild
 
-        _logger.Debug("Playlist Scheduler: Creating a schedule for channel {0}, scheduling 10 items", _currentChanelId)
+        _logger.Debug("Playlist Scheduler: Creating a schedule for channel {0}, scheduling 10 items", _currentChannelId)
 
         ' This appends ten channel spokes numbered 1 to 10.
         For i = 0 To 9
             Dim ws As New WheelSpoke With {
-                .fk_channel_id = _currentChanelId,
+                .fk_channel_id = _currentChannelId,
                 .Position = i + 1
             }
             _playlist.Add(ws)
@@ -206,7 +206,7 @@ Partial Public Class ZonePlayer
 
         _logger.Debug("Playlist Scheduler: Creating a schedule for channel {0}, scheduling 10 items", channel)
 
-        _currentChanelId = channel
+        _currentChannelId = channel
         For i = 0 To 9
             Dim ws As New WheelSpoke With {
                 .fk_channel_id = channel
@@ -226,21 +226,22 @@ Partial Public Class ZonePlayer
         If validMixin IsNot Nothing Then
             _logger.Debug("Zone {0}, valid mixing found! {1}", ZoneId, JsonConvert.SerializeObject(validMixin))
 
-            ' l counts spokes since the last drop-in. An unscheduled spoke with no message
-            ' category becomes a drop-in once l exceeds the interval. With interval 3 and no prior
-            ' drop-ins, spokes 4 and 8 are converted. Scheduled spokes still advance the count.
-            Dim l As Integer = 0
+            ' spokesSinceDropIn counts spokes since the last drop-in. An unscheduled spoke with no
+            ' message category becomes a drop-in once the count exceeds the interval. With interval 3
+            ' and no prior drop-ins, spokes 4 and 8 are converted. Scheduled spokes still advance the
+            ' count.
+            Dim spokesSinceDropIn As Integer = 0
             For Each spoke In _playlist
-                l += 1
+                spokesSinceDropIn += 1
 
                 If spoke.isDropIn Then
-                    l = 0
+                    spokesSinceDropIn = 0
                 Else
                     If spoke.isScheduled = False Then
-                        If spoke.fk_message_categories_id Is Nothing AndAlso l > validMixin.interval Then
+                        If spoke.fk_message_categories_id Is Nothing AndAlso spokesSinceDropIn > validMixin.interval Then
                             spoke.fk_channel_id = validMixin.fk_channel_Id
                             spoke.isDropIn = True
-                            l = 0
+                            spokesSinceDropIn = 0
                         End If
                     End If
                 End If

@@ -118,10 +118,10 @@ Partial Public Class ZonePlayer
     ''' _currentHandles itself.
     ''' </summary>
     Public Sub API_StopPlayer()
-        Dim temp_chan_list As New List(Of Integer)
-        temp_chan_list.AddRange(_currentHandles)
+        Dim handlesToFree As New List(Of Integer)
+        handlesToFree.AddRange(_currentHandles)
         _currentHandles.Clear()
-        For Each item In temp_chan_list
+        For Each item In handlesToFree
             Bass.BASS_StreamFree(item)
         Next
 
@@ -276,9 +276,9 @@ Partial Public Class ZonePlayer
         _logger.Debug("Setting up zone {0} output to use a WASAPI device", ZoneId)
 
         ' initiaize the WASAPI device
-        Dim b = DefaultOutput.Init_Output(_zoneSettings.Endpoint_Device, _playerHwnd)
+        Dim outputStarted = DefaultOutput.Init_Output(_zoneSettings.Endpoint_Device, _playerHwnd)
 
-        If Not b Then
+        If Not outputStarted Then
             _logger.Error("Unable to init the WASAPI output")
             Return False
         Else
@@ -385,16 +385,16 @@ Partial Public Class ZonePlayer
         If _zoneSettings.Endpoint_Type = PlayerSettings.SoundcardType.ASIO Then ' currently only supports the master ASIO channel
             ' If the configured rate is not supported, the device default rate is used when
             ' creating the mixer.
-            Dim srate = ASIO_Output.CheckDeviceSamplerate(_zoneSettings.Endpoint_Device, sr)
+            Dim rateSupported = ASIO_Output.CheckDeviceSamplerate(_zoneSettings.Endpoint_Device, sr)
 
-            If Not srate Then
+            If Not rateSupported Then
                 ' change the SR
                 sr = ASIO_Output.GetDeviceDefaultSamplerate(_zoneSettings.Endpoint_Device)
             End If
 
-            Dim s = ASIO_Output.CheckDeviceSupportsFloatingPt(_zoneSettings.Endpoint_Device)
+            Dim floatSupported = ASIO_Output.CheckDeviceSupportsFloatingPt(_zoneSettings.Endpoint_Device)
 
-            If Not s Then
+            If Not floatSupported Then
                 ' change the output mixer
                 flags = BASSFlag.BASS_MIXER_NONSTOP Or BASSFlag.BASS_STREAM_DECODE
             End If
@@ -477,9 +477,9 @@ Partial Public Class ZonePlayer
 
     Private Sub StopPlayback()
 
-        Dim _result = MessageBox.Show(Me, $"Stop audio on zone '{_zoneSettings.Name} ({_zoneSettings.Name})'?", "Stop zone?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim answer = MessageBox.Show(Me, $"Stop audio on zone '{_zoneSettings.Name} ({_zoneSettings.Name})'?", "Stop zone?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
-        If _result = DialogResult.Yes Then
+        If answer = DialogResult.Yes Then
             ' _stopForced stays set until API_StartPlayer clears it.
             _stopForced = True
             _haltTimer = True
@@ -680,16 +680,16 @@ Partial Public Class ZonePlayer
         If Not decrypt Then
             ' not encrypted
             Using fsSource As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                Using _memory As New MemoryStream
-                    fsSource.CopyTo(_memory)
-                    Return _memory.ToArray
+                Using memory As New MemoryStream
+                    fsSource.CopyTo(memory)
+                    Return memory.ToArray
                 End Using
             End Using
 
         Else
 
             Using fsSource As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                Using _memory As New MemoryStream
+                Using memory As New MemoryStream
 
                     ' read only 16kb buffer size
                     Dim buffer(16384) As Byte
@@ -710,11 +710,11 @@ Partial Public Class ZonePlayer
                         ba = ba.Not()
                         ba.CopyTo(buffer, 0)
 
-                        _memory.Write(buffer, 0, byteCount)
+                        memory.Write(buffer, 0, byteCount)
                         position += byteCount
                     End While
 
-                    Return _memory.ToArray()
+                    Return memory.ToArray()
 
                 End Using
             End Using

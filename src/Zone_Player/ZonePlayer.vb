@@ -159,7 +159,7 @@ Partial Public Class ZonePlayer
     Private _schedulingLock As Boolean = False
 
     Private _currentWheelId As Guid = Guid.Empty
-    Private _currentChanelId As Guid = Guid.Empty
+    Private _currentChannelId As Guid = Guid.Empty
     Private _currentScheduleId As Guid = Guid.Empty
     Private _manuallySelectedChannel As Guid = Guid.Empty
     ''' <summary>
