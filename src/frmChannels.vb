@@ -121,22 +121,22 @@ Public Class frmChannels
 
             'Loop through the zones
             Dim count As Integer = 0
-            For Each asioPath As PlayerSettings In workstationZones
+            For Each zoneSettings As PlayerSettings In workstationZones
 
                 'Create the control which plays the audio path and responds to remote procedure calls
-                Dim frm As New Zone_Player.ZonePlayer With {
+                Dim player As New Zone_Player.ZonePlayer With {
                     .Size = PlayerSize,
                     .Location = New Point(0, 0),
-                    .Name = "ZonePlayer" & CType(count, String),
-                    .ZoneId = asioPath.Id,
+                    .Name = "ZonePlayer" & count,
+                    .ZoneId = zoneSettings.Id,
                     .TabIndex = count,
                     .Margin = New System.Windows.Forms.Padding(ZonePlayerPadding)}
 
                 'Initialise the zone player values
-                frm.Init()
+                player.Init()
 
                 'Add the control to the form
-                FlowPanel1.Controls.Add(frm)
+                FlowPanel1.Controls.Add(player)
 
                 count += 1
 
