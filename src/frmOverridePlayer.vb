@@ -108,13 +108,13 @@ Public Class frmOverridePlayer
 
         Using objConnection As New SqlConnection()
             If Open_Database_Connection(objConnection) Then
-                Using oCommand As New SqlDataAdapter(sSQL, objConnection)
-                    Using Dt As New DataSet
+                Using adapter As New SqlDataAdapter(sSQL, objConnection)
+                    Using overrideChannels As New DataSet
                         Try
-                            oCommand.Fill(Dt)
+                            adapter.Fill(overrideChannels)
                             Me.UltraComboChannels.DisplayMember = "Name"
                             Me.UltraComboChannels.ValueMember = "Id"
-                            Me.UltraComboChannels.SetDataBinding(Dt.Tables(0), Nothing)
+                            Me.UltraComboChannels.SetDataBinding(overrideChannels.Tables(0), Nothing)
                         Catch ex As Exception
                             _logger.[Error](ex)
                             Me.Close()
@@ -285,12 +285,12 @@ Public Class frmOverridePlayer
     ''' on a new thread rather than inside the BASS callback.
     ''' </summary>
     Public Sub PositionSyncProc(handle As Integer, channel As Integer, data As Integer, user As Integer)
-        Dim nextTrack As New System.Threading.Thread(AddressOf StopOutputMixer) With {
+        Dim stopThread As New System.Threading.Thread(AddressOf StopOutputMixer) With {
             .Priority = System.Threading.ThreadPriority.Normal
         }
 
         Try
-            nextTrack.Start()
+            stopThread.Start()
         Catch ex As Exception
             _logger.Error(ex)
         End Try
@@ -592,17 +592,17 @@ Public Class frmOverridePlayer
 
 
                 'Apply FX to output / mixer for this zone
-                Dim [module] As Integer
+                Dim volumeFx As Integer
                 BassFx.BASS_FX_GetVersion()
-                [module] = Bass.BASS_ChannelSetFX(_overrideMixerHandle, BASSFXType.BASS_FX_BFX_VOLUME, 2)
+                volumeFx = Bass.BASS_ChannelSetFX(_overrideMixerHandle, BASSFXType.BASS_FX_BFX_VOLUME, 2)
 
                 Dim parV As New BASS_BFX_VOLUME
-                If [module] <> Nothing Then
+                If volumeFx <> Nothing Then
                     ' Converts the offset from dB to a linear factor: -6 dB gives 10^(-6/20),
                     ' about 0.50, and 0 dB gives 1.0.
                     parV.fVolume = CSng(Math.Pow(10, My.Settings.Override_Player_Offset / 20))
 
-                    Bass.BASS_FXSetParameters([module], parV)
+                    Bass.BASS_FXSetParameters(volumeFx, parV)
                 Else
                     _logger.Fatal("Unable to initiate gain control on override player with error {1}", CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
                 End If
@@ -840,10 +840,10 @@ Public Class frmOverridePlayer
     Private Sub CreateFadeCurve(channel As Integer)
 
         ' Create the fade curve to take us from full volume to 0 volume in about 4 seconds.
-        Dim lByteLen As Long = Bass.BASS_ChannelGetPosition(channel)
-        Dim dBytePos As Double = (Bass.BASS_ChannelBytes2Seconds(channel, lByteLen))
+        Dim bytePosition As Long = Bass.BASS_ChannelGetPosition(channel)
+        Dim positionSeconds As Double = (Bass.BASS_ChannelBytes2Seconds(channel, bytePosition))
 
-        Dim vol As New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE(0, 1.0F), New BASS_BFX_ENV_NODE(dBytePos + 0.2, 1.0F), New BASS_BFX_ENV_NODE(dBytePos + 3.5, 0.0F))
+        Dim vol As New BASS_BFX_VOLUME_ENV(New BASS_BFX_ENV_NODE(0, 1.0F), New BASS_BFX_ENV_NODE(positionSeconds + 0.2, 1.0F), New BASS_BFX_ENV_NODE(positionSeconds + 3.5, 0.0F))
         Bass.BASS_FXSetParameters(Bass.BASS_ChannelSetFX(channel, BASSFXType.BASS_FX_BFX_VOLUME_ENV, 100), vol)
 
     End Sub
@@ -854,13 +854,13 @@ Public Class frmOverridePlayer
     ''' </summary>
     Private Sub SetupEndOfFadeSync(channel As Integer)
         ' Set the cue point for when the fade finishes
-        Dim lByteLen As Long = Bass.BASS_ChannelGetPosition(channel)
-        Dim dBytePos As Double = (Bass.BASS_ChannelBytes2Seconds(channel, lByteLen))
+        Dim bytePosition As Long = Bass.BASS_ChannelGetPosition(channel)
+        Dim positionSeconds As Double = (Bass.BASS_ChannelBytes2Seconds(channel, bytePosition))
 
 
-        Dim lGoToNextChannel As Long = Bass.BASS_ChannelSeconds2Bytes(channel, dBytePos + 3.8)
+        Dim fadeEndPosition As Long = Bass.BASS_ChannelSeconds2Bytes(channel, positionSeconds + 3.8)
         ' Set the cue point 300 milliseconds later for when the fade finishes
-        Bass.BASS_ChannelSetSync(_overrideMixerHandle, BASSSync.BASS_SYNC_POS, lGoToNextChannel, MySyncProc_Position, New IntPtr(-1))
+        Bass.BASS_ChannelSetSync(_overrideMixerHandle, BASSSync.BASS_SYNC_POS, fadeEndPosition, MySyncProc_Position, New IntPtr(-1))
     End Sub
 
 
@@ -1098,11 +1098,11 @@ Public Class frmOverridePlayer
                                              WHERE fk_override_channel_id = @Channel 
                                              AND Position = @Order"
 
-                        Using objConnection As New SqlCommand(sSQL, DBconnection, sqlTrans)
-                            objConnection.Parameters.Add(New SqlParameter("@Channel", UltraComboChannels.Value))
-                            objConnection.Parameters.Add(New SqlParameter("@Order", song.Cells("position").Value))
+                        Using deleteCommand As New SqlCommand(sSQL, DBconnection, sqlTrans)
+                            deleteCommand.Parameters.Add(New SqlParameter("@Channel", UltraComboChannels.Value))
+                            deleteCommand.Parameters.Add(New SqlParameter("@Order", song.Cells("position").Value))
                             Try
-                                objConnection.ExecuteNonQuery()
+                                deleteCommand.ExecuteNonQuery()
                             Catch ex As Exception
                                 _logger.Error(ex)
                             End Try
