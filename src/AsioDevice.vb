@@ -89,11 +89,11 @@ Public Class AsioDevice
 
         ' The check runs on a worker thread so a blocking BASS call cannot hold the UI thread
         ' longer than the 1000 ms wait.
-        Dim checkask As Task(Of Boolean) = Task.Run(Function() CheckProgress())
+        Dim checkTask As Task(Of Boolean) = Task.Run(Function() CheckProgress())
 
         ' Red means the check did not finish within one second; green means it finished, whatever
         ' it returned.
-        If Not checkask.Wait(TimeSpan.FromMilliseconds(1000)) Then
+        If Not checkTask.Wait(TimeSpan.FromMilliseconds(1000)) Then
             BackColor = Color.Red
             ForeColor = Color.White
             _logger.Debug("DeviceCheck: Check status of device {0} - had a timeout!!!", DeviceIndex)

@@ -44,7 +44,7 @@ Module CuePoints
             ' file.
             Marshal.Copy(bytes, 0, buffer, bytesRead)
             Return bytesRead
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
             Return -1
         End Try
     End Function
@@ -56,7 +56,7 @@ Module CuePoints
         Try
             _fs.Seek(offset, SeekOrigin.Begin)
             Return True
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
             Return False
         End Try
     End Function
