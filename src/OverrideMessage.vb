@@ -1,12 +1,12 @@
 Public Class OverrideMessage
     Public Property MessageDate As DateTime
     Public Property OriginComputer As String
-    Public Enum OverideAction
+    Public Enum OverrideAction
         StartPlayback
         EndPlayback
     End Enum
 
-    Public Property Action As OverideAction
+    Public Property Action As OverrideAction
 
     Public Property channelId As Guid
 

@@ -77,7 +77,7 @@ Public Class frmMDI
             ' own messages.
             If Not message.OriginComputer = Machine_Configuration.Machine_Name Then
                 Select Case message.Action
-                    Case OverrideMessage.OverideAction.StartPlayback
+                    Case OverrideMessage.OverrideAction.StartPlayback
                         ' Only one override player is tracked at a time. A second StartPlayback is
                         ' dropped while one is open. EndPlayback with none open does nothing.
                         If Not IsNothing(_frmActiveOverride) Then
@@ -89,7 +89,7 @@ Public Class frmMDI
                         AddHandler _frmActiveOverride.FormClosed, AddressOf OverrideFormClosed
                         _frmActiveOverride.PreloadSettings_And_Play = message
                         _frmActiveOverride.Show()
-                    Case OverrideMessage.OverideAction.EndPlayback
+                    Case OverrideMessage.OverrideAction.EndPlayback
                         If Not IsNothing(_frmActiveOverride) Then
                             _frmActiveOverride.CloseOverride()
                         End If
