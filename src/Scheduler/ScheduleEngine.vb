@@ -1022,7 +1022,7 @@ Partial Public Class ScheduleEngine
     ''' </summary>
     Private Sub Jiggle_Priorities()
 
-        Dim r_ As New System.Random
+        Dim random As New System.Random
 
         For Each item As Song In _setSongList1
             ' Minutes since the song's last play, measured from the simulated time rather than the
@@ -1038,7 +1038,7 @@ Partial Public Class ScheduleEngine
                 If item.Priority > 49 Then item.Priority = 49
 
                 'now jiggle the priority value, but only for the song's record in the main song-list array
-                Select Case r_.Next(1, 12)
+                Select Case random.Next(1, 12)
                     ' Raising stops at 49 and lowering stops at 1, so a priority of 1 is never
                     ' jiggled down to 0.
                     Case 2
@@ -1147,12 +1147,12 @@ Partial Public Class ScheduleEngine
         End If
         _logger.Trace("There are now {0} items in the work list", _xwork.Length)
 
-        Dim xwork As WorkComparer
-        xwork = New WorkComparer(CInt(enuSortOrder.Desc))
+        Dim workComparer As WorkComparer
+        workComparer = New WorkComparer(enuSortOrder.Desc)
         Try
             ' WorkComparer with Desc puts the highest score first, which both scheduling passes
             ' depend on.
-            Array.Sort(_xwork, xwork)
+            Array.Sort(_xwork, workComparer)
         Catch ex As Exception
             _logger.Fatal(ex)
         End Try

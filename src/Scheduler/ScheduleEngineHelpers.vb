@@ -8,37 +8,37 @@ Partial Public Class ScheduleEngine
         Implements IComparer
 
 
-        Private ReadOnly lngCompType As Integer
+        Private ReadOnly _sortOrder As Integer
 
-        Public Sub New(ByVal xlngCompType As enuSortOrder)
-            lngCompType = CType(xlngCompType, Integer)
+        Public Sub New(ByVal sortOrder As enuSortOrder)
+            _sortOrder = CType(sortOrder, Integer)
         End Sub
 
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            Dim xfat, yfat As Work
+            Dim first, second As Work
 
-            xfat = CType(x, Work)
-            yfat = CType(y, Work)
+            first = CType(x, Work)
+            second = CType(y, Work)
 
-            Dim lngResult As Integer
+            Dim result As Integer
 
-            If lngCompType = 0 Then
+            If _sortOrder = enuSortOrder.Asc Then
 
-                lngResult = xfat.Score.CompareTo(yfat.Score)
+                result = first.Score.CompareTo(second.Score)
 
-            ElseIf lngCompType = 1 Then
+            ElseIf _sortOrder = enuSortOrder.Desc Then
 
-                lngResult = yfat.Score.CompareTo(xfat.Score)
+                result = second.Score.CompareTo(first.Score)
 
             Else
 
-                lngResult = xfat.Score.CompareTo(yfat.Score)
+                result = first.Score.CompareTo(second.Score)
 
             End If
 
 
-            Return lngResult
+            Return result
 
         End Function
 
@@ -53,37 +53,37 @@ Partial Public Class ScheduleEngine
         Implements IComparer
 
 
-        Private ReadOnly lngCompType As Integer
+        Private ReadOnly _sortOrder As Integer
 
-        Public Sub New(ByVal xlngCompType As enuSortOrder)
-            lngCompType = CType(xlngCompType, Integer)
+        Public Sub New(ByVal sortOrder As enuSortOrder)
+            _sortOrder = CType(sortOrder, Integer)
         End Sub
 
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            Dim xfat, yfat As Song
+            Dim first, second As Song
 
-            xfat = CType(x, Song)
-            yfat = CType(y, Song)
+            first = CType(x, Song)
+            second = CType(y, Song)
 
-            Dim lngResult As Integer
+            Dim result As Integer
 
-            If lngCompType = 0 Then
+            If _sortOrder = enuSortOrder.Asc Then
 
-                lngResult = xfat.dateLastPlayed.CompareTo(yfat.dateLastPlayed)
+                result = first.dateLastPlayed.CompareTo(second.dateLastPlayed)
 
-            ElseIf lngCompType = 1 Then
+            ElseIf _sortOrder = enuSortOrder.Desc Then
 
-                lngResult = yfat.dateLastPlayed.CompareTo(xfat.dateLastPlayed)
+                result = second.dateLastPlayed.CompareTo(first.dateLastPlayed)
 
             Else
 
                 'just sort on the date by default
-                lngResult = xfat.dateLastPlayed.CompareTo(yfat.dateLastPlayed)
+                result = first.dateLastPlayed.CompareTo(second.dateLastPlayed)
 
             End If
 
-            Return lngResult
+            Return result
 
         End Function
 

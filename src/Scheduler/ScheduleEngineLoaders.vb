@@ -262,7 +262,7 @@ Partial Public Class ScheduleEngine
 #End Region
 
     Private Sub sortSongArray()
-        Dim songComparer = New SongComparer(CInt(enuSortOrder.Desc))
+        Dim songComparer = New SongComparer(enuSortOrder.Desc)
 
         Try
             Array.Sort(_setSongList1, songComparer)
