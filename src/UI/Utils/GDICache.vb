@@ -208,7 +208,7 @@ Namespace UI.Utils
             ' bits and Xored with the width hash: hashes 5 and 2 give 5 << 3 = 40, then 40 Xor 2 =
             ' 42. CLng comes first so the shift runs on 64 bits and keeps the top bits of the
             ' color hash. Different arguments that produce the same key share one pen.
-            Dim key As Long = CLng(color.GetHashCode()) << 3 Xor width.GetHashCode()
+            Dim key As Long = CLng(color.GetHashCode()) << _hashShift Xor width.GetHashCode()
             Dim result As Pen = Nothing
             If Not _CachedColorPens.TryGetValue(key, result) Then
                 result = New Pen(color, width)
@@ -221,7 +221,7 @@ Namespace UI.Utils
         Public Function GetColorPen(color As Color, width As Single, startCap As LineCap, endCap As LineCap) As Pen
             ' All color pen overloads share _CachedColorPens, so only the key formula separates a
             ' capped pen from a plain or dashed one of the same color and width.
-            Dim key As Long = (((CLng(color.GetHashCode()) << 3 Xor width.GetHashCode()) << 3 Xor startCap.GetHashCode()) << 3) Xor endCap.GetHashCode()
+            Dim key As Long = (((CLng(color.GetHashCode()) << _hashShift Xor width.GetHashCode()) << _hashShift Xor startCap.GetHashCode()) << _hashShift) Xor endCap.GetHashCode()
             Dim result As Pen = Nothing
             If Not _CachedColorPens.TryGetValue(key, result) Then
                 result = New Pen(color, width)
@@ -234,7 +234,7 @@ Namespace UI.Utils
         End Function
 
         Public Function GetColorPen(color As Color, width As Single, dashStyle As DashStyle) As Pen
-            Dim key As Long = ((CLng(color.GetHashCode()) << 3 Xor width.GetHashCode()) << 3) Xor dashStyle.GetHashCode()
+            Dim key As Long = ((CLng(color.GetHashCode()) << _hashShift Xor width.GetHashCode()) << _hashShift) Xor dashStyle.GetHashCode()
             Dim result As Pen = Nothing
             If Not _CachedColorPens.TryGetValue(key, result) Then
                 result = New Pen(color, width)
@@ -258,7 +258,7 @@ Namespace UI.Utils
             If brush Is Nothing Then
                 Throw New ArgumentNullException("brush", "Parameter cannot be null.")
             End If
-            Dim key As Long = CLng(brush.GetHashCode()) << 3 Xor width.GetHashCode()
+            Dim key As Long = CLng(brush.GetHashCode()) << _hashShift Xor width.GetHashCode()
             Dim result As Pen = Nothing
             If Not _CachedBrushPens.TryGetValue(key, result) Then
                 result = New Pen(brush, width)
@@ -290,7 +290,7 @@ Namespace UI.Utils
             End If
             ' The image hash, the wrap mode and the rectangle hash are combined, with a 3-bit
             ' shift at each step.
-            Dim key As Long = ((CLng(image.GetHashCode()) << 3 Xor wrapMode.GetHashCode()) << 3) Xor dstRect.GetHashCode()
+            Dim key As Long = ((CLng(image.GetHashCode()) << _hashShift Xor wrapMode.GetHashCode()) << _hashShift) Xor dstRect.GetHashCode()
             Dim result As TextureBrush = Nothing
             If Not _textureBrushes.TryGetValue(key, result) Then
                 result = New TextureBrush(image, wrapMode, dstRect)
@@ -312,7 +312,7 @@ Namespace UI.Utils
             ' Six fields use five shifts of 3 and one of 1. The last field is Boolean, so one bit
             ' is enough for it. The total shift of 16 bits still keeps the whole 32-bit name hash
             ' inside the 64-bit key.
-            Dim key As Long = (((((CLng(familyName.GetHashCode()) << 3 Xor emSize.GetHashCode()) << 3 Xor style.GetHashCode()) << 3 Xor unit.GetHashCode()) << 3 Xor characterSet.GetHashCode()) << 1) Xor isVerticalFont.GetHashCode()
+            Dim key As Long = (((((CLng(familyName.GetHashCode()) << _hashShift Xor emSize.GetHashCode()) << _hashShift Xor style.GetHashCode()) << _hashShift Xor unit.GetHashCode()) << _hashShift Xor characterSet.GetHashCode()) << 1) Xor isVerticalFont.GetHashCode()
             Dim result As Font = Nothing
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(familyName, emSize, style, unit, characterSet, isVerticalFont)
@@ -325,7 +325,7 @@ Namespace UI.Utils
         Public Function GetFont(fontFamily As FontFamily, emSize As Single, style As FontStyle) As Font
             ' All three GetFont overloads share one dictionary with different key formulas, so a
             ' key from one overload can match a font made by another.
-            Dim key As Long = ((CLng(fontFamily.GetHashCode()) << 3 Xor emSize.GetHashCode()) << 3) Xor style.GetHashCode()
+            Dim key As Long = ((CLng(fontFamily.GetHashCode()) << _hashShift Xor emSize.GetHashCode()) << _hashShift) Xor style.GetHashCode()
             Dim result As Font = Nothing
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(fontFamily, emSize, style)
@@ -340,7 +340,7 @@ Namespace UI.Utils
                 Throw New ArgumentNullException("font", "Parameter cannot be null.")
             End If
             ' Keyed on the base font's hash code and the new style.
-            Dim key As Long = CLng(font.GetHashCode()) << 3 Xor style.GetHashCode()
+            Dim key As Long = CLng(font.GetHashCode()) << _hashShift Xor style.GetHashCode()
             Dim result As Font = Nothing
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(font, style)
@@ -352,7 +352,7 @@ Namespace UI.Utils
 
         Public Function GetLinearGradientBrush(rect As Rectangle, color1 As Color, color2 As Color, linearGradientMode As LinearGradientMode) As LinearGradientBrush
             ' All four GetLinearGradientBrush overloads share this dictionary.
-            Dim key As Long = (((CLng(rect.GetHashCode()) << 3 Xor color1.GetHashCode()) << 3 Xor color2.GetHashCode()) << 3) Xor linearGradientMode.GetHashCode()
+            Dim key As Long = (((CLng(rect.GetHashCode()) << _hashShift Xor color1.GetHashCode()) << _hashShift Xor color2.GetHashCode()) << _hashShift) Xor linearGradientMode.GetHashCode()
             Dim result As LinearGradientBrush = Nothing
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, linearGradientMode)
@@ -363,7 +363,7 @@ Namespace UI.Utils
         End Function
 
         Public Function GetLinearGradientBrush(rect As RectangleF, color1 As Color, color2 As Color, angle As Single) As LinearGradientBrush
-            Dim key As Long = (((CLng(rect.GetHashCode()) << 3 Xor color1.GetHashCode()) << 3 Xor color2.GetHashCode()) << 3) Xor angle.GetHashCode()
+            Dim key As Long = (((CLng(rect.GetHashCode()) << _hashShift Xor color1.GetHashCode()) << _hashShift Xor color2.GetHashCode()) << _hashShift) Xor angle.GetHashCode()
             Dim result As LinearGradientBrush = Nothing
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, angle)
@@ -375,7 +375,7 @@ Namespace UI.Utils
 
         Public Function GetLinearGradientBrush(rect As RectangleF, color1 As Color, color2 As Color, angle As Single, isAngleScalable As Boolean) As LinearGradientBrush
             ' The Boolean comes last, so the final shift is 1 bit.
-            Dim key As Long = ((((CLng(rect.GetHashCode()) << 3 Xor color1.GetHashCode()) << 3 Xor color2.GetHashCode()) << 3 Xor angle.GetHashCode()) << 1) Xor isAngleScalable.GetHashCode()
+            Dim key As Long = ((((CLng(rect.GetHashCode()) << _hashShift Xor color1.GetHashCode()) << _hashShift Xor color2.GetHashCode()) << _hashShift Xor angle.GetHashCode()) << 1) Xor isAngleScalable.GetHashCode()
             Dim result As LinearGradientBrush = Nothing
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, angle, isAngleScalable)
@@ -388,7 +388,7 @@ Namespace UI.Utils
         Public Function GetLinearGradientBrush(point1 As Point, point2 As Point, color1 As Color, color2 As Color) As LinearGradientBrush
             ' Point order matters: swapping point1 and point2 normally gives a different key and a
             ' different brush.
-            Dim key As Long = (((CLng(point1.GetHashCode()) << 3 Xor point2.GetHashCode()) << 3 Xor color1.GetHashCode()) << 3) Xor color2.GetHashCode()
+            Dim key As Long = (((CLng(point1.GetHashCode()) << _hashShift Xor point2.GetHashCode()) << _hashShift Xor color1.GetHashCode()) << _hashShift) Xor color2.GetHashCode()
             Dim result As LinearGradientBrush = Nothing
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(point1, point2, color1, color2)
@@ -399,7 +399,7 @@ Namespace UI.Utils
         End Function
 
         Public Function GetHatchBrush(hatchStyle As HatchStyle, foreColor As Color, backColor As Color) As HatchBrush
-            Dim key As Long = ((CLng(hatchStyle.GetHashCode()) << 3 Xor foreColor.GetHashCode()) << 3) Xor backColor.GetHashCode()
+            Dim key As Long = ((CLng(hatchStyle.GetHashCode()) << _hashShift Xor foreColor.GetHashCode()) << _hashShift) Xor backColor.GetHashCode()
             Dim result As HatchBrush = Nothing
             If Not _hatchBrushes.TryGetValue(key, result) Then
                 result = New HatchBrush(hatchStyle, foreColor, backColor)
@@ -433,9 +433,9 @@ Namespace UI.Utils
                 ' Each point shifts the running value 3 bits left in a 64-bit Long, so order
                 ' matters and early points are pushed out. With 22 or more points the first point
                 ' no longer affects the key, since 22 × 3 = 66 bits.
-                pointsHash = pointsHash << 3 Xor points(index).GetHashCode()
+                pointsHash = pointsHash << _hashShift Xor points(index).GetHashCode()
             Next
-            key = pointsHash << 3 Xor wrapMode.GetHashCode()
+            key = pointsHash << _hashShift Xor wrapMode.GetHashCode()
             result = Nothing
             If Not _pathGradientBrushesWithPoint.TryGetValue(key, result) Then
                 result = New PathGradientBrush(points, wrapMode)
@@ -459,9 +459,9 @@ Namespace UI.Utils
             Dim key As Long
             Dim result As PathGradientBrush
             For index As Integer = 0 To points.Length - 1
-                pointsHash = pointsHash << 3 Xor points(index).GetHashCode()
+                pointsHash = pointsHash << _hashShift Xor points(index).GetHashCode()
             Next
-            key = pointsHash << 3 Xor wrapMode.GetHashCode()
+            key = pointsHash << _hashShift Xor wrapMode.GetHashCode()
             result = Nothing
             If Not _pathGradientBrushesWithPointF.TryGetValue(key, result) Then
                 result = New PathGradientBrush(points, wrapMode)
