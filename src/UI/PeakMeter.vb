@@ -1204,12 +1204,12 @@ Namespace UI
                 ' The pen comes from the shared GDICache and is used only while its SyncRoot is
                 ' held.
                 SyncLock GDICache.SyncRoot
-                    Dim gc = GDICache.Instance.GetColorPen(lineColor)
+                    Dim pen = GDICache.Instance.GetColorPen(lineColor)
                     Select Case _orientation
                         Case OrientationStyle.Vertical_BottomToTop, OrientationStyle.Vertical_TopToBottom
-                            graphic.DrawLine(gc, 1, position, length - 2, position)
+                            graphic.DrawLine(pen, 1, position, length - 2, position)
                         Case OrientationStyle.Horizontal_LeftToRight, OrientationStyle.Horizontal_RightToLeft
-                            graphic.DrawLine(gc, position, 1, position, length - 2)
+                            graphic.DrawLine(pen, position, 1, position, length - 2)
                     End Select
 
                     If _lineSize > 1 Then
@@ -1217,16 +1217,16 @@ Namespace UI
                             Select Case _orientation
                                 Case OrientationStyle.Vertical_BottomToTop
                                     position -= 1
-                                    graphic.DrawLine(gc, 1, position, length - 2, position)
+                                    graphic.DrawLine(pen, 1, position, length - 2, position)
                                 Case OrientationStyle.Vertical_TopToBottom
                                     position += 1
-                                    graphic.DrawLine(gc, 1, position, length - 2, position)
+                                    graphic.DrawLine(pen, 1, position, length - 2, position)
                                 Case OrientationStyle.Horizontal_LeftToRight
                                     position += 1
-                                    graphic.DrawLine(gc, position, 1, position, length - 2)
+                                    graphic.DrawLine(pen, position, 1, position, length - 2)
                                 Case OrientationStyle.Horizontal_RightToLeft
                                     position -= 1
-                                    graphic.DrawLine(gc, position, 1, position, length - 2)
+                                    graphic.DrawLine(pen, position, 1, position, length - 2)
                             End Select
                             lineCount += 1
                         Next
