@@ -55,7 +55,7 @@ Partial Public Class ZonePlayer
         UpdateProgressBarText(String.Empty)
         UpdateProgressBarPosition(0.0)
         UpdatePlaylistGrid()
-        ' Keeps the current slot so it can be restored at 111 if the stream for the new slot can't
+        ' Keeps the current slot so it can be restored below if the stream for the new slot can't
         ' be created.
         Dim previousHandleIndex As Integer = _playerHandleIndex
         _playerHandleIndex = Switch_Handle(_playerHandleIndex)
@@ -65,7 +65,7 @@ Partial Public Class ZonePlayer
             _currentHandles.Remove(_audioChannelHandle(_playerHandleIndex))
             Bass.BASS_StreamFree(_audioChannelHandle(_playerHandleIndex))
             ' Nothing in this method writes 0 to the slot, so this loop ends only when another
-            ' path clears it. The free sync at 158 carries the slot index as its user data for
+            ' path clears it. The free sync set below carries the slot index as its user data for
             ' that. DoEvents keeps the UI message loop running while it waits.
             Do
                 Application.DoEvents()
@@ -114,7 +114,7 @@ Partial Public Class ZonePlayer
             End If
         End If
         ' BASS_MIXER_PAUSE adds the channel paused, so its position and syncs can be set before
-        ' anything is heard; it is unpaused at 195. AUTOFREE frees the stream when it ends, and
+        ' anything is heard; it is unpaused below. AUTOFREE frees the stream when it ends, and
         ' that fires the free sync. DOWNMIX matches the mixer's channel count. BUFFER keeps source
         ' data for level and data reads.
         If BassMix.BASS_Mixer_StreamAddChannelEx(_outputMixerHandle, _
@@ -233,7 +233,7 @@ Partial Public Class ZonePlayer
 
     Private Sub btnPlay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlay.Click
         _logger.Info("Zone {0}, Play Button has been clicked!", ZoneId)
-        ' Clears the forced stop so the StartPlayback guard at 65 lets playback through again.
+        ' Clears the forced stop so the StartPlayback guard lets playback through again.
         _stopForced = False
         SyncStartNextItem()
     End Sub
@@ -423,7 +423,7 @@ Partial Public Class ZonePlayer
                     _logger.Info($"   ... attempting to schedule content in position {spokepos}")
 
                     ' Conditional content is chosen only when EvaluateContent passes. Otherwise
-                    ' the spoke stays unscheduled and is logged at 448.
+                    ' the spoke stays unscheduled and is logged below.
                     If Not String.IsNullOrEmpty(spoke.ConditionColumn) Then
                         _logger.Debug($"Content item has conditions, evaluating the condition now")
 
@@ -570,7 +570,7 @@ Partial Public Class ZonePlayer
         Bass.BASS_ChannelSetSync(audioHandle, BASSSync.BASS_SYNC_FREE, 0, _mySyncProcChannelFree, New IntPtr(2))
 
         Dim startOffset As Long
-        ' The exact item is held back in the mixer by the pad time, so the duck at 543 starts
+        ' The exact item is held back in the mixer by the pad time, so the duck set below starts
         ' before it is heard. A pad of 1.5 s becomes 1.5 s worth of this stream's bytes.
         startOffset = Bass.BASS_ChannelSeconds2Bytes(audioHandle, exactEvent.pad_message_seconds)
 
