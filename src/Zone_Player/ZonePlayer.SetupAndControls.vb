@@ -162,7 +162,7 @@ Partial Public Class ZonePlayer
     ''' <summary>
     ''' Timers stop first so no tick runs against a playlist or mixer being cleared.
     ''' </summary>
-    Private Sub ctlSourcePlayer_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    Private Sub ZonePlayer_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         _logger.Debug("Disposing zone {0}", ZoneId)
 
         ' stop time scale timer
@@ -188,7 +188,7 @@ Partial Public Class ZonePlayer
         Bass.BASS_StreamFree(_outputMixerHandle)
     End Sub
 
-    Private Sub ctlSourcePlayer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ZonePlayer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If DesignMode Then Return
 
         TableLayoutPanel1.Dock = DockStyle.Fill
