@@ -234,7 +234,7 @@ Partial Public Class ScheduleEngine
     Private _sforce_end As Double = 4       'must always be at least 1.2 x start
     Private _sforce_power As Integer = 15  '1 to 20
     Private Structure SFTYPE
-        Dim num As Integer
+        Dim songIndex As Integer
         Dim score As Integer
         Dim multiple As Double
     End Structure
@@ -1886,7 +1886,7 @@ Partial Public Class ScheduleEngine
                     xa += 1
                     ReDim Preserve _sf_songs(xa)
                     'record the song number
-                    _sf_songs(xa).num = xc
+                    _sf_songs(xa).songIndex = xc
 
                     'the amount the song is overdue as a ratio to the usual interval
                     _sf_songs(xa).score = CInt(_setSongList1(xc).songScore / _sf_usual_interval)
@@ -1916,7 +1916,7 @@ Partial Public Class ScheduleEngine
 
         'now sort the song-force array so that the highest value is at the top.
         Do
-            ' The score, num and multiple fields are swapped together so each entry stays whole.
+            ' The score, songIndex and multiple fields are swapped together so each entry stays whole.
             ' Swaps happen only on a strictly higher score, so ties keep their order.
             xb_iterator = 0
             For xc = UBound(_sf_songs, 1) - 1 To 0 Step -1
@@ -1924,9 +1924,9 @@ Partial Public Class ScheduleEngine
                     xtempi = _sf_songs(xc + 1).score
                     _sf_songs(xc + 1).score = _sf_songs(xc).score
                     _sf_songs(xc).score = xtempi
-                    xtempi = _sf_songs(xc + 1).num
-                    _sf_songs(xc + 1).num = _sf_songs(xc).num
-                    _sf_songs(xc).num = xtempi
+                    xtempi = _sf_songs(xc + 1).songIndex
+                    _sf_songs(xc + 1).songIndex = _sf_songs(xc).songIndex
+                    _sf_songs(xc).songIndex = xtempi
                     xtempd = _sf_songs(xc + 1).multiple
                     _sf_songs(xc + 1).multiple = _sf_songs(xc).multiple
                     _sf_songs(xc).multiple = xtempd
@@ -1938,7 +1938,7 @@ Partial Public Class ScheduleEngine
         If z_log Then
             _logger.Trace("#### Number of songs found by SongFORCE: {0}", UBound(_sf_songs, 1) + 1)
             For xc = 0 To UBound(_sf_songs, 1)
-                _logger.Trace("#### _sf_songs entry {0}/{1}[{2}/{3}]: sf score:{4} ord score:{5}", xc + 1, _sf_songs(xc).num, _setSongList1(_sf_songs(xc).num).AllArtistString, _setSongList1(_sf_songs(xc).num).songTitle, Int(_sf_songs(xc).score * 100) / 100, Int(_setSongList1(_sf_songs(xc).num).songScore * 100) / 100)
+                _logger.Trace("#### _sf_songs entry {0}/{1}[{2}/{3}]: sf score:{4} ord score:{5}", xc + 1, _sf_songs(xc).songIndex, _setSongList1(_sf_songs(xc).songIndex).AllArtistString, _setSongList1(_sf_songs(xc).songIndex).songTitle, Int(_sf_songs(xc).score * 100) / 100, Int(_setSongList1(_sf_songs(xc).songIndex).songScore * 100) / 100)
             Next
         End If
 
@@ -1952,10 +1952,10 @@ Partial Public Class ScheduleEngine
             xf = 0 ' xf=1 blocks the song coming in.
             xe = 0
             'go down the artists...
-            For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).num).songArtist, 1)
+            For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).songIndex).songArtist, 1)
                 ' Spacing shrinks by the song's multiple: a WhenPlayed of 10 against an interval
                 ' of 20 fails at a multiple of 1 but passes at 0.5.
-                Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).num).songArtist(artistPos))
+                Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos))
                 _sf_usual_interval = CInt(x_tally / _xartist(xu).Tally)
 
                 'the usual interval multiplied by the overdue factor
@@ -1963,7 +1963,7 @@ Partial Public Class ScheduleEngine
 
                 _logger.Trace("{0} w/played={1}, usual int={2}, mple={3:0.000}, so new int={4:0.000}", _xartist(xu).Name, _xartist(xu).WhenPlayed, _sf_usual_interval, _sf_songs(xa).multiple, _sf_usual_interval * _sf_songs(xa).multiple)
 
-                _logger.Trace("checking artist {0} [{1}] of song {2}:index {3}, new normal score(+ve oktoplay,-ve not):{4:0.000}", artistPos, _xartist(xu).Name, _setSongList1(_sf_songs(xa).num).songTitle, xu, xtempd)
+                _logger.Trace("checking artist {0} [{1}] of song {2}:index {3}, new normal score(+ve oktoplay,-ve not):{4:0.000}", artistPos, _xartist(xu).Name, _setSongList1(_sf_songs(xa).songIndex).songTitle, xu, xtempd)
                 If xtempd < 0 Then
                     'song with this artist cannot be forced in
                     xe = artistPos + 1
@@ -1971,20 +1971,20 @@ Partial Public Class ScheduleEngine
             Next artistPos
 
             If xe > 0 Then
-                _logger.Trace("song {0}/{1} fails song-force on artist separation for at least {2}.", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).songArtist(xe - 1))
+                _logger.Trace("song {0}/{1} fails song-force on artist separation for at least {2}.", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).songArtist(xe - 1))
                 xf = 1
             End If
 
             'title
             If xf = 0 Then
                 _logger.Trace("xf={0}.  that was artist, now moving on to titles", xf)
-                Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(_sf_songs(xa).num).songTitle)
+                Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(_sf_songs(xa).songIndex).songTitle)
                 _sf_usual_interval = CInt(x_tally / _xtitle(titleIndex).Tally)
                 xtempd = _xtitle(titleIndex).WhenPlayed - (_sf_usual_interval * _sf_songs(xa).multiple)
                 _logger.Trace("{0} w/played={1}, usual int={2}, mple={3:0.000}, so new int={4}", _xtitle(titleIndex).Name, _xtitle(titleIndex).WhenPlayed, _sf_usual_interval, _sf_songs(xa).multiple, _sf_usual_interval * _sf_songs(xa).multiple)
-                _logger.Trace("checking title [{0}] of song {1} found index {2}, new normal score(+ve oktoplay,-ve not):{3}", _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).AllArtistString, titleIndex, xtempd)
+                _logger.Trace("checking title [{0}] of song {1} found index {2}, new normal score(+ve oktoplay,-ve not):{3}", _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).AllArtistString, titleIndex, xtempd)
                 If xtempd < 0 Then
-                    _logger.Trace("song {0}/{1} fails song-force on title separation.", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle)
+                    _logger.Trace("song {0}/{1} fails song-force on title separation.", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle)
                     xf = 1
                 End If
             End If
@@ -1992,13 +1992,13 @@ Partial Public Class ScheduleEngine
             'attributes which have gone over the set count limit
             If xf = 0 Then
                 _logger.Trace("xf={0}.  that was titles, now moving on to attribs", xf)
-                If UBound(_setSongList1(_sf_songs(xa).num).iSongCategory, 1) > -1 Then
+                If UBound(_setSongList1(_sf_songs(xa).songIndex).iSongCategory, 1) > -1 Then
 
-                    Limit1 = UBound(_setSongList1(_sf_songs(xa).num).iSongCategory, 1)
+                    Limit1 = UBound(_setSongList1(_sf_songs(xa).songIndex).iSongCategory, 1)
                     For xb_iterator = 0 To Limit1
                         If xf = 0 Then
                             Dim xt As Integer
-                            xt = FindOrAddAttrib(_setSongList1(_sf_songs(xa).num).iSongCategory(xb_iterator).Num)
+                            xt = FindOrAddAttrib(_setSongList1(_sf_songs(xa).songIndex).iSongCategory(xb_iterator).Num)
 
                             ' The count limit applies only when max is above 0 and the attribute's
                             ' rule slot cannot be broken.
@@ -2020,8 +2020,8 @@ Partial Public Class ScheduleEngine
             If xf = 0 AndAlso z_yesterday_song_rule_on Then
                 _logger.Trace("xf={0}. that was attribs, now moving on to yest song", xf)
                 z_base_time_difference = (z_yesterday_song_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_song_rule_multiplyer * 0.01) * _sf_songs(xa).multiple
-                If z_base_time_difference > _setSongList1(_sf_songs(xa).num).YestSong Then
-                    _logger.Trace("song {0}/{1} fails song-force on yest song rule. (diff zone={2}, actual={3})", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, z_base_time_difference, _setSongList1(_sf_songs(xa).num).YestSong)
+                If z_base_time_difference > _setSongList1(_sf_songs(xa).songIndex).YestSong Then
+                    _logger.Trace("song {0}/{1} fails song-force on yest song rule. (diff zone={2}, actual={3})", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, z_base_time_difference, _setSongList1(_sf_songs(xa).songIndex).YestSong)
                     xf = 1 'song played too recently.
                 End If
             End If
@@ -2031,13 +2031,13 @@ Partial Public Class ScheduleEngine
             If xf = 0 AndAlso z_yesterday_artist_rule_on Then
                 _logger.Trace("xf={0}. that was yest song, now moving on to yest artist", xf)
 
-                For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).num).songArtist, 1)
+                For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).songIndex).songArtist, 1)
 
                     z_base_time_difference = (z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01) * _sf_songs(xa).multiple
-                    Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).num).songArtist(artistPos))
+                    Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos))
                     If z_base_time_difference > _xartist(xu).YestArtist Then
                         xf = 1
-                        _logger.Trace("song {0}/{1} fails song-force on yest artist rule for {2}. (diff zone={3}, actual={4})", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).songArtist(artistPos), z_base_time_difference, _xartist(xu).YestArtist)
+                        _logger.Trace("song {0}/{1} fails song-force on yest artist rule for {2}. (diff zone={3}, actual={4})", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos), z_base_time_difference, _xartist(xu).YestArtist)
                     End If
                 Next artistPos
             End If
@@ -2045,8 +2045,8 @@ Partial Public Class ScheduleEngine
         Loop Until (xa = UBound(_sf_songs, 1)) Or xf = 0
 
         If xf = 0 Then
-            _logger.Trace("it would appear that song ID {0} [{1}/{2}] passes song-force song tests so is forced in!", _sf_songs(xa).num, _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle)
-            xsuccess = _sf_songs(xa).num
+            _logger.Trace("it would appear that song ID {0} [{1}/{2}] passes song-force song tests so is forced in!", _sf_songs(xa).songIndex, _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle)
+            xsuccess = _sf_songs(xa).songIndex
             'reset the wait time (number of plays) for song-force to come into play
             _sf_spacer = 0
             Return True
