@@ -238,21 +238,21 @@ Public Class frmOverridePlayer
             Return 0
         End If
 
-        Dim ret As Integer
+        Dim bytesRead As Integer
         Try
             Dim data = New Byte(length - 1) {}
 
-            ret = _fs(user.ToInt32()).Read(data, 0, length)
+            bytesRead = _fs(user.ToInt32()).Read(data, 0, length)
             Dim ba As New BitArray(data)
-            Dim notba As BitArray = ba.Not
-            notba.CopyTo(data, 0)
-            ' Only ret bytes are copied, so a short read at the end of the file leaves the rest of
+            Dim inverted As BitArray = ba.Not
+            inverted.CopyTo(data, 0)
+            ' Only bytesRead bytes are copied, so a short read at the end of the file leaves the rest of
             ' the BASS buffer untouched.
-            Marshal.Copy(data, 0, buffer, ret)
+            Marshal.Copy(data, 0, buffer, bytesRead)
         Catch
             Return 0
         End Try
-        Return ret
+        Return bytesRead
 
     End Function
 
@@ -443,16 +443,16 @@ Public Class frmOverridePlayer
                 _logger.Debug(String.Format("Creating split mixer output for zone {0}", zone.Cells("ID").Value))
 
                 ' A zero handle means the split failed and that zone gets no override audio.
-                Dim streamHandlePtr As Integer = BassMix.BASS_Split_StreamCreate(_overrideMixerHandle, BASSFlag.BASS_STREAM_DECODE Or BASSFlag.BASS_SAMPLE_FLOAT, Nothing)
+                Dim splitHandle As Integer = BassMix.BASS_Split_StreamCreate(_overrideMixerHandle, BASSFlag.BASS_STREAM_DECODE Or BASSFlag.BASS_SAMPLE_FLOAT, Nothing)
 
                 ' The zone mixer array is indexed relative to this machine's first zone: zone 7 on
                 ' a machine starting at zone 5 uses index 2.
                 Dim zoneIndex As Integer = CInt(zone.Cells("Zone_Number").Value)
 
                 ' By adding the split stream to the zone mixer, we have cloned the stream.
-                If streamHandlePtr <> 0 Then
+                If splitHandle <> 0 Then
                     ' The stream was cloned successfully
-                    BassMix.BASS_Mixer_StreamAddChannel(CommonAudioFunctions.ZoneMixerHandle(zoneIndex - Machine_Configuration.Machine_Get_Start_Zone()), streamHandlePtr, BASSFlag.BASS_STREAM_AUTOFREE)
+                    BassMix.BASS_Mixer_StreamAddChannel(CommonAudioFunctions.ZoneMixerHandle(zoneIndex - Machine_Configuration.Machine_Get_Start_Zone()), splitHandle, BASSFlag.BASS_STREAM_AUTOFREE)
                 End If
             End If
         Next zone
@@ -596,13 +596,13 @@ Public Class frmOverridePlayer
                 BassFx.BASS_FX_GetVersion()
                 volumeFx = Bass.BASS_ChannelSetFX(_overrideMixerHandle, BASSFXType.BASS_FX_BFX_VOLUME, 2)
 
-                Dim parV As New BASS_BFX_VOLUME
+                Dim volumeParameters As New BASS_BFX_VOLUME
                 If volumeFx <> Nothing Then
                     ' Converts the offset from dB to a linear factor: -6 dB gives 10^(-6/20),
                     ' about 0.50, and 0 dB gives 1.0.
-                    parV.fVolume = CSng(Math.Pow(10, My.Settings.Override_Player_Offset / 20))
+                    volumeParameters.fVolume = CSng(Math.Pow(10, My.Settings.Override_Player_Offset / 20))
 
-                    Bass.BASS_FXSetParameters(volumeFx, parV)
+                    Bass.BASS_FXSetParameters(volumeFx, volumeParameters)
                 Else
                     _logger.Fatal("Unable to initiate gain control on override player with error {1}", CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
                 End If
@@ -670,9 +670,9 @@ Public Class frmOverridePlayer
 
             ' Get the details from the database for the next track
 
-            Dim this_song As song = Select_Song(songId)
+            Dim songRecord As song = Select_Song(songId)
 
-            Dim fileName As String = FileLocator.Find_File(this_song.AudioFilename)
+            Dim fileName As String = FileLocator.Find_File(songRecord.AudioFilename)
 
             ' Does the file exist?
             If Not IO.File.Exists(fileName) Then
@@ -685,10 +685,10 @@ Public Class frmOverridePlayer
                 Exit Sub
             End If
 
-            Dim lIntroMarker As Double = this_song.CueMarkerStart
-            Dim lStartOfOutroMarker As Double = this_song.CueMarkerMix
+            Dim lIntroMarker As Double = songRecord.CueMarkerStart
+            Dim lStartOfOutroMarker As Double = songRecord.CueMarkerMix
 
-            Dim songVolume As Double = this_song.LevelReference
+            Dim songVolume As Double = songRecord.LevelReference
 
             ' A slot is opened only when empty. MyFileProcUserClose clears it when BASS frees the
             ' previous stream on this deck, so each track gets a fresh FileStream.
@@ -883,8 +883,8 @@ Public Class frmOverridePlayer
     End Sub
 
     Private Sub createNewPlaylist()
-        Using frmGetText As New DialogAddNewOverride
-            If frmGetText.ShowDialog() = DialogResult.OK Then
+        Using nameDialog As New DialogAddNewOverride
+            If nameDialog.ShowDialog() = DialogResult.OK Then
 
                 Dim sSQL As String = "INSERT INTO override_channel (Id, Name) VALUES (@id, @name)"
 
@@ -892,7 +892,7 @@ Public Class frmOverridePlayer
                     If Open_Database_Connection(objConnection) Then
                         Using oCommand As New SqlCommand(sSQL, objConnection)
                             oCommand.Parameters.AddWithValue("@ID", Guid.NewGuid)
-                            oCommand.Parameters.AddWithValue("@name", frmGetText.EnteredText)
+                            oCommand.Parameters.AddWithValue("@name", nameDialog.EnteredText)
                             Try
                                 oCommand.ExecuteNonQuery()
                             Catch ex As Exception
