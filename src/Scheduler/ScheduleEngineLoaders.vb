@@ -184,8 +184,8 @@ Partial Public Class ScheduleEngine
             _xattrib(count).OK2Play = True
             _xattrib(count).FeaturesInChannel = False
 
-            Dim xd As Integer = FindOrAddXac(category.Id)
-            If Not xd.Equals(-1) Then _xattrib(count).Counter = _xac(xd).Count
+            Dim xacIndex As Integer = FindOrAddXac(category.Id)
+            If Not xacIndex.Equals(-1) Then _xattrib(count).Counter = _xac(xacIndex).Count
 
             count += 1
         Next
