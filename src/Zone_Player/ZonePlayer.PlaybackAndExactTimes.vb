@@ -224,8 +224,7 @@ Partial Public Class ZonePlayer
                                                       New BASS_BFX_ENV_NODE(curPosition + seconds + 1.0, 1.0F)
                                                   })
         Dim fx_handle As Integer = Bass.BASS_ChannelSetFX(_outputMixerHandle, BASSFXType.BASS_FX_BFX_VOLUME_ENV, 1)
-        Dim setVol As Boolean = Bass.BASS_FXSetParameters(fx_handle, envelope)
-        Return setVol
+        Return Bass.BASS_FXSetParameters(fx_handle, envelope)
     End Function
     Public Sub FadePlayer(bFadeOut As Boolean)
         FadeMasterMixer(bFadeOut)
