@@ -314,8 +314,7 @@ Namespace UI
                     If _container Is Nothing Then _container = New System.ComponentModel.Container()
                     _toolTip = New ToolTip(_container)
                 End If
-                ' Zero is ShowToolTipStyle.None.
-                _toolTip.Active = (CInt(_toolTipStyle) <> 0)
+                _toolTip.Active = (_toolTipStyle <> ShowToolTipStyle.None)
                 ShowTheToolTip()
             End Set
         End Property
@@ -1430,8 +1429,8 @@ Namespace UI
                     End While
                 End If
 
-                ' Zero is PeakDisplayStyle.No. Peaks at or below Minimum are not drawn.
-                If Not _peakDisplayStyle = 0 AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
+                ' Peaks at or below Minimum are not drawn.
+                If Not _peakDisplayStyle = PeakDisplayStyle.No AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _peakPosition = CInt(_peakPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
@@ -1459,9 +1458,8 @@ Namespace UI
                     DrawLevelLine(graphic, bandColor, lineOffset, _displayWidth)
                 End If
 
-                ' Zero is ShowRMSStyle.No. Manual also draws the marker, at whatever ValueRMS was
-                ' set to.
-                If Not _showRms = 0 AndAlso _valueRMS > _minimum Then
+                ' Manual also draws the marker, at whatever ValueRMS was set to.
+                If Not _showRms = ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _rmsPosition = CInt(_rmsPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
