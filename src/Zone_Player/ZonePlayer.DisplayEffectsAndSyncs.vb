@@ -411,7 +411,7 @@ Partial Public Class ZonePlayer
 
     Private Sub setupFxAGCGainController(audioHandle As Integer, target As Double)
         'Adds a gain controller that keeps the audio at a target level
-        If _zoneSettings.AGC_Aggression <> 0 Then
+        If _zoneSettings.AGC_Aggression <> PlayerSettings.AGC_Agression.Deactivated Then
             Dim loDampAGC As Integer
             Dim loVersion As Integer
 
