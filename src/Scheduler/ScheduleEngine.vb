@@ -1068,7 +1068,7 @@ Partial Public Class ScheduleEngine
                 xSongGap = _x48Hours.Last.Value.Mins / (xtempd / _setSongList1.GetLength(0))
 
                 'the gap in songs for 48 hours
-                xsongGapAt48H = (2 * 1440) / (xtempd / _setSongList1.GetLength(0))
+                xsongGapAt48H = (2 * ONE_DAY) / (xtempd / _setSongList1.GetLength(0))
 
             End If
 
@@ -1497,8 +1497,8 @@ Partial Public Class ScheduleEngine
 
     Private Function Check_IsTitleOK2Play(index As Integer) As Boolean
         If Not _setSongList1(index).songTitle.Equals(String.Empty) Then
-            Dim TitledIndex As Integer = FindOrAddTitle(_setSongList1(index).songTitle)
-            If TitledIndex > -1 Then Return _xtitle(TitledIndex).OK2Play
+            Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(index).songTitle)
+            If titleIndex > -1 Then Return _xtitle(titleIndex).OK2Play
         End If
         Return True
     End Function
@@ -1562,12 +1562,12 @@ Partial Public Class ScheduleEngine
 
             ' The window is stored as an Integer and the test is strict, so 30 minutes at 99 gives
             ' 30.69, stored as 31, and only a YestArtist of 30 or less blocks.
-            Dim check_ As Integer = ((z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01))
+            Dim window As Integer = ((z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01))
 
             For Each item As String In _setSongList1(index).Artists
                 For Each knownArtist As Artist In _xartist
                     If item.Equals(knownArtist.Name) Then
-                        If knownArtist.YestArtist < check_ Then
+                        If knownArtist.YestArtist < window Then
                             Return False
                         End If
                     End If
@@ -1580,7 +1580,7 @@ Partial Public Class ScheduleEngine
     End Function
 
     ''' <summary>
-    ''' For each day back d from 1, the song is blocked if it played within check_ minutes of d *
+    ''' For each day back d from 1, the song is blocked if it played within window minutes of d *
     ''' 1440 minutes ago. The window shrinks with each day, and checking stops after the last day or
     ''' once the window is under 2 minutes.
     ''' </summary>
@@ -1588,35 +1588,35 @@ Partial Public Class ScheduleEngine
         'checks through the last days whether the song played around this time on any of those days
 
         If _lastPlaySongRuleOn AndAlso _setSongList1(index).History.GetLength(0) > 0 Then
-            Dim haytgh As Integer = 0
-            Dim check_ As Double
+            Dim daysBack As Integer = 0
+            Dim window As Double
             Do
-                haytgh += 1 'the day being checked, incrementing from 1 to the total number of days in this test.
+                daysBack += 1 'the day being checked, incrementing from 1 to the total number of days in this test.
 
-                Dim callow As Integer = haytgh * ONE_DAY
+                Dim dayMinutesAgo As Integer = daysBack * ONE_DAY
 
                 'the leeway reduces for each day further back
-                Dim LEEWAH As Double = ((_lastPlaySongRuleDays - (haytgh - 1)) / _lastPlaySongRuleDays) * (z_last_play_song_rule_multiplyer * 0.01)
+                Dim leeway As Double = ((_lastPlaySongRuleDays - (daysBack - 1)) / _lastPlaySongRuleDays) * (z_last_play_song_rule_multiplyer * 0.01)
 
                 ' With 240 minutes, 18 days, the multiplier at 100 and xloop3 at 99, day 1 gives
                 ' about 238.6 minutes and day 18 about 13.3.
-                check_ = (z_last_play_song_rule_mins + 1) * LEEWAH * (xloop3 * 0.01) * (z_last_play_song_rule_multiplyer * 0.01)
+                window = (z_last_play_song_rule_mins + 1) * leeway * (xloop3 * 0.01) * (z_last_play_song_rule_multiplyer * 0.01)
 
-                Dim lowerLimit As Double = callow - check_
-                Dim upperLimit As Double = callow + check_
+                Dim lowerLimit As Double = dayMinutesAgo - window
+                Dim upperLimit As Double = dayMinutesAgo + window
 
                 For Each PastDate As Date In _setSongList1(index).History
                     'how many minutes ago the track played.
-                    Dim neetburgerbun As Double = (z_time_were_at - PastDate).TotalMinutes
+                    Dim minutesAgo As Double = (z_time_were_at - PastDate).TotalMinutes
 
                     ' The one-minute margins mean a play has to sit more than a minute inside the
                     ' window to block.
-                    If (neetburgerbun - 1) > lowerLimit AndAlso (neetburgerbun + 1) < upperLimit Then
+                    If (minutesAgo - 1) > lowerLimit AndAlso (minutesAgo + 1) < upperLimit Then
                         Return False
                     End If
                 Next
 
-            Loop Until haytgh = _lastPlaySongRuleDays OrElse check_ < 2
+            Loop Until daysBack = _lastPlaySongRuleDays OrElse window < 2
 
         End If
 
@@ -1642,17 +1642,17 @@ Partial Public Class ScheduleEngine
         Dim xh As Integer
 
         If _xwork(Index).Type = Work.WorkTypes.Attribute Then
-            Dim ackrid As Integer = FindOrAddAttrib(_xwork(Index).Id)
-            If ackrid = -1 Then
+            Dim attribIndex As Integer = FindOrAddAttrib(_xwork(Index).Id)
+            If attribIndex = -1 Then
                 _logger.Trace(">>> error trap: attrib number {0} not found <<<", _xwork(Index).Number)
                 Return False
             End If
 
-            If _xattrib(ackrid).OK2Play = False Then
-                _logger.Trace(">>> attrib {0} is not ok to play..", _xattrib(ackrid).Name)
+            If _xattrib(attribIndex).OK2Play = False Then
+                _logger.Trace(">>> attrib {0} is not ok to play..", _xattrib(attribIndex).Name)
                 Return False
             End If
-            _logger.Trace(">>> attrib {0} is ok to play..", _xattrib(ackrid).Name)
+            _logger.Trace(">>> attrib {0} is ok to play..", _xattrib(attribIndex).Name)
 
 
             xb_iterator = -1
@@ -1764,13 +1764,13 @@ Partial Public Class ScheduleEngine
         'finds the first song which fits this work list item and is ok to play, no matter its score
 
         If _xwork(Index).Type = Work.WorkTypes.Attribute Then
-            Dim ignoreme As Integer = FindOrAddAttrib(_xwork(Index).Id)
+            Dim attribIndex As Integer = FindOrAddAttrib(_xwork(Index).Id)
 
-            If ignoreme = -1 Then
+            If attribIndex = -1 Then
                 Return False
             End If
 
-            If Not _xattrib(ignoreme).OK2Play Then
+            If Not _xattrib(attribIndex).OK2Play Then
                 Return False
             End If
 
@@ -2303,8 +2303,8 @@ Partial Public Class ScheduleEngine
             z_time_were_at = z_time_were_at.AddSeconds(avg_song_length * 60)
         ElseIf songIndex >= 0 AndAlso songIndex <= _setSongList1.GetUpperBound(0) Then
 
-            Dim abl As Double
-            abl = _setSongList1(songIndex).songLength / 60
+            Dim songMinutes As Double
+            songMinutes = _setSongList1(songIndex).songLength / 60
             _setSongList1(songIndex).AddHistory(z_time_were_at)
 
             'song-force spacing counter
@@ -2313,14 +2313,14 @@ Partial Public Class ScheduleEngine
             ' Every song moves one play further back before the chosen song is set to 0.
             For Each item As Song In _setSongList1
                 item.LastPlayed += 1
-                item.MinsAgoLastPlayed += abl
+                item.MinsAgoLastPlayed += songMinutes
             Next item
 
             _setSongList1(songIndex).LastPlayed = 0
             _setSongList1(songIndex).MinsAgoLastPlayed = 0
 
             For Each item As Playlist In _x48Hours
-                item.Mins += abl
+                item.Mins += songMinutes
             Next
 
             If _setSongList1(songIndex).Artists.Any Then
@@ -2358,33 +2358,33 @@ Partial Public Class ScheduleEngine
 
             'update the attribute counts
             For xacIndex As Integer = 0 To _xac.GetUpperBound(0)
-                Dim attribz As ATTRIBCOUNT = _xac(xacIndex)
-                Dim SongGotThis As Boolean = False
-                For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
-                    If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
+                Dim attribCount As ATTRIBCOUNT = _xac(xacIndex)
+                Dim songHasIt As Boolean = False
+                For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
+                    If attribCount.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If SongGotThis = True Then
-                    attribz.Count += 1
+                If songHasIt = True Then
+                    attribCount.Count += 1
                 Else
-                    attribz.Count = 0
+                    attribCount.Count = 0
                 End If
-                _xac(xacIndex) = attribz
+                _xac(xacIndex) = attribCount
             Next
 
             For attribIndex As Integer = 0 To _xattrib.GetUpperBound(0)
-                Dim attribz As ATTRIB = _xattrib(attribIndex)
-                Dim SongGotThis As Boolean = False
-                For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
-                    If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
+                Dim attrib As ATTRIB = _xattrib(attribIndex)
+                Dim songHasIt As Boolean = False
+                For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
+                    If attrib.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If SongGotThis = True Then
-                    attribz.Counter += 1
-                    attribz.WhenPlayed = 0
+                If songHasIt = True Then
+                    attrib.Counter += 1
+                    attrib.WhenPlayed = 0
                 Else
-                    attribz.Counter = 0
+                    attrib.Counter = 0
                 End If
-                attribz.WhenPlayed += 1
-                _xattrib(attribIndex) = attribz
+                attrib.WhenPlayed += 1
+                _xattrib(attribIndex) = attrib
             Next
 
             ' The playlist entry is added before the clock moves on, so it carries the track's
@@ -2506,14 +2506,14 @@ Partial Public Class ScheduleEngine
             If z_success Then
 
                 Try
-                    Dim ch__ As channel = DBRoutines.Select_Channel(ChannelId)
-                    Dim zone__ As PlayerSettings = Zones.Get_Zone_Settings(ZoneID)
+                    Dim channelRecord As channel = DBRoutines.Select_Channel(ChannelId)
+                    Dim zoneSettings As PlayerSettings = Zones.Get_Zone_Settings(ZoneID)
 
                     _logger.Info("Scheduler: Zone {0}/{1} - song {2} scheduled from channel {3}. SongInChannel {4}",
-                                 zone__.Zone_Number,
-                                 zone__.Name,
+                                 zoneSettings.Zone_Number,
+                                 zoneSettings.Name,
                                  _setSongList1(xsuccess).songTitle,
-                                 ch__.Name,
+                                 channelRecord.Name,
                                  SongsInChannel.Contains(_setSongList1(xsuccess).songID))
 
                     Success_So_UpdateArrays(xsuccess)
