@@ -587,8 +587,8 @@ Partial Public Class ScheduleEngine
 
         ' Priority is used directly as an index here, so song priorities must lie between 0 and
         ' 49. The high start value lets the first real play win the minimum below.
-        For x_ As Integer = 0 To 49
-            _xpriority(x_) = New Priority With {.WhenPlayed = xlength + 50000}
+        For priority As Integer = 0 To 49
+            _xpriority(priority) = New Priority With {.WhenPlayed = xlength + 50000}
         Next
 
         xa = 0

@@ -238,23 +238,23 @@ Partial Public Class ScheduleEngine
 
         'load the lookup dictionaries from the cache files in the application data folder
 
-        Dim filePath_ As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "artist_cache.json")
-        If File.Exists(filePath_) Then _dictArtists = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Integer))(File.ReadAllText(filePath_))
+        Dim filePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "artist_cache.json")
+        If File.Exists(filePath) Then _dictArtists = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Integer))(File.ReadAllText(filePath))
 
 
-        filePath_ = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "title_cache.json")
-        If File.Exists(filePath_) Then
-            _dictTitles = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Integer))(File.ReadAllText(filePath_))
+        filePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "title_cache.json")
+        If File.Exists(filePath) Then
+            _dictTitles = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Integer))(File.ReadAllText(filePath))
         End If
 
-        filePath_ = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "characteristic_cache.json")
-        If File.Exists(filePath_) Then
-            _dictAttributes = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of Guid, Integer))(File.ReadAllText(filePath_))
+        filePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "characteristic_cache.json")
+        If File.Exists(filePath) Then
+            _dictAttributes = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of Guid, Integer))(File.ReadAllText(filePath))
         End If
 
-        filePath_ = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "xac_cache.json")
-        If File.Exists(filePath_) Then
-            _dictXAC = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of Guid, Integer))(File.ReadAllText(filePath_))
+        filePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "xac_cache.json")
+        If File.Exists(filePath) Then
+            _dictXAC = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of Guid, Integer))(File.ReadAllText(filePath))
         End If
 
     End Sub
