@@ -234,7 +234,7 @@ Partial Public Class ScheduleEngine
     Private _sforce_end As Double = 4       'must always be at least 1.2 x start
     Private _sforce_power As Integer = 15  '1 to 20
     Private Structure SFTYPE
-        Dim num As Integer
+        Dim songIndex As Integer
         Dim score As Integer
         Dim multiple As Double
     End Structure
@@ -587,8 +587,8 @@ Partial Public Class ScheduleEngine
 
         ' Priority is used directly as an index here, so song priorities must lie between 0 and
         ' 49. The high start value lets the first real play win the minimum below.
-        For x_ As Integer = 0 To 49
-            _xpriority(x_) = New Priority With {.WhenPlayed = xlength + 50000}
+        For priority As Integer = 0 To 49
+            _xpriority(priority) = New Priority With {.WhenPlayed = xlength + 50000}
         Next
 
         xa = 0
@@ -1022,7 +1022,7 @@ Partial Public Class ScheduleEngine
     ''' </summary>
     Private Sub Jiggle_Priorities()
 
-        Dim r_ As New System.Random
+        Dim random As New System.Random
 
         For Each item As Song In _setSongList1
             ' Minutes since the song's last play, measured from the simulated time rather than the
@@ -1038,7 +1038,7 @@ Partial Public Class ScheduleEngine
                 If item.Priority > 49 Then item.Priority = 49
 
                 'now jiggle the priority value, but only for the song's record in the main song-list array
-                Select Case r_.Next(1, 12)
+                Select Case random.Next(1, 12)
                     ' Raising stops at 49 and lowering stops at 1, so a priority of 1 is never
                     ' jiggled down to 0.
                     Case 2
@@ -1068,7 +1068,7 @@ Partial Public Class ScheduleEngine
                 xSongGap = _x48Hours.Last.Value.Mins / (xtempd / _setSongList1.GetLength(0))
 
                 'the gap in songs for 48 hours
-                xsongGapAt48H = (2 * 1440) / (xtempd / _setSongList1.GetLength(0))
+                xsongGapAt48H = (2 * ONE_DAY) / (xtempd / _setSongList1.GetLength(0))
 
             End If
 
@@ -1147,12 +1147,12 @@ Partial Public Class ScheduleEngine
         End If
         _logger.Trace("There are now {0} items in the work list", _xwork.Length)
 
-        Dim xwork As WorkComparer
-        xwork = New WorkComparer(CInt(enuSortOrder.Desc))
+        Dim workComparer As WorkComparer
+        workComparer = New WorkComparer(enuSortOrder.Desc)
         Try
             ' WorkComparer with Desc puts the highest score first, which both scheduling passes
             ' depend on.
-            Array.Sort(_xwork, xwork)
+            Array.Sort(_xwork, workComparer)
         Catch ex As Exception
             _logger.Fatal(ex)
         End Try
@@ -1497,8 +1497,8 @@ Partial Public Class ScheduleEngine
 
     Private Function Check_IsTitleOK2Play(index As Integer) As Boolean
         If Not _setSongList1(index).songTitle.Equals(String.Empty) Then
-            Dim TitledIndex As Integer = FindOrAddTitle(_setSongList1(index).songTitle)
-            If TitledIndex > -1 Then Return _xtitle(TitledIndex).OK2Play
+            Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(index).songTitle)
+            If titleIndex > -1 Then Return _xtitle(titleIndex).OK2Play
         End If
         Return True
     End Function
@@ -1562,12 +1562,12 @@ Partial Public Class ScheduleEngine
 
             ' The window is stored as an Integer and the test is strict, so 30 minutes at 99 gives
             ' 30.69, stored as 31, and only a YestArtist of 30 or less blocks.
-            Dim check_ As Integer = ((z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01))
+            Dim window As Integer = ((z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01))
 
             For Each item As String In _setSongList1(index).Artists
                 For Each knownArtist As Artist In _xartist
                     If item.Equals(knownArtist.Name) Then
-                        If knownArtist.YestArtist < check_ Then
+                        If knownArtist.YestArtist < window Then
                             Return False
                         End If
                     End If
@@ -1580,7 +1580,7 @@ Partial Public Class ScheduleEngine
     End Function
 
     ''' <summary>
-    ''' For each day back d from 1, the song is blocked if it played within check_ minutes of d *
+    ''' For each day back d from 1, the song is blocked if it played within window minutes of d *
     ''' 1440 minutes ago. The window shrinks with each day, and checking stops after the last day or
     ''' once the window is under 2 minutes.
     ''' </summary>
@@ -1588,35 +1588,35 @@ Partial Public Class ScheduleEngine
         'checks through the last days whether the song played around this time on any of those days
 
         If _lastPlaySongRuleOn AndAlso _setSongList1(index).History.GetLength(0) > 0 Then
-            Dim haytgh As Integer = 0
-            Dim check_ As Double
+            Dim daysBack As Integer = 0
+            Dim window As Double
             Do
-                haytgh += 1 'the day being checked, incrementing from 1 to the total number of days in this test.
+                daysBack += 1 'the day being checked, incrementing from 1 to the total number of days in this test.
 
-                Dim callow As Integer = haytgh * ONE_DAY
+                Dim dayMinutesAgo As Integer = daysBack * ONE_DAY
 
                 'the leeway reduces for each day further back
-                Dim LEEWAH As Double = ((_lastPlaySongRuleDays - (haytgh - 1)) / _lastPlaySongRuleDays) * (z_last_play_song_rule_multiplyer * 0.01)
+                Dim leeway As Double = ((_lastPlaySongRuleDays - (daysBack - 1)) / _lastPlaySongRuleDays) * (z_last_play_song_rule_multiplyer * 0.01)
 
                 ' With 240 minutes, 18 days, the multiplier at 100 and xloop3 at 99, day 1 gives
                 ' about 238.6 minutes and day 18 about 13.3.
-                check_ = (z_last_play_song_rule_mins + 1) * LEEWAH * (xloop3 * 0.01) * (z_last_play_song_rule_multiplyer * 0.01)
+                window = (z_last_play_song_rule_mins + 1) * leeway * (xloop3 * 0.01) * (z_last_play_song_rule_multiplyer * 0.01)
 
-                Dim lowerLimit As Double = callow - check_
-                Dim upperLimit As Double = callow + check_
+                Dim lowerLimit As Double = dayMinutesAgo - window
+                Dim upperLimit As Double = dayMinutesAgo + window
 
                 For Each PastDate As Date In _setSongList1(index).History
                     'how many minutes ago the track played.
-                    Dim neetburgerbun As Double = (z_time_were_at - PastDate).TotalMinutes
+                    Dim minutesAgo As Double = (z_time_were_at - PastDate).TotalMinutes
 
                     ' The one-minute margins mean a play has to sit more than a minute inside the
                     ' window to block.
-                    If (neetburgerbun - 1) > lowerLimit AndAlso (neetburgerbun + 1) < upperLimit Then
+                    If (minutesAgo - 1) > lowerLimit AndAlso (minutesAgo + 1) < upperLimit Then
                         Return False
                     End If
                 Next
 
-            Loop Until haytgh = _lastPlaySongRuleDays OrElse check_ < 2
+            Loop Until daysBack = _lastPlaySongRuleDays OrElse window < 2
 
         End If
 
@@ -1642,17 +1642,17 @@ Partial Public Class ScheduleEngine
         Dim xh As Integer
 
         If _xwork(Index).Type = Work.WorkTypes.Attribute Then
-            Dim ackrid As Integer = FindOrAddAttrib(_xwork(Index).Id)
-            If ackrid = -1 Then
+            Dim attribIndex As Integer = FindOrAddAttrib(_xwork(Index).Id)
+            If attribIndex = -1 Then
                 _logger.Trace(">>> error trap: attrib number {0} not found <<<", _xwork(Index).Number)
                 Return False
             End If
 
-            If _xattrib(ackrid).OK2Play = False Then
-                _logger.Trace(">>> attrib {0} is not ok to play..", _xattrib(ackrid).Name)
+            If _xattrib(attribIndex).OK2Play = False Then
+                _logger.Trace(">>> attrib {0} is not ok to play..", _xattrib(attribIndex).Name)
                 Return False
             End If
-            _logger.Trace(">>> attrib {0} is ok to play..", _xattrib(ackrid).Name)
+            _logger.Trace(">>> attrib {0} is ok to play..", _xattrib(attribIndex).Name)
 
 
             xb_iterator = -1
@@ -1764,13 +1764,13 @@ Partial Public Class ScheduleEngine
         'finds the first song which fits this work list item and is ok to play, no matter its score
 
         If _xwork(Index).Type = Work.WorkTypes.Attribute Then
-            Dim ignoreme As Integer = FindOrAddAttrib(_xwork(Index).Id)
+            Dim attribIndex As Integer = FindOrAddAttrib(_xwork(Index).Id)
 
-            If ignoreme = -1 Then
+            If attribIndex = -1 Then
                 Return False
             End If
 
-            If Not _xattrib(ignoreme).OK2Play Then
+            If Not _xattrib(attribIndex).OK2Play Then
                 Return False
             End If
 
@@ -1886,7 +1886,7 @@ Partial Public Class ScheduleEngine
                     xa += 1
                     ReDim Preserve _sf_songs(xa)
                     'record the song number
-                    _sf_songs(xa).num = xc
+                    _sf_songs(xa).songIndex = xc
 
                     'the amount the song is overdue as a ratio to the usual interval
                     _sf_songs(xa).score = CInt(_setSongList1(xc).songScore / _sf_usual_interval)
@@ -1916,7 +1916,7 @@ Partial Public Class ScheduleEngine
 
         'now sort the song-force array so that the highest value is at the top.
         Do
-            ' The score, num and multiple fields are swapped together so each entry stays whole.
+            ' The score, songIndex and multiple fields are swapped together so each entry stays whole.
             ' Swaps happen only on a strictly higher score, so ties keep their order.
             xb_iterator = 0
             For xc = UBound(_sf_songs, 1) - 1 To 0 Step -1
@@ -1924,9 +1924,9 @@ Partial Public Class ScheduleEngine
                     xtempi = _sf_songs(xc + 1).score
                     _sf_songs(xc + 1).score = _sf_songs(xc).score
                     _sf_songs(xc).score = xtempi
-                    xtempi = _sf_songs(xc + 1).num
-                    _sf_songs(xc + 1).num = _sf_songs(xc).num
-                    _sf_songs(xc).num = xtempi
+                    xtempi = _sf_songs(xc + 1).songIndex
+                    _sf_songs(xc + 1).songIndex = _sf_songs(xc).songIndex
+                    _sf_songs(xc).songIndex = xtempi
                     xtempd = _sf_songs(xc + 1).multiple
                     _sf_songs(xc + 1).multiple = _sf_songs(xc).multiple
                     _sf_songs(xc).multiple = xtempd
@@ -1938,7 +1938,7 @@ Partial Public Class ScheduleEngine
         If z_log Then
             _logger.Trace("#### Number of songs found by SongFORCE: {0}", UBound(_sf_songs, 1) + 1)
             For xc = 0 To UBound(_sf_songs, 1)
-                _logger.Trace("#### _sf_songs entry {0}/{1}[{2}/{3}]: sf score:{4} ord score:{5}", xc + 1, _sf_songs(xc).num, _setSongList1(_sf_songs(xc).num).AllArtistString, _setSongList1(_sf_songs(xc).num).songTitle, Int(_sf_songs(xc).score * 100) / 100, Int(_setSongList1(_sf_songs(xc).num).songScore * 100) / 100)
+                _logger.Trace("#### _sf_songs entry {0}/{1}[{2}/{3}]: sf score:{4} ord score:{5}", xc + 1, _sf_songs(xc).songIndex, _setSongList1(_sf_songs(xc).songIndex).AllArtistString, _setSongList1(_sf_songs(xc).songIndex).songTitle, Int(_sf_songs(xc).score * 100) / 100, Int(_setSongList1(_sf_songs(xc).songIndex).songScore * 100) / 100)
             Next
         End If
 
@@ -1952,10 +1952,10 @@ Partial Public Class ScheduleEngine
             xf = 0 ' xf=1 blocks the song coming in.
             xe = 0
             'go down the artists...
-            For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).num).songArtist, 1)
+            For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).songIndex).songArtist, 1)
                 ' Spacing shrinks by the song's multiple: a WhenPlayed of 10 against an interval
                 ' of 20 fails at a multiple of 1 but passes at 0.5.
-                Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).num).songArtist(artistPos))
+                Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos))
                 _sf_usual_interval = CInt(x_tally / _xartist(xu).Tally)
 
                 'the usual interval multiplied by the overdue factor
@@ -1963,7 +1963,7 @@ Partial Public Class ScheduleEngine
 
                 _logger.Trace("{0} w/played={1}, usual int={2}, mple={3:0.000}, so new int={4:0.000}", _xartist(xu).Name, _xartist(xu).WhenPlayed, _sf_usual_interval, _sf_songs(xa).multiple, _sf_usual_interval * _sf_songs(xa).multiple)
 
-                _logger.Trace("checking artist {0} [{1}] of song {2}:index {3}, new normal score(+ve oktoplay,-ve not):{4:0.000}", artistPos, _xartist(xu).Name, _setSongList1(_sf_songs(xa).num).songTitle, xu, xtempd)
+                _logger.Trace("checking artist {0} [{1}] of song {2}:index {3}, new normal score(+ve oktoplay,-ve not):{4:0.000}", artistPos, _xartist(xu).Name, _setSongList1(_sf_songs(xa).songIndex).songTitle, xu, xtempd)
                 If xtempd < 0 Then
                     'song with this artist cannot be forced in
                     xe = artistPos + 1
@@ -1971,20 +1971,20 @@ Partial Public Class ScheduleEngine
             Next artistPos
 
             If xe > 0 Then
-                _logger.Trace("song {0}/{1} fails song-force on artist separation for at least {2}.", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).songArtist(xe - 1))
+                _logger.Trace("song {0}/{1} fails song-force on artist separation for at least {2}.", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).songArtist(xe - 1))
                 xf = 1
             End If
 
             'title
             If xf = 0 Then
                 _logger.Trace("xf={0}.  that was artist, now moving on to titles", xf)
-                Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(_sf_songs(xa).num).songTitle)
+                Dim titleIndex As Integer = FindOrAddTitle(_setSongList1(_sf_songs(xa).songIndex).songTitle)
                 _sf_usual_interval = CInt(x_tally / _xtitle(titleIndex).Tally)
                 xtempd = _xtitle(titleIndex).WhenPlayed - (_sf_usual_interval * _sf_songs(xa).multiple)
                 _logger.Trace("{0} w/played={1}, usual int={2}, mple={3:0.000}, so new int={4}", _xtitle(titleIndex).Name, _xtitle(titleIndex).WhenPlayed, _sf_usual_interval, _sf_songs(xa).multiple, _sf_usual_interval * _sf_songs(xa).multiple)
-                _logger.Trace("checking title [{0}] of song {1} found index {2}, new normal score(+ve oktoplay,-ve not):{3}", _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).AllArtistString, titleIndex, xtempd)
+                _logger.Trace("checking title [{0}] of song {1} found index {2}, new normal score(+ve oktoplay,-ve not):{3}", _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).AllArtistString, titleIndex, xtempd)
                 If xtempd < 0 Then
-                    _logger.Trace("song {0}/{1} fails song-force on title separation.", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle)
+                    _logger.Trace("song {0}/{1} fails song-force on title separation.", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle)
                     xf = 1
                 End If
             End If
@@ -1992,13 +1992,13 @@ Partial Public Class ScheduleEngine
             'attributes which have gone over the set count limit
             If xf = 0 Then
                 _logger.Trace("xf={0}.  that was titles, now moving on to attribs", xf)
-                If UBound(_setSongList1(_sf_songs(xa).num).iSongCategory, 1) > -1 Then
+                If UBound(_setSongList1(_sf_songs(xa).songIndex).iSongCategory, 1) > -1 Then
 
-                    Limit1 = UBound(_setSongList1(_sf_songs(xa).num).iSongCategory, 1)
+                    Limit1 = UBound(_setSongList1(_sf_songs(xa).songIndex).iSongCategory, 1)
                     For xb_iterator = 0 To Limit1
                         If xf = 0 Then
                             Dim xt As Integer
-                            xt = FindOrAddAttrib(_setSongList1(_sf_songs(xa).num).iSongCategory(xb_iterator).Num)
+                            xt = FindOrAddAttrib(_setSongList1(_sf_songs(xa).songIndex).iSongCategory(xb_iterator).Num)
 
                             ' The count limit applies only when max is above 0 and the attribute's
                             ' rule slot cannot be broken.
@@ -2020,8 +2020,8 @@ Partial Public Class ScheduleEngine
             If xf = 0 AndAlso z_yesterday_song_rule_on Then
                 _logger.Trace("xf={0}. that was attribs, now moving on to yest song", xf)
                 z_base_time_difference = (z_yesterday_song_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_song_rule_multiplyer * 0.01) * _sf_songs(xa).multiple
-                If z_base_time_difference > _setSongList1(_sf_songs(xa).num).YestSong Then
-                    _logger.Trace("song {0}/{1} fails song-force on yest song rule. (diff zone={2}, actual={3})", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, z_base_time_difference, _setSongList1(_sf_songs(xa).num).YestSong)
+                If z_base_time_difference > _setSongList1(_sf_songs(xa).songIndex).YestSong Then
+                    _logger.Trace("song {0}/{1} fails song-force on yest song rule. (diff zone={2}, actual={3})", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, z_base_time_difference, _setSongList1(_sf_songs(xa).songIndex).YestSong)
                     xf = 1 'song played too recently.
                 End If
             End If
@@ -2031,13 +2031,13 @@ Partial Public Class ScheduleEngine
             If xf = 0 AndAlso z_yesterday_artist_rule_on Then
                 _logger.Trace("xf={0}. that was yest song, now moving on to yest artist", xf)
 
-                For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).num).songArtist, 1)
+                For artistPos As Integer = 0 To UBound(_setSongList1(_sf_songs(xa).songIndex).songArtist, 1)
 
                     z_base_time_difference = (z_yesterday_artist_rule_mins + 1) * (xloop3 * 0.01) * (z_yesterday_artist_rule_multiplyer * 0.01) * _sf_songs(xa).multiple
-                    Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).num).songArtist(artistPos))
+                    Dim xu As Integer = FindOrAddArtist(_setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos))
                     If z_base_time_difference > _xartist(xu).YestArtist Then
                         xf = 1
-                        _logger.Trace("song {0}/{1} fails song-force on yest artist rule for {2}. (diff zone={3}, actual={4})", _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle, _setSongList1(_sf_songs(xa).num).songArtist(artistPos), z_base_time_difference, _xartist(xu).YestArtist)
+                        _logger.Trace("song {0}/{1} fails song-force on yest artist rule for {2}. (diff zone={3}, actual={4})", _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle, _setSongList1(_sf_songs(xa).songIndex).songArtist(artistPos), z_base_time_difference, _xartist(xu).YestArtist)
                     End If
                 Next artistPos
             End If
@@ -2045,8 +2045,8 @@ Partial Public Class ScheduleEngine
         Loop Until (xa = UBound(_sf_songs, 1)) Or xf = 0
 
         If xf = 0 Then
-            _logger.Trace("it would appear that song ID {0} [{1}/{2}] passes song-force song tests so is forced in!", _sf_songs(xa).num, _setSongList1(_sf_songs(xa).num).AllArtistString, _setSongList1(_sf_songs(xa).num).songTitle)
-            xsuccess = _sf_songs(xa).num
+            _logger.Trace("it would appear that song ID {0} [{1}/{2}] passes song-force song tests so is forced in!", _sf_songs(xa).songIndex, _setSongList1(_sf_songs(xa).songIndex).AllArtistString, _setSongList1(_sf_songs(xa).songIndex).songTitle)
+            xsuccess = _sf_songs(xa).songIndex
             'reset the wait time (number of plays) for song-force to come into play
             _sf_spacer = 0
             Return True
@@ -2303,8 +2303,8 @@ Partial Public Class ScheduleEngine
             z_time_were_at = z_time_were_at.AddSeconds(avg_song_length * 60)
         ElseIf songIndex >= 0 AndAlso songIndex <= _setSongList1.GetUpperBound(0) Then
 
-            Dim abl As Double
-            abl = _setSongList1(songIndex).songLength / 60
+            Dim songMinutes As Double
+            songMinutes = _setSongList1(songIndex).songLength / 60
             _setSongList1(songIndex).AddHistory(z_time_were_at)
 
             'song-force spacing counter
@@ -2313,14 +2313,14 @@ Partial Public Class ScheduleEngine
             ' Every song moves one play further back before the chosen song is set to 0.
             For Each item As Song In _setSongList1
                 item.LastPlayed += 1
-                item.MinsAgoLastPlayed += abl
+                item.MinsAgoLastPlayed += songMinutes
             Next item
 
             _setSongList1(songIndex).LastPlayed = 0
             _setSongList1(songIndex).MinsAgoLastPlayed = 0
 
             For Each item As Playlist In _x48Hours
-                item.Mins += abl
+                item.Mins += songMinutes
             Next
 
             If _setSongList1(songIndex).Artists.Any Then
@@ -2358,33 +2358,33 @@ Partial Public Class ScheduleEngine
 
             'update the attribute counts
             For xacIndex As Integer = 0 To _xac.GetUpperBound(0)
-                Dim attribz As ATTRIBCOUNT = _xac(xacIndex)
-                Dim SongGotThis As Boolean = False
-                For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
-                    If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
+                Dim attribCount As ATTRIBCOUNT = _xac(xacIndex)
+                Dim songHasIt As Boolean = False
+                For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
+                    If attribCount.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If SongGotThis = True Then
-                    attribz.Count += 1
+                If songHasIt = True Then
+                    attribCount.Count += 1
                 Else
-                    attribz.Count = 0
+                    attribCount.Count = 0
                 End If
-                _xac(xacIndex) = attribz
+                _xac(xacIndex) = attribCount
             Next
 
             For attribIndex As Integer = 0 To _xattrib.GetUpperBound(0)
-                Dim attribz As ATTRIB = _xattrib(attribIndex)
-                Dim SongGotThis As Boolean = False
-                For Each attribu As Characteristic In _setSongList1(songIndex).iSongCategory
-                    If attribz.Num.Equals(attribu.Num) Then SongGotThis = True
+                Dim attrib As ATTRIB = _xattrib(attribIndex)
+                Dim songHasIt As Boolean = False
+                For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
+                    If attrib.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If SongGotThis = True Then
-                    attribz.Counter += 1
-                    attribz.WhenPlayed = 0
+                If songHasIt = True Then
+                    attrib.Counter += 1
+                    attrib.WhenPlayed = 0
                 Else
-                    attribz.Counter = 0
+                    attrib.Counter = 0
                 End If
-                attribz.WhenPlayed += 1
-                _xattrib(attribIndex) = attribz
+                attrib.WhenPlayed += 1
+                _xattrib(attribIndex) = attrib
             Next
 
             ' The playlist entry is added before the clock moves on, so it carries the track's
@@ -2506,14 +2506,14 @@ Partial Public Class ScheduleEngine
             If z_success Then
 
                 Try
-                    Dim ch__ As channel = DBRoutines.Select_Channel(ChannelId)
-                    Dim zone__ As PlayerSettings = Zones.Get_Zone_Settings(ZoneID)
+                    Dim channelRecord As channel = DBRoutines.Select_Channel(ChannelId)
+                    Dim zoneSettings As PlayerSettings = Zones.Get_Zone_Settings(ZoneID)
 
                     _logger.Info("Scheduler: Zone {0}/{1} - song {2} scheduled from channel {3}. SongInChannel {4}",
-                                 zone__.Zone_Number,
-                                 zone__.Name,
+                                 zoneSettings.Zone_Number,
+                                 zoneSettings.Name,
                                  _setSongList1(xsuccess).songTitle,
-                                 ch__.Name,
+                                 channelRecord.Name,
                                  SongsInChannel.Contains(_setSongList1(xsuccess).songID))
 
                     Success_So_UpdateArrays(xsuccess)

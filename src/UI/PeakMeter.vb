@@ -314,8 +314,7 @@ Namespace UI
                     If _container Is Nothing Then _container = New System.ComponentModel.Container()
                     _toolTip = New ToolTip(_container)
                 End If
-                ' Zero is ShowToolTipStyle.None.
-                _toolTip.Active = (CInt(_toolTipStyle) <> 0)
+                _toolTip.Active = (_toolTipStyle <> ShowToolTipStyle.None)
                 ShowTheToolTip()
             End Set
         End Property
@@ -1204,12 +1203,12 @@ Namespace UI
                 ' The pen comes from the shared GDICache and is used only while its SyncRoot is
                 ' held.
                 SyncLock GDICache.SyncRoot
-                    Dim gc = GDICache.Instance.GetColorPen(lineColor)
+                    Dim pen = GDICache.Instance.GetColorPen(lineColor)
                     Select Case _orientation
                         Case OrientationStyle.Vertical_BottomToTop, OrientationStyle.Vertical_TopToBottom
-                            graphic.DrawLine(gc, 1, position, length - 2, position)
+                            graphic.DrawLine(pen, 1, position, length - 2, position)
                         Case OrientationStyle.Horizontal_LeftToRight, OrientationStyle.Horizontal_RightToLeft
-                            graphic.DrawLine(gc, position, 1, position, length - 2)
+                            graphic.DrawLine(pen, position, 1, position, length - 2)
                     End Select
 
                     If _lineSize > 1 Then
@@ -1217,16 +1216,16 @@ Namespace UI
                             Select Case _orientation
                                 Case OrientationStyle.Vertical_BottomToTop
                                     position -= 1
-                                    graphic.DrawLine(gc, 1, position, length - 2, position)
+                                    graphic.DrawLine(pen, 1, position, length - 2, position)
                                 Case OrientationStyle.Vertical_TopToBottom
                                     position += 1
-                                    graphic.DrawLine(gc, 1, position, length - 2, position)
+                                    graphic.DrawLine(pen, 1, position, length - 2, position)
                                 Case OrientationStyle.Horizontal_LeftToRight
                                     position += 1
-                                    graphic.DrawLine(gc, position, 1, position, length - 2)
+                                    graphic.DrawLine(pen, position, 1, position, length - 2)
                                 Case OrientationStyle.Horizontal_RightToLeft
                                     position -= 1
-                                    graphic.DrawLine(gc, position, 1, position, length - 2)
+                                    graphic.DrawLine(pen, position, 1, position, length - 2)
                             End Select
                             lineCount += 1
                         Next
@@ -1430,8 +1429,8 @@ Namespace UI
                     End While
                 End If
 
-                ' Zero is PeakDisplayStyle.No. Peaks at or below Minimum are not drawn.
-                If Not _peakDisplayStyle = 0 AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
+                ' Peaks at or below Minimum are not drawn.
+                If Not _peakDisplayStyle = PeakDisplayStyle.No AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _peakPosition = CInt(_peakPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
@@ -1459,9 +1458,8 @@ Namespace UI
                     DrawLevelLine(graphic, bandColor, lineOffset, _displayWidth)
                 End If
 
-                ' Zero is ShowRMSStyle.No. Manual also draws the marker, at whatever ValueRMS was
-                ' set to.
-                If Not _showRms = 0 AndAlso _valueRMS > _minimum Then
+                ' Manual also draws the marker, at whatever ValueRMS was set to.
+                If Not _showRms = ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _rmsPosition = CInt(_rmsPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
