@@ -324,7 +324,7 @@ Module DBRoutines
             End If
         End Using
 
-        If Is_Null_Or_Nothing(channelId) = False Then
+        If Not Is_Null_Or_Nothing(channelId) Then
             Return CType(channelId, Guid)
         End If
 
@@ -371,13 +371,13 @@ Module DBRoutines
         Using command As New SqlCommand(sSql, Database)
             ' The transaction must belong to Database. When it does, the read sees that
             ' transaction's uncommitted rows.
-            If IsNothing(Transaction) = False Then
+            If Transaction IsNot Nothing Then
                 command.Transaction = Transaction
             End If
 
             command.Parameters.Add(New SqlParameter("@ID", songId))
             Try
-                If Is_Null_Or_Nothing(command.ExecuteScalar) = False Then
+                If Not Is_Null_Or_Nothing(command.ExecuteScalar) Then
                     Filename = Convert.ToString(command.ExecuteScalar)
                 End If
 
@@ -421,7 +421,7 @@ Module DBRoutines
                 End Using
             End If
         End Using
-        If Is_Null_Or_Nothing(count) = True Then
+        If Is_Null_Or_Nothing(count) Then
             Return False
         Else
             ' COUNT is turned into a Boolean: any non-zero count is True. A failed query or no
@@ -438,7 +438,7 @@ Module DBRoutines
         Dim count As Object = Nothing
 
         Using command As New SqlCommand(sSql, Database)
-            If IsNothing(Transaction) = False Then
+            If Transaction IsNot Nothing Then
                 command.Transaction = Transaction
             End If
 
@@ -451,7 +451,7 @@ Module DBRoutines
         End Using
 
 
-        If Is_Null_Or_Nothing(count) = True Then
+        If Is_Null_Or_Nothing(count) Then
             Return False
         Else
             Return Convert.ToBoolean(count)

@@ -2,13 +2,13 @@ Namespace Security
 Module LoginDefault
     Public Sub LoginDefaultUser()
         Dim user As User = GetUser("Default")
-        If Not user Is Nothing Then
+        If user IsNot Nothing Then
             CurrentUser = user
         Else
             ' One retry after setup; if it still fails, CurrentUser keeps its previous value.
             Call SetupDefaultUsers()
             user = GetUser("Default")
-            If Not user Is Nothing Then
+            If user IsNot Nothing Then
                 CurrentUser = user
             End If
         End If
