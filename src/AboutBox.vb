@@ -12,9 +12,7 @@ Partial Public NotInheritable Class AboutBox
         End If
         Me.Text = String.Format("About {0}", ApplicationTitle)
 
-        Dim UserVersion As String = $"<p>{ApplicationTitle}</p><p>Version v{My.Application.Info.Version.Major}.{My.Application.Info.Version.Minor:00}.{My.Application.Info.Version.Revision:000000}</p>"
-
-        WebBrowser1.DocumentText = UserVersion
+        WebBrowser1.DocumentText = $"<p>{ApplicationTitle}</p><p>Version v{My.Application.Info.Version.Major}.{My.Application.Info.Version.Minor:00}.{My.Application.Info.Version.Revision:000000}</p>"
 
     End Sub
 

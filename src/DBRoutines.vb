@@ -240,9 +240,7 @@ Module DBRoutines
 
     Public Function GetChannelName(ID As Guid) As String
 
-        Dim sSql As String
-
-        sSql = "Select Name FROM channel WHERE ID=@ID"
+        Dim sSql As String = "Select Name FROM channel WHERE ID=@ID"
 
         Using Database As SqlConnection = New SqlConnection
 
@@ -501,12 +499,10 @@ Module DBRoutines
                 Dim monthDay = Convert.ToInt32(Now.ToString("MMdd"))
 
                 Try
-                    Dim mixins = (Database.Query(Of Mixin)(sSQL,
-                                               New With {.zoneID = zoneId, .start = monthDay, .date = Now}))
-
                     ' The query has no ORDER BY, so when several mix-ins match, which one comes
                     ' first is up to the server.
-                    Return mixins.FirstOrDefault
+                    Return Database.Query(Of Mixin)(sSQL,
+                                               New With {.zoneID = zoneId, .start = monthDay, .date = Now}).FirstOrDefault
 
 
                 Catch ex As Exception

@@ -8,8 +8,7 @@ Namespace Database
         ''' not thrown, and give False.
         ''' </summary>
         Public Function DeleteOverrideChannel(channelId As Guid) As Boolean
-            Dim log As NLog.Logger
-            log = LogManager.GetLogger("Override Database")
+            Dim log As NLog.Logger = LogManager.GetLogger("Override Database")
             Using channelConnection As New SqlConnection()
 
                 If Not Open_Database_Connection(channelConnection) Then
