@@ -32,7 +32,7 @@ Module AudioEncryption
                     While read < totalBytes
                         bytesRead = InputFileStream.Read(buffer, 0, 4096)
                         Dim bits As BitArray = New BitArray(buffer)
-                        bits.[Not]().CopyTo(buffer, 0)
+                        bits.Not().CopyTo(buffer, 0)
                         OutputFileStream.Write(buffer, 0, bytesRead)
                         read += bytesRead
                     End While
@@ -70,7 +70,7 @@ Module AudioEncryption
                     While read < totalBytes
                         bytesRead = InputFileStream.Read(buffer, 0, 4096)
                         Dim bits As BitArray = New BitArray(buffer)
-                        bits.[Not]().CopyTo(buffer, 0)
+                        bits.Not().CopyTo(buffer, 0)
                         OutputFileStream.Write(buffer, 0, bytesRead)
                         read += bytesRead
                     End While

@@ -16,7 +16,7 @@ Module EncryptionTools
 
         ' EncryptionType 0 means plain files. Any other value reads through XtsStream with the key
         ' from RetrieveSecretKey.
-        If [My].Settings.EncryptionType = AudioEncryptionType.None Then
+        If My.Settings.EncryptionType = AudioEncryptionType.None Then
             Return New FileStream(filename, FileMode.Open, FileAccess.Read)
         Else
             Dim unencrypted As FileStream
