@@ -77,7 +77,7 @@ Module AudioEncryption
                 End Using
             End Using
 
-            If deleteSource = True Then
+            If deleteSource Then
                 Try
                     File.Delete(sourceFilename)
                 Catch ex As Exception

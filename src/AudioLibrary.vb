@@ -174,7 +174,7 @@ Public Class AudioLibrary
         End If
 
         'if the file is not in the update directory, make a copy
-        If Not System.IO.Path.GetDirectoryName(sFilename) = My.Settings.updateBaseDirectory Then
+        If System.IO.Path.GetDirectoryName(sFilename) <> My.Settings.updateBaseDirectory Then
             ' File.Copy does not overwrite. A file of the same name already in the update
             ' directory is kept, and this file is not imported.
             Try

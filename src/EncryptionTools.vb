@@ -10,7 +10,7 @@ Module EncryptionTools
     ''' Returns Nothing for a missing file. The caller must dispose the returned stream.
     ''' </summary>
     Function OpenFileStream(filename As String) As Stream
-        If File.Exists(filename) = False Then
+        If Not File.Exists(filename) Then
             Return Nothing
         End If
 

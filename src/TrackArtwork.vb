@@ -9,7 +9,7 @@ Module TrackArtwork
     ''' </summary>
     Function LoadAndDisplayTrackGraphic(ByVal Filename As String, ByVal Encrypted As Boolean) As Bitmap
 
-        If File.Exists(Filename) = False Then Return Nothing
+        If Not File.Exists(Filename) Then Return Nothing
 
         'When Encryption is enabled, the files being played are temporary copies
         'These files are encrypted using a non-temporary key. As TAGLIB doesn't know
@@ -25,7 +25,7 @@ Module TrackArtwork
         Dim mimeType As String = "taglib/" & Path.GetExtension(Filename).TrimStart("."c).ToLower()
         Dim DecryptFilename As String = System.IO.Path.GetTempFileName()
         Try
-            If Encrypted = True Then
+            If Encrypted Then
                 System.IO.File.Copy(Filename, DecryptFilename, True)
                 AudioEncryption.EncryptFile(DecryptFilename)
                 Filename = DecryptFilename
