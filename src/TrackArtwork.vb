@@ -42,8 +42,7 @@ Module TrackArtwork
                 ' the bitmap's whole life.
                 For Each picture In tagFile.Tag.Pictures
                     Dim pictureStream As New MemoryStream(picture.Data.Data)
-                    Dim bmp As New Bitmap(pictureStream)
-                    Return bmp
+                    Return New Bitmap(pictureStream)
                 Next
             End If
 
