@@ -163,7 +163,7 @@ Public Class MessageLibrary
         Dim mixpoint As Double = 0
         Dim introPoint As Double = 0
         Dim reference As Single = 1
-        Dim bpm As Single = 0
+        Dim peakLevel As Single = 0
 
         ' UCase makes this check case-insensitive, so .wf files are skipped too.
         If UCase(sExt) = ".WF" Then
@@ -195,7 +195,7 @@ Public Class MessageLibrary
         Utils.DetectCuePoints(sFilename, 0.5F, introPoint, mixpoint, My.Settings.studioIntroDB, My.Settings.studioOutroDB, 0)
 
         ' get reference
-        reference = Utils.GetNormalizationGain(sFilename, 5, introPoint, mixpoint, bpm)
+        reference = Utils.GetNormalizationGain(sFilename, 5, introPoint, mixpoint, peakLevel)
 
         ' One GUID serves as both the record Id and the stored file name. Each master file is
         ' therefore unique and maps back to exactly one row.

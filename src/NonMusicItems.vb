@@ -262,18 +262,18 @@ Module NonMusicItems
         Dim validMessages = GetValidMessages(category, zone, playTime)
         ' LINQ Order By is stable, so messages with equal LastPlay keep the row order from the
         ' database, and First is the oldest-played.
-        Dim lastPlay = From Candidate In validMessages
+        Dim byLastPlay = From Candidate In validMessages
                        Order By Candidate.LastPlay
                        Select Candidate
-        If lastPlay.Count > 0 Then
+        If byLastPlay.Count > 0 Then
             Dim pick As New CommercialMessageHistory
-            pick.Id = lastPlay.First.ID
+            pick.Id = byLastPlay.First.ID
             pick.PlayDate = Now()
             pick.Zone = zone
             ' The pick is cached with the current time, so GetMessageHistory returns it as the
             ' newest play for this zone until it is purged.
             TempHistoryCache.Add(pick)
-            Return lastPlay.First.ID
+            Return byLastPlay.First.ID
         End If
         Return Guid.Empty
     End Function
@@ -339,10 +339,10 @@ Module NonMusicItems
                     Un4seen.Bass.Utils.DetectCuePoints(IO.Path.Combine(My.Settings.updateBaseDirectory, message.AudioFilename), 5,
                                         cueMarkerStart, cueMarkerMix, My.Settings.studioIntroDB, My.Settings.studioOutroDB, 2)
                     Dim levelReference As Double = 1.0
-                    Dim fullLevel As Double = 1.0
+                    Dim peakLevel As Double = 1.0
                     ' The gain is measured only between the two cue points found above, not over
                     ' the whole file.
-                    levelReference = Un4seen.Bass.Utils.GetNormalizationGain(IO.Path.Combine(My.Settings.updateBaseDirectory, message.AudioFilename), 5, cueMarkerStart, cueMarkerMix, fullLevel)
+                    levelReference = Un4seen.Bass.Utils.GetNormalizationGain(IO.Path.Combine(My.Settings.updateBaseDirectory, message.AudioFilename), 5, cueMarkerStart, cueMarkerMix, peakLevel)
                     Using cm As New SqlClient.SqlCommand("Upsert_Message_API", cn)
                         cm.CommandType = CommandType.StoredProcedure
                         cm.Parameters.AddWithValue("@fk_message_categories_Id", importCategory)
