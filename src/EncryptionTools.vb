@@ -10,13 +10,13 @@ Module EncryptionTools
     ''' Returns Nothing for a missing file. The caller must dispose the returned stream.
     ''' </summary>
     Function OpenFileStream(filename As String) As Stream
-        If File.Exists(filename) = False Then
+        If Not File.Exists(filename) Then
             Return Nothing
         End If
 
         ' EncryptionType 0 means plain files. Any other value reads through XtsStream with the key
         ' from RetrieveSecretKey.
-        If [My].Settings.EncryptionType = AudioEncryptionType.None Then
+        If My.Settings.EncryptionType = AudioEncryptionType.None Then
             Return New FileStream(filename, FileMode.Open, FileAccess.Read)
         Else
             Dim unencrypted As FileStream

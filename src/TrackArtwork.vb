@@ -9,7 +9,7 @@ Module TrackArtwork
     ''' </summary>
     Function LoadAndDisplayTrackGraphic(ByVal Filename As String, ByVal Encrypted As Boolean) As Bitmap
 
-        If File.Exists(Filename) = False Then Return Nothing
+        If Not File.Exists(Filename) Then Return Nothing
 
         'When Encryption is enabled, the files being played are temporary copies
         'These files are encrypted using a non-temporary key. As TAGLIB doesn't know
@@ -25,7 +25,7 @@ Module TrackArtwork
         Dim mimeType As String = "taglib/" & Path.GetExtension(Filename).TrimStart("."c).ToLower()
         Dim DecryptFilename As String = System.IO.Path.GetTempFileName()
         Try
-            If Encrypted = True Then
+            If Encrypted Then
                 System.IO.File.Copy(Filename, DecryptFilename, True)
                 AudioEncryption.EncryptFile(DecryptFilename)
                 Filename = DecryptFilename
@@ -42,8 +42,7 @@ Module TrackArtwork
                 ' the bitmap's whole life.
                 For Each picture In tagFile.Tag.Pictures
                     Dim pictureStream As New MemoryStream(picture.Data.Data)
-                    Dim bmp As New Bitmap(pictureStream)
-                    Return bmp
+                    Return New Bitmap(pictureStream)
                 Next
             End If
 
