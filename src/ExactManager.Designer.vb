@@ -28,8 +28,8 @@ Partial Class ExactManager
         Me.IGrid1DefaultColHdrStyle = New TenTec.Windows.iGridLib.iGColHdrStyle(True)
         Me.IGrid1RowTextColCellStyle = New TenTec.Windows.iGridLib.iGCellStyle(True)
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
-        Me.ToolStripButtonNewUpdate = New System.Windows.Forms.ToolStripButton()
-        Me.ToolStripButtonDeleteupdate = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripButtonNewTime = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripButtonDeleteTime = New System.Windows.Forms.ToolStripButton()
         CType(Me.IGridTimes, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ToolStrip1.SuspendLayout()
         Me.SuspendLayout()
@@ -48,30 +48,30 @@ Partial Class ExactManager
         '
         Me.ToolStrip1.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStrip1.ImageScalingSize = New System.Drawing.Size(24, 24)
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonNewUpdate, Me.ToolStripButtonDeleteupdate})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonNewTime, Me.ToolStripButtonDeleteTime})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(570, 31)
         Me.ToolStrip1.TabIndex = 16
         Me.ToolStrip1.Text = "ToolStrip1"
         '
-        'ToolStripButtonNewUpdate
+        'ToolStripButtonNewTime
         '
-        Me.ToolStripButtonNewUpdate.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButtonNewUpdate.Image = My.Resources.Resources.PlusButton
-        Me.ToolStripButtonNewUpdate.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButtonNewUpdate.Name = "ToolStripButtonNewUpdate"
-        Me.ToolStripButtonNewUpdate.Size = New System.Drawing.Size(28, 28)
-        Me.ToolStripButtonNewUpdate.Text = "Add new mixin"
+        Me.ToolStripButtonNewTime.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.ToolStripButtonNewTime.Image = My.Resources.Resources.PlusButton
+        Me.ToolStripButtonNewTime.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ToolStripButtonNewTime.Name = "ToolStripButtonNewTime"
+        Me.ToolStripButtonNewTime.Size = New System.Drawing.Size(28, 28)
+        Me.ToolStripButtonNewTime.Text = "Add new mixin"
         '
-        'ToolStripButtonDeleteupdate
+        'ToolStripButtonDeleteTime
         '
-        Me.ToolStripButtonDeleteupdate.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButtonDeleteupdate.Image = My.Resources.Resources.DeleteCrossIcon
-        Me.ToolStripButtonDeleteupdate.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButtonDeleteupdate.Name = "ToolStripButtonDeleteupdate"
-        Me.ToolStripButtonDeleteupdate.Size = New System.Drawing.Size(28, 28)
-        Me.ToolStripButtonDeleteupdate.Text = "Remove mixin"
+        Me.ToolStripButtonDeleteTime.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.ToolStripButtonDeleteTime.Image = My.Resources.Resources.DeleteCrossIcon
+        Me.ToolStripButtonDeleteTime.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ToolStripButtonDeleteTime.Name = "ToolStripButtonDeleteTime"
+        Me.ToolStripButtonDeleteTime.Size = New System.Drawing.Size(28, 28)
+        Me.ToolStripButtonDeleteTime.Text = "Remove mixin"
         '
         'ExactManager
         '
@@ -96,6 +96,6 @@ Partial Class ExactManager
     Friend WithEvents IGrid1DefaultColHdrStyle As TenTec.Windows.iGridLib.iGColHdrStyle
     Friend WithEvents IGrid1RowTextColCellStyle As TenTec.Windows.iGridLib.iGCellStyle
     Friend WithEvents ToolStrip1 As ToolStrip
-    Friend WithEvents ToolStripButtonNewUpdate As ToolStripButton
-    Friend WithEvents ToolStripButtonDeleteupdate As ToolStripButton
+    Friend WithEvents ToolStripButtonNewTime As ToolStripButton
+    Friend WithEvents ToolStripButtonDeleteTime As ToolStripButton
 End Class

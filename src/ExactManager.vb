@@ -163,7 +163,7 @@ Public Class ExactManager
         End With
     End Sub
 
-    Private Sub ToolStripButtonNewUpdate_Click(sender As Object, e As EventArgs) Handles ToolStripButtonNewUpdate.Click
+    Private Sub ToolStripButtonNewTime_Click(sender As Object, e As EventArgs) Handles ToolStripButtonNewTime.Click
         'Add new row
         IGridTimes.Rows.Add()
         ' Guid.Empty marks a row that has not been saved yet. AfterCommitEdit inserts such a row
@@ -306,7 +306,7 @@ Public Class ExactManager
     Private Sub ExactManager_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     End Sub
 
-    Private Sub ToolStripButtonDeleteupdate_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDeleteupdate.Click
+    Private Sub ToolStripButtonDeleteTime_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDeleteTime.Click
         RemoveTimes()
     End Sub
 

@@ -665,7 +665,7 @@ Public Class ContentTests
         Using manager As New ExactManager
             manager.Show()
             Pump(100)
-            manager.ToolStripButtonNewUpdate.PerformClick()
+            manager.ToolStripButtonNewTime.PerformClick()
             Dim r As Integer = manager.IGridTimes.Rows.Count - 1
             ' Zone and day are chosen from the drop-down lists, the time typed; the row is saved
             ' once its name is committed.
@@ -689,7 +689,7 @@ Public Class ContentTests
         Using manager As New ExactManager
             manager.Show()
             Pump(100)
-            manager.ToolStripButtonNewUpdate.PerformClick()
+            manager.ToolStripButtonNewTime.PerformClick()
             Dim r As Integer = manager.IGridTimes.Rows.Count - 1
             manager.IGridTimes.Cells(r, "fk_zone_id").Value = zoneId
             manager.IGridTimes.Cells(r, "day_of_week").Value = CInt(Today.DayOfWeek)
