@@ -344,7 +344,7 @@ Public Class WheelDesigner
     ''' </summary>
     Private Sub IGrid1_AfterCommitEdit(sender As Object, e As iGAfterCommitEditEventArgs) Handles IGrid1.AfterCommitEdit
         If IGrid1.Cols(e.ColIndex).Key <> "fk_message_categories_id" Then Exit Sub
-        If IGrid1.Rows(e.RowIndex).Cells("fk_message_categories_id").Value.Equals(DBNull.Value) = True Then
+        If IGrid1.Rows(e.RowIndex).Cells("fk_message_categories_id").Value.Equals(DBNull.Value) Then
             IGrid1.Rows(e.RowIndex).CellStyle.BackColor = Color.White
             IGrid1.Rows(e.RowIndex).Cells("fk_Channel_id").Enabled = iGBool.False
             IGrid1.Rows(e.RowIndex).Cells("ConditionOperator").Enabled = iGBool.True
@@ -373,7 +373,7 @@ Public Class WheelDesigner
     ''' their stored values.
     ''' </summary>
     Private Sub IGrid1_FillWithDataRowAdded(sender As Object, e As iGFillWithDataRowAddedEventArgs) Handles IGrid1.FillWithDataRowAdded
-        If IGrid1.Rows(e.RowIndex).Cells("fk_message_categories_id").Value.Equals(DBNull.Value) = True Then
+        If IGrid1.Rows(e.RowIndex).Cells("fk_message_categories_id").Value.Equals(DBNull.Value) Then
             IGrid1.Rows(e.RowIndex).CellStyle.BackColor = Color.White
             IGrid1.Rows(e.RowIndex).Cells("fk_Channel_id").Enabled = iGBool.False
             IGrid1.Rows(e.RowIndex).Cells("ConditionOperator").Enabled = iGBool.True

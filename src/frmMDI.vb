@@ -434,7 +434,7 @@ Public Class frmMDI
         End If
 
         If time_span.Minutes = 0 Then
-            If whole_seconds = True Then
+            If whole_seconds Then
                 If time_span.Seconds > 0 Then
                     result &= ", " & time_span.Seconds.ToString & " " & My.Resources.Languages.frmMDI_FormatTimeSpan_seconds
                 End If

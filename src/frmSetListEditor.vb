@@ -37,7 +37,7 @@ Public Class frmSetListEditor
 
     Private Sub LoadChannels()
         Using myConnection As New SqlConnection
-            If DatabaseConnection.Open_Database_Connection(myConnection) = True Then
+            If DatabaseConnection.Open_Database_Connection(myConnection) Then
                 ' The all-zero ID row is left out, so it can never be selected, renamed or deleted
                 ' from this screen. Column order Id, Name must match the grid's ID and Name
                 ' columns.
@@ -106,7 +106,7 @@ Public Class frmSetListEditor
 
         Using myConnection As New SqlConnection
 
-            If DatabaseConnection.Open_Database_Connection(myConnection) = True Then
+            If DatabaseConnection.Open_Database_Connection(myConnection) Then
 
                 Using sqlCmd As New SqlCommand("SELECT songs.ID, songs.Title, songs.Artist1, songs.Artist2, songs.Artist3 FROM songs 
                         JOIN channel_songs ON songs.ID = channel_songs.fk_song_id WHERE fk_channel_id = @id 

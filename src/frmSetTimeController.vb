@@ -213,7 +213,7 @@ Public Class frmSetTimeController
 
     Private Sub frmSetTimeController_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyClass.FormClosing
         ' Answering No closes the form and discards the edits. Closing is never cancelled.
-        If (RequiresSave = True) Then
+        If RequiresSave Then
             Dim response = MsgBox("Save changes to schedule?", vbYesNo + vbQuestion, "Save?")
             If (response = vbYes) Then
                 saveGrid()

@@ -67,7 +67,7 @@ Public Class frmSettings
 
         Using dbConnection = New SqlConnection
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 Dim dAdapter As New SqlDataAdapter(sSQL, dbConnection)
                 dAdapter.Fill(dSet)
@@ -121,8 +121,8 @@ Public Class frmSettings
 
         ' If the device cannot be selected, it is initialised here and freed at the end. A device
         ' that could be selected is used as it is and stays initialised.
-        If BassAsio.BASS_ASIO_SetDevice(device) = False Then
-            If BassAsio.BASS_ASIO_Init(device, BASSASIOInit.BASS_ASIO_THREAD) = True Then
+        If Not BassAsio.BASS_ASIO_SetDevice(device) Then
+            If BassAsio.BASS_ASIO_Init(device, BASSASIOInit.BASS_ASIO_THREAD) Then
                 bInit = True
             Else
                 ' If initialisation fails, the speaker list is left empty.
@@ -134,9 +134,9 @@ Public Class frmSettings
 
         Dim _Channel As BASS_ASIO_CHANNELINFO
 
-        If IsNothing(info) = False Then
+        If Not IsNothing(info) Then
 
-            If mono = False Then
+            If Not mono Then
 
                 Dim outputCount = 1
 
@@ -170,7 +170,7 @@ Public Class frmSettings
 
         ' Only a device initialised by this method is freed, so one that was already open stays
         ' open.
-        If bInit = True Then
+        If bInit Then
             BassAsio.BASS_ASIO_Free()
         End If
 
@@ -200,7 +200,7 @@ Public Class frmSettings
 
                     ' Only enabled output devices are listed. The same items go to the zone device
                     ' list and to the editor device list used by IGrid1.
-                    If info.IsEnabled = True Then
+                    If info.IsEnabled Then
                         comboDevices.Items.Add(a, $"Device [{a}] / {info.name}")
                         comboWDMDevices.Items.Add(a, $"Device [{a}] / {info.name}")
                     End If
@@ -224,7 +224,7 @@ Public Class frmSettings
 
         Using dbConnection = New SqlConnection
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 Using dbCommand = New SqlCommand("SELECT * FROM updateConfig
                             ORDER BY Name ASC", dbConnection)
@@ -829,7 +829,7 @@ Public Class frmSettings
 
         Using dbConnection = New SqlConnection
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 Dim sSQL As String = "SELECT ID, Name FROM channel"
 
@@ -914,7 +914,7 @@ Public Class frmSettings
 
             BassVst.BASS_VST_GetInfo(vstHandle, _vstInfo)
 
-            If _vstInfo.hasEditor = True Then
+            If _vstInfo.hasEditor Then
 
                 Using form = New Form()
 
@@ -1042,7 +1042,7 @@ Public Class frmSettings
 
             Using dbConnection = New SqlConnection
 
-                If Open_Database_Connection(dbConnection) = True Then
+                If Open_Database_Connection(dbConnection) Then
 
                     Using dbCommand = New SqlCommand("SELECT ID, Name FROM zones 
                             WHERE fk_machine_id = (SELECT TOP 1 ID FROM machines WHERE [name] = @Name)
@@ -1106,7 +1106,7 @@ Public Class frmSettings
                     Zones.Save_Zone_Settings(z)
 
                     ' Move on to the next output channel
-                    If audioType = True Then
+                    If audioType Then
                         ' A mono zone uses one ASIO channel and a stereo zone uses a pair, so each
                         ' following zone starts on the next free channel. Stereo from Flags 0
                         ' gives 0, 2, 4; mono from 0 gives 0, 1, 2. These values match the item
@@ -1206,19 +1206,19 @@ Public Class frmSettings
                 ' Same rule as in Load_ASIO_Speakers: the device is initialised only for the
                 ' control panel and freed afterwards. bInit is set before Init, so a failed Init
                 ' exits without calling Free.
-                If BassAsio.BASS_ASIO_SetDevice(device) = False Then
+                If Not BassAsio.BASS_ASIO_SetDevice(device) Then
                     bInit = True
-                    If BassAsio.BASS_ASIO_Init(device, BASSASIOInit.BASS_ASIO_THREAD) = False Then
+                    If Not BassAsio.BASS_ASIO_Init(device, BASSASIOInit.BASS_ASIO_THREAD) Then
                         MsgBox("Unable to Initialize the output device, cannot open the settings", vbExclamation, "Soundcard not available")
                         Exit Sub
                     End If
                 End If
 
-                If BassAsio.BASS_ASIO_ControlPanel() = False Then
+                If Not BassAsio.BASS_ASIO_ControlPanel() Then
                     MsgBox($"Unable to load the settings dialog for this device: {Bass.BASS_ErrorGetCode}", vbInformation, "Unable to show settings")
                 End If
 
-                If bInit = True Then
+                If bInit Then
                     BassAsio.BASS_ASIO_Free()
                 End If
 
@@ -1280,7 +1280,7 @@ Public Class frmSettings
 
     Private Sub comboDevices_SelectedItemChanged(sender As Object, e As iGSelectedItemChangedEventArgs) Handles comboDevices.SelectedItemChanged
 
-        If IsNothing(e.SelectedItem) = False Then
+        If Not IsNothing(e.SelectedItem) Then
 
             If CurrentSoundcardType = PlayerSettings.SoundcardType.ASIO Then
                 ' The speaker list is rebuilt for the newly chosen device. The mono checkbox
@@ -1329,7 +1329,7 @@ Public Class frmSettings
 
         Using dbConnection = New SqlConnection
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 Using dbCommand = New SqlCommand("SELECT * FROM seasonal_mixins WHERE fk_zone_id = @id", dbConnection)
                     dbCommand.Parameters.AddWithValue("@id", zoneId)
@@ -1357,7 +1357,7 @@ Public Class frmSettings
             Dim dbConnection As New SqlConnection
             Dim sSQL As String
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 For Each row As iGRow In iGridMixins.SelectedRows
 
@@ -1455,7 +1455,7 @@ Public Class frmSettings
                     ' cells are therefore replaced with DBNull.Value so they are stored as SQL
                     ' NULL.
                     For Each p As SqlClient.SqlParameter In dbCommand.Parameters
-                        If Is_Null_Or_Nothing(p.Value) = True Then
+                        If Is_Null_Or_Nothing(p.Value) Then
                             p.Value = DBNull.Value
                         End If
                     Next
@@ -1515,7 +1515,7 @@ Public Class frmSettings
                 ' is accepted.
                 Dim myRegex As New Regex("^(0?[1-9]|1[0-2])(0?[1-9]|[12][0-9]|3[01])$")
 
-                If myRegex.IsMatch(e.NewText) = False Then
+                If Not myRegex.IsMatch(e.NewText) Then
                     MsgBox("Invalid date format (mmdd)", vbInformation)
                     e.Result = iGEditResult.Reject
                     Exit Sub
@@ -1525,7 +1525,7 @@ Public Class frmSettings
 
                 Dim myRegex As New Regex("^(0?[1-9]|1[0-2])(0?[1-9]|[12][0-9]|3[01])$")
 
-                If myRegex.IsMatch(e.NewText) = False Then
+                If Not myRegex.IsMatch(e.NewText) Then
                     MsgBox("Invalid date format (mmdd)", vbInformation)
                     e.Result = iGEditResult.Reject
                     Exit Sub
@@ -1589,7 +1589,7 @@ Public Class frmSettings
                 editorBounds.Offset(iGridMixins.Location)
                 UltraDateTimeEditor.Bounds = editorBounds
 
-                If Is_Null_Or_Nothing(fCell.Value) = False Then
+                If Not Is_Null_Or_Nothing(fCell.Value) Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
                 Else
                     ' An empty cell starts the picker at the current time.
@@ -1631,7 +1631,7 @@ Public Class frmSettings
                 editorBounds.Offset(iGridMixins.Location)
                 UltraDateTimeEditor.Bounds = editorBounds
 
-                If Is_Null_Or_Nothing(fCell.Value) = False Then
+                If Not Is_Null_Or_Nothing(fCell.Value) Then
                     UltraDateTimeEditor.Value = CDate(fCell.Value)
                 Else
                     UltraDateTimeEditor.Value = Now()
@@ -1665,18 +1665,18 @@ Public Class frmSettings
 
         ' Leave can fire when the editor is already hidden. The Visible check makes sure a value
         ' is written at most once per edit.
-        If UltraDateTimeEditor.Visible = True Then
+        If UltraDateTimeEditor.Visible Then
 
             UltraDateTimeEditor.Visible = False
 
-            If fAccept = True Then
+            If fAccept Then
 
                 ' The overlay editor bypasses the grid's own edit cycle. That is why the value is
                 ' copied in here and the commit handler is called at the end of this method.
                 fCell.Value = UltraDateTimeEditor.Value
 
                 ' Update the month/day column
-                If IsNothing(fCell.Value) = False Then
+                If Not IsNothing(fCell.Value) Then
 
                     Try
 
@@ -1845,7 +1845,7 @@ Public Class frmSettings
 
                 ' An invalid expression is not rejected. It is committed and saved, and only the
                 ' cell colour shows that it is invalid.
-                If Quartz.CronExpression.IsValidExpression(e.NewValue.ToString) = True Then
+                If Quartz.CronExpression.IsValidExpression(e.NewValue.ToString) Then
                     ' English is a display-only column. It is not written by the INSERT or UPDATE
                     ' and is rebuilt from Expression whenever it is set or loaded.
                     IGridUpdateSchedule.Cells(e.RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(e.NewValue.ToString)
@@ -1893,7 +1893,7 @@ Public Class frmSettings
                     ' Empty cells become DBNull.Value so they are stored as NULL rather than sent
                     ' as a missing parameter.
                     For Each p As SqlClient.SqlParameter In dbCommand.Parameters
-                        If Is_Null_Or_Nothing(p.Value) = True Then
+                        If Is_Null_Or_Nothing(p.Value) Then
                             p.Value = DBNull.Value
                         End If
                     Next
@@ -1924,7 +1924,7 @@ Public Class frmSettings
             Dim dbConnection As New SqlConnection
             Dim sSQL As String
 
-            If Open_Database_Connection(dbConnection) = True Then
+            If Open_Database_Connection(dbConnection) Then
 
                 For Each row As iGRow In IGridUpdateSchedule.SelectedRows
 
@@ -1980,11 +1980,11 @@ Public Class frmSettings
         ' and colour as edited ones. A NULL expression gets neither.
         Dim scheduleIndex As Integer = e.DataReader.GetOrdinal("Expression")
 
-        If e.DataReader.IsDBNull(scheduleIndex) = False Then
+        If Not e.DataReader.IsDBNull(scheduleIndex) Then
 
             Dim scheduleExpression = e.DataReader.GetString(scheduleIndex)
 
-            If Quartz.CronExpression.IsValidExpression(scheduleExpression) = True Then
+            If Quartz.CronExpression.IsValidExpression(scheduleExpression) Then
                 IGridUpdateSchedule.Cells(e.RowIndex, "English").Value = CronExpressionDescriptor.ExpressionDescriptor.GetDescription(scheduleExpression)
                 IGridUpdateSchedule.Cells(e.RowIndex, "Expression").BackColor = Color.Green
             Else
@@ -2131,7 +2131,7 @@ Public Class frmSettings
                     ' Empty cells become DBNull.Value so they are stored as NULL rather than sent
                     ' as a missing parameter.
                     For Each p As SqlClient.SqlParameter In dbCommand.Parameters
-                        If Is_Null_Or_Nothing(p.Value) = True Then
+                        If Is_Null_Or_Nothing(p.Value) Then
                             p.Value = DBNull.Value
                         End If
                     Next
