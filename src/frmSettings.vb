@@ -1082,7 +1082,7 @@ Public Class frmSettings
                 Dim soundDevice = mSettings.Endpoint_Device
                 Dim soundType = mSettings.Endpoint_Type
                 Dim soundFlags = mSettings.Flags
-                Dim audioType = mSettings.Mono
+                Dim isMono = mSettings.Mono
                 Dim targetDb = mSettings.Music_TargetDB
                 Dim agcAgression = mSettings.AGC_Aggression
 
@@ -1096,7 +1096,7 @@ Public Class frmSettings
 
                         .Endpoint_Device = soundDevice
                         .Endpoint_Type = soundType
-                        .Mono = audioType
+                        .Mono = isMono
                         .Flags = soundFlags
                         .Music_TargetDB = targetDb
                         .AGC_Aggression = agcAgression
@@ -1106,7 +1106,7 @@ Public Class frmSettings
                     Zones.Save_Zone_Settings(z)
 
                     ' Move on to the next output channel
-                    If audioType Then
+                    If isMono Then
                         ' A mono zone uses one ASIO channel and a stereo zone uses a pair, so each
                         ' following zone starts on the next free channel. Stereo from Flags 0
                         ' gives 0, 2, 4; mono from 0 gives 0, 1, 2. These values match the item
