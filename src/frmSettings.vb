@@ -1756,11 +1756,11 @@ Public Class frmSettings
         comboAGCType.Items.Add(4, "Very Hard")
 
         ' Byte values match the Convert.ToByte used in saveSettings.
-        outputDriver.Items.Add(CType(PlayerSettings.OutputDriver.Windows, [Byte]), "Windows")
-        outputDriver.Items.Add(CType(PlayerSettings.OutputDriver.ASIO, [Byte]), "ASIO")
+        outputDriver.Items.Add(CType(PlayerSettings.OutputDriver.Windows, Byte), "Windows")
+        outputDriver.Items.Add(CType(PlayerSettings.OutputDriver.ASIO, Byte), "ASIO")
 
-        comboEncryptionMethod.Items.Add(CType(PlayerSettings.EncryptionMethod.Legacy_Windows, [Byte]), "Legacy")
-        comboEncryptionMethod.Items.Add(CType(PlayerSettings.EncryptionMethod.Current, [Byte]), "Current")
+        comboEncryptionMethod.Items.Add(CType(PlayerSettings.EncryptionMethod.Legacy_Windows, Byte), "Legacy")
+        comboEncryptionMethod.Items.Add(CType(PlayerSettings.EncryptionMethod.Current, Byte), "Current")
 
         ' The "Windows" label here stands for the WASAPI soundcard type.
         comboSoundcardTypes.Items.Add(CInt(PlayerSettings.SoundcardType.WASAPI), "Windows")
