@@ -36,7 +36,7 @@ Public Class frmSetTimeController
                         sqlCommand.Parameters.Add(New SqlParameter("@fk_wheel_id", SqlDbType.UniqueIdentifier))
                         For Each aRow As iGRow In IGrid1.Rows
                             If Not (aRow.Cells("ID").Value Is Nothing) Then
-                                ' The day is read from AuxValue because loadZones replaces the
+                                ' The day is read from AuxValue because loadSchedule replaces the
                                 ' cell's Value with a label such as "(3) Wednesday", which is not
                                 ' an integer.
                                 sqlCommand.Parameters("@dow").Value = aRow.Cells("dow").AuxValue
@@ -165,7 +165,7 @@ Public Class frmSetTimeController
         End Using
     End Sub
 
-    Private Sub loadZones()
+    Private Sub loadSchedule()
         _logger.Info("Loading schedule to grid")
         Dim openConnection As New SqlClient.SqlConnection
         If (Open_Database_Connection(openConnection)) Then
@@ -226,7 +226,7 @@ Public Class frmSetTimeController
         LoadChannelList()
         openWheelList()
         setupGrid()
-        loadZones()
+        loadSchedule()
     End Sub
 
     Private Sub DeleteScheduleItem()
@@ -280,7 +280,7 @@ Public Class frmSetTimeController
     End Sub
 
     Private Sub IGrid1_CellClick(sender As Object, e As iGCellClickEventArgs) Handles IGrid1.CellClick
-        ' Delete is enabled only for rows that loadZones gave a day number of 1 or more.
+        ' Delete is enabled only for rows that loadSchedule gave a day number of 1 or more.
         If IGrid1.Cells(e.RowIndex, "dow").AuxValue >= 1 Then
             ToolStripButtonDelete.Enabled = True
         Else
@@ -295,7 +295,7 @@ Public Class frmSetTimeController
         Dim f As New frmNewScheduleItem
         f.ShowDialog()
         ' Reloads so that an item added in the dialog appears, relabelled and grouped.
-        loadZones()
+        loadSchedule()
     End Sub
 
     Private Sub ToolStripButtonDelete_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDelete.Click
@@ -311,7 +311,7 @@ Public Class frmSetTimeController
 
         Dim f As New DialogCopyDay
         f.ShowDialog()
-        loadZones()
+        loadSchedule()
 
     End Sub
 End Class
