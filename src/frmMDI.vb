@@ -596,9 +596,9 @@ Public Class frmMDI
     End Sub
 
     Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
-        Dim AudioForm As New MessageLibrary
-        AudioForm.MdiParent = Me
-        AudioForm.Show()
+        Dim MessageForm As New MessageLibrary
+        MessageForm.MdiParent = Me
+        MessageForm.Show()
     End Sub
 
     ''' <summary>
