@@ -556,8 +556,7 @@ Public Class frmMDI
     ''' the tracked reference.
     ''' </summary>
     Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
-        Dim _frmOverride As New frmOverridePlayer
-        _frmActiveOverride = _frmOverride
+        _frmActiveOverride = New frmOverridePlayer
         AddHandler _frmActiveOverride.FormClosed, AddressOf OverrideFormClosed
         _frmActiveOverride.Show()
     End Sub

@@ -83,15 +83,9 @@ Public Class frmSetTimeController
         _logger.Info("Setting up schedule grid")
 
         With IGrid1
-            Dim idCol As iGCol
-            idCol = .Cols.Add("Id", "Id")
-            idCol.Visible = False
-            Dim FriendlyNameCol As iGCol
-            FriendlyNameCol = .Cols.Add("FriendlyName", "Zone")
-            FriendlyNameCol.Visible = False
-            Dim playerCol As iGCol
-            playerCol = .Cols.Add("player", "Zone")
-            playerCol.Visible = False
+            .Cols.Add("Id", "Id").Visible = False
+            .Cols.Add("FriendlyName", "Zone").Visible = False
+            .Cols.Add("player", "Zone").Visible = False
 
             With .Cols.Add("dow", "Day", 60)
             End With

@@ -245,9 +245,7 @@ Public Class frmSettings
 
     Private Sub SetupImportGrid()
 
-        Dim importGrid As iGrid = IGridImportFolders
-
-        With importGrid
+        With IGridImportFolders
 
             .Cols.Add("id", "id").Visible = False
 
@@ -278,9 +276,7 @@ Public Class frmSettings
 
         End With
 
-        Dim updateConfigGrid As iGrid = IGridUpdateSchedule
-
-        With updateConfigGrid
+        With IGridUpdateSchedule
 
             .Cols.Add("id", "id").Visible = False
 
