@@ -27,10 +27,10 @@ Public Class ExactManager
     End Sub
 
     Private Sub LoadZoneCombo()
-        Using s As New SqlConnection
-            If Open_Database_Connection(s) Then
+        Using connection As New SqlConnection
+            If Open_Database_Connection(connection) Then
                 Using cmd As New SqlCommand("SELECT ID, Name FROM zones 
-                            ORDER BY zones.zone_number ASC", s)
+                            ORDER BY zones.zone_number ASC", connection)
                     Try
                         _zoneCombo.FillWithData(cmd, "ID", "Name")
                     Catch ex As Exception
@@ -41,10 +41,10 @@ Public Class ExactManager
     End Sub
 
     Private Sub LoadMessageCategoryCombo()
-        Using s As New SqlConnection
-            If Open_Database_Connection(s) Then
+        Using connection As New SqlConnection
+            If Open_Database_Connection(connection) Then
                 Using cmd As New SqlCommand("SELECT Id, Name FROM message_categories 
-                            ORDER BY Name ASC", s)
+                            ORDER BY Name ASC", connection)
                     Try
                         _categoryCombo.FillWithData(cmd, "Id", "Name")
                     Catch ex As Exception
@@ -58,10 +58,10 @@ Public Class ExactManager
     End Sub
 
     Private Sub LoadMessagesCombo()
-        Using s As New SqlConnection
-            If Open_Database_Connection(s) Then
+        Using connection As New SqlConnection
+            If Open_Database_Connection(connection) Then
                 Using cmd As New SqlCommand("SELECT Id, Title FROM messages 
-                            ORDER BY Title ASC", s)
+                            ORDER BY Title ASC", connection)
                     Try
                         _messageCombo.FillWithData(cmd, "Id", "Title")
                     Catch ex As Exception
@@ -78,9 +78,9 @@ Public Class ExactManager
         ' Rows are shown in order of time of day.
         Const sql As String = "SELECT * FROM exact_timed_events ORDER BY event_time ASC"
 
-        Using s As New SqlConnection
-            If Open_Database_Connection(s) Then
-                Using cmd As New SqlCommand(sql, s)
+        Using connection As New SqlConnection
+            If Open_Database_Connection(connection) Then
+                Using cmd As New SqlCommand(sql, connection)
                     IGridTimes.FillWithData(cmd, True)
                 End Using
             End If
@@ -255,9 +255,9 @@ Public Class ExactManager
                         WHERE id=@id"
         End If
 
-        Using s As New SqlConnection
-            If Open_Database_Connection(s) Then
-                Using cmd As New SqlCommand(sql, s)
+        Using connection As New SqlConnection
+            If Open_Database_Connection(connection) Then
+                Using cmd As New SqlCommand(sql, connection)
                     cmd.Parameters.AddWithValue("@name", IGridTimes.Cells(e.RowIndex, "name").Value)
                     cmd.Parameters.AddWithValue("@event_time", IGridTimes.Cells(e.RowIndex, "event_time").Value)
                     cmd.Parameters.AddWithValue("@fk_zone_id", IGridTimes.Cells(e.RowIndex, "fk_zone_id").Value)
