@@ -669,12 +669,12 @@ Public Class frmMDI
         ' An unknown user and a wrong password show the same message. On failure the current user
         ' is not changed.
         If _frm.DialogResult = Windows.Forms.DialogResult.OK Then
-            Dim _logging As User = LoadUser.GetUser(_frm.UserName)
-            If Not _logging Is Nothing Then
-                If Not _logging.ValidateUser(_frm.Password) Then
+            Dim _loginUser As User = LoadUser.GetUser(_frm.UserName)
+            If Not _loginUser Is Nothing Then
+                If Not _loginUser.ValidateUser(_frm.Password) Then
                     MessageBox.Show("Unable to login using details provided, try again", "Invalid user login", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
-                    Current.CurrentUser = _logging
+                    Current.CurrentUser = _loginUser
                     MapEnabledBySecurity()
                 End If
 
