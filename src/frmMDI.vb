@@ -434,7 +434,7 @@ Public Class frmMDI
         End If
 
         If time_span.Minutes = 0 Then
-            If whole_seconds = True Then
+            If whole_seconds Then
                 If time_span.Seconds > 0 Then
                     result &= ", " & time_span.Seconds.ToString & " " & My.Resources.Languages.frmMDI_FormatTimeSpan_seconds
                 End If
@@ -556,8 +556,7 @@ Public Class frmMDI
     ''' the tracked reference.
     ''' </summary>
     Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
-        Dim _frmOverride As New frmOverridePlayer
-        _frmActiveOverride = _frmOverride
+        _frmActiveOverride = New frmOverridePlayer
         AddHandler _frmActiveOverride.FormClosed, AddressOf OverrideFormClosed
         _frmActiveOverride.Show()
     End Sub
@@ -596,9 +595,9 @@ Public Class frmMDI
     End Sub
 
     Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
-        Dim AudioForm As New MessageLibrary
-        AudioForm.MdiParent = Me
-        AudioForm.Show()
+        Dim MessageForm As New MessageLibrary
+        MessageForm.MdiParent = Me
+        MessageForm.Show()
     End Sub
 
     ''' <summary>
@@ -670,12 +669,12 @@ Public Class frmMDI
         ' An unknown user and a wrong password show the same message. On failure the current user
         ' is not changed.
         If _frm.DialogResult = Windows.Forms.DialogResult.OK Then
-            Dim _logging As User = LoadUser.GetUser(_frm.UserName)
-            If Not _logging Is Nothing Then
-                If Not _logging.ValidateUser(_frm.Password) Then
+            Dim _loginUser As User = LoadUser.GetUser(_frm.UserName)
+            If Not _loginUser Is Nothing Then
+                If Not _loginUser.ValidateUser(_frm.Password) Then
                     MessageBox.Show("Unable to login using details provided, try again", "Invalid user login", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
-                    Current.CurrentUser = _logging
+                    Current.CurrentUser = _loginUser
                     MapEnabledBySecurity()
                 End If
 

@@ -36,7 +36,7 @@ Public Class frmSetTimeController
                         sqlCommand.Parameters.Add(New SqlParameter("@fk_wheel_id", SqlDbType.UniqueIdentifier))
                         For Each aRow As iGRow In IGrid1.Rows
                             If Not (aRow.Cells("ID").Value Is Nothing) Then
-                                ' The day is read from AuxValue because loadZones replaces the
+                                ' The day is read from AuxValue because loadSchedule replaces the
                                 ' cell's Value with a label such as "(3) Wednesday", which is not
                                 ' an integer.
                                 sqlCommand.Parameters("@dow").Value = aRow.Cells("dow").AuxValue
@@ -83,15 +83,9 @@ Public Class frmSetTimeController
         _logger.Info("Setting up schedule grid")
 
         With IGrid1
-            Dim idCol As iGCol
-            idCol = .Cols.Add("Id", "Id")
-            idCol.Visible = False
-            Dim FriendlyNameCol As iGCol
-            FriendlyNameCol = .Cols.Add("FriendlyName", "Zone")
-            FriendlyNameCol.Visible = False
-            Dim playerCol As iGCol
-            playerCol = .Cols.Add("player", "Zone")
-            playerCol.Visible = False
+            .Cols.Add("Id", "Id").Visible = False
+            .Cols.Add("FriendlyName", "Zone").Visible = False
+            .Cols.Add("player", "Zone").Visible = False
 
             With .Cols.Add("dow", "Day", 60)
             End With
@@ -165,7 +159,7 @@ Public Class frmSetTimeController
         End Using
     End Sub
 
-    Private Sub loadZones()
+    Private Sub loadSchedule()
         _logger.Info("Loading schedule to grid")
         Dim openConnection As New SqlClient.SqlConnection
         If (Open_Database_Connection(openConnection)) Then
@@ -213,7 +207,7 @@ Public Class frmSetTimeController
 
     Private Sub frmSetTimeController_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyClass.FormClosing
         ' Answering No closes the form and discards the edits. Closing is never cancelled.
-        If (RequiresSave = True) Then
+        If RequiresSave Then
             Dim response = MsgBox("Save changes to schedule?", vbYesNo + vbQuestion, "Save?")
             If (response = vbYes) Then
                 saveGrid()
@@ -226,7 +220,7 @@ Public Class frmSetTimeController
         LoadChannelList()
         openWheelList()
         setupGrid()
-        loadZones()
+        loadSchedule()
     End Sub
 
     Private Sub DeleteScheduleItem()
@@ -280,7 +274,7 @@ Public Class frmSetTimeController
     End Sub
 
     Private Sub IGrid1_CellClick(sender As Object, e As iGCellClickEventArgs) Handles IGrid1.CellClick
-        ' Delete is enabled only for rows that loadZones gave a day number of 1 or more.
+        ' Delete is enabled only for rows that loadSchedule gave a day number of 1 or more.
         If IGrid1.Cells(e.RowIndex, "dow").AuxValue >= 1 Then
             ToolStripButtonDelete.Enabled = True
         Else
@@ -295,7 +289,7 @@ Public Class frmSetTimeController
         Dim f As New frmNewScheduleItem
         f.ShowDialog()
         ' Reloads so that an item added in the dialog appears, relabelled and grouped.
-        loadZones()
+        loadSchedule()
     End Sub
 
     Private Sub ToolStripButtonDelete_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDelete.Click
@@ -311,7 +305,7 @@ Public Class frmSetTimeController
 
         Dim f As New DialogCopyDay
         f.ShowDialog()
-        loadZones()
+        loadSchedule()
 
     End Sub
 End Class
