@@ -149,7 +149,7 @@ Module ASIO_Output
             _asionotifyproc = AddressOf ASIO_Notify
         End If
         If Not BassAsio.BASS_ASIO_SetNotify(_asionotifyproc, New IntPtr(device)) Then
-            Logger.Debug("Unable to set the ASIO Notification Callback for device {0}, error {1}", device, BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
+            Logger.Debug("Unable to set the ASIO Notification Callback for device {0}, error {1}", device, BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
         End If
 
         ' Set the ASIO checker variable so that other things have the chance of knowing that ASIO is used (this is checked in settings)

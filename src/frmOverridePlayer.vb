@@ -116,7 +116,7 @@ Public Class frmOverridePlayer
                             Me.UltraComboChannels.ValueMember = "Id"
                             Me.UltraComboChannels.SetDataBinding(overrideChannels.Tables(0), Nothing)
                         Catch ex As Exception
-                            _logger.[Error](ex)
+                            _logger.Error(ex)
                             Me.Close()
                         End Try
 
@@ -354,7 +354,7 @@ Public Class frmOverridePlayer
     Public Sub SliderSyncProc(handle As Integer, channel As Integer, data As Integer, user As Integer)
         If user <> -1 Then
             ' Individual player
-            If _peakLevelMeter IsNot Nothing Then _peakLevelMeter.[Stop]()
+            If _peakLevelMeter IsNot Nothing Then _peakLevelMeter.Stop()
 
             Try
                 Bass.BASS_ChannelStop(lOutputHandle(user))
@@ -588,7 +588,7 @@ Public Class frmOverridePlayer
                     .UpdateTime = 0.04F,
                     .CalcRMS = False
                     }
-                _peakLevelMeter.[Start]()
+                _peakLevelMeter.Start()
 
 
                 'Apply FX to output / mixer for this zone
@@ -604,7 +604,7 @@ Public Class frmOverridePlayer
 
                     Bass.BASS_FXSetParameters(volumeFx, volumeParameters)
                 Else
-                    _logger.Fatal("Unable to initiate gain control on override player with error {1}", CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
+                    _logger.Fatal("Unable to initiate gain control on override player with error {1}", CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
                 End If
 
                 ' setup the stream copies
@@ -619,8 +619,8 @@ Public Class frmOverridePlayer
                 ' Play the override
                 StartPlayback()
             Else
-                _logger.Debug("Could not create output mixer = {0}:{1}", Bass.BASS_ErrorGetCode(), CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
-                _logger.Info("Could not create output mixer :: " & CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
+                _logger.Debug("Could not create output mixer = {0}:{1}", Bass.BASS_ErrorGetCode(), CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
+                _logger.Info("Could not create output mixer :: " & CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
             End If
         Catch ex As Exception
             ' -1 marks a failed setup.
@@ -704,13 +704,13 @@ Public Class frmOverridePlayer
 
             ' Was the stream created OK?
             If lOutputHandle(lHandleID) = 0 Then
-                _logger.Error("Error creating audio handle, error= " & CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
+                _logger.Error("Error creating audio handle, error= " & CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
             End If
 
             If lOutputHandle(lHandleID) <> 0 Then
                 gainDSP(lHandleID).ChannelHandle = lOutputHandle(lHandleID)
                 gainDSP(lHandleID).Gain = songVolume
-                gainDSP(lHandleID).[Start]()
+                gainDSP(lHandleID).Start()
 
                 _logger.Debug("Starting audio file {0} with a DSP gain factor of {1} ", fileName, songVolume)
 
@@ -745,7 +745,7 @@ Public Class frmOverridePlayer
                     ColourGridRow(iPlaybackListIndex, Color.Red)
                     iPlaybackListIndex += 1
                 Else
-                    _logger.Info("Could not plugin mixer channel, error:: " & CommonAudioFunctions.BASS_GetErrorDescription(CInt(Bass.BASS_ErrorGetCode())))
+                    _logger.Info("Could not plugin mixer channel, error:: " & CommonAudioFunctions.BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
                 End If
             Else
                 ' Skip if there's a problem with the file
@@ -970,9 +970,7 @@ Public Class frmOverridePlayer
         End If
 
         ' Retrieve an index for the current mouse cursor coordinates
-        Dim iDstIndex As Integer = GetDstIndexFromPoint(IGrid1, myPoint.X, myPoint.Y)
-
-        fDstIndex = iDstIndex
+        fDstIndex = GetDstIndexFromPoint(IGrid1, myPoint.X, myPoint.Y)
 
         ' Indicate that we will copy
         e.Effect = DragDropEffects.Copy
