@@ -600,7 +600,7 @@ Partial Public Class ZonePlayer
 
         Dim iBytesRead = 0
         ' Allocated per call at the size BASS asks for; a read can fill less.
-        Dim MyByteArray(length - 1) As Byte
+        Dim data(length - 1) As Byte
 
         ' Check incoming file pointer if it is valid
         If _fs(user.ToInt32) Is Nothing Then
@@ -608,7 +608,7 @@ Partial Public Class ZonePlayer
         End If
 
         Try
-            iBytesRead = _fs(user.ToInt32).Read(MyByteArray, 0, length)
+            iBytesRead = _fs(user.ToInt32).Read(data, 0, length)
         Catch ex As ArgumentNullException
             _logger.Fatal(ex, "The byte array was null, unable to read")
             Return 0
@@ -631,16 +631,16 @@ Partial Public Class ZonePlayer
 
         ' When EncryptionType is 0, every bit is inverted (0x0F becomes 0xF0). NOT is its own
         ' inverse, so the same step encodes and decodes.
-        If My.Settings.EncryptionType = 0 Then
-            Dim ba As New BitArray(MyByteArray)
+        If My.Settings.EncryptionType = AudioEncryptionType.None Then
+            Dim ba As New BitArray(data)
             ba = ba.Not()
-            ba.CopyTo(MyByteArray, 0)
+            ba.CopyTo(data, 0)
         End If
 
         Try
             ' Only iBytesRead bytes are copied, so the unfilled tail of a short read never reaches
             ' BASS.
-            Marshal.Copy(MyByteArray, 0, buffer, iBytesRead)
+            Marshal.Copy(data, 0, buffer, iBytesRead)
             Return iBytesRead
         Catch ex As ArgumentOutOfRangeException
             _logger.Fatal(ex, "(Marshal.Copy) Argument is out of range, startIndex ({0}) or length ({1}) is negative", 0, iBytesRead)
