@@ -103,11 +103,11 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
-    Private Delegate Sub ProgressCallback1(maxValue As Double)
+    Private Delegate Sub ProgressMaximumCallback(maxValue As Double)
     Private Sub UpdateProgressBarMaximum(maxValue As Double)
         If ProgressBarAudio.InvokeRequired Then
             Try
-                Dim progressCB As New ProgressCallback1(AddressOf UpdateProgressBarMaximum)
+                Dim progressCB As New ProgressMaximumCallback(AddressOf UpdateProgressBarMaximum)
                 Invoke(progressCB, maxValue)
             Catch ex As Exception
 
@@ -377,31 +377,31 @@ Partial Public Class ZonePlayer
     Private Sub setupFxCompressor(AudioHandle As Integer, Threshold As Double)
         _logger.Debug("Zone {0} creating compressor DSP on handle {1} with a threshold of {2}", ZoneId, AudioHandle, Threshold)
 
-        Dim loDamp As Integer
+        Dim loCompressor As Integer
         Dim loVersion As Integer
 
         'Check version of ! BassFx
         loVersion = BassFx.BASS_FX_GetVersion
 
         'Set the effect, not that this can be done on a handle channel whether is be a decode, stream or what ever
-        loDamp = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_COMPRESSOR2, 9)
+        loCompressor = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_COMPRESSOR2, 9)
 
-        If loDamp <> 0 Then
-            Dim lDamp As New BASS_BFX_COMPRESSOR2
+        If loCompressor <> 0 Then
+            Dim lCompressor As New BASS_BFX_COMPRESSOR2
 
             'Setup the DSP with the parameters that Bass normally uses but calibrated to RMS to EBU compliance figures
-            lDamp.fThreshold = CSng(Threshold)
-            lDamp.fAttack = 5.0F
-            lDamp.fRelease = 400.0F
-            lDamp.fRatio = 5.0F
+            lCompressor.fThreshold = CSng(Threshold)
+            lCompressor.fAttack = 5.0F
+            lCompressor.fRelease = 400.0F
+            lCompressor.fRatio = 5.0F
             ' The make-up gain is derived from the threshold and ratio set above, so it must come
             ' after them.
-            lDamp.Calculate0dBGain()
-            _logger.Info("Compressor added with final gain of {0:00.0}dB", lDamp.fGain)
+            lCompressor.Calculate0dBGain()
+            _logger.Info("Compressor added with final gain of {0:00.0}dB", lCompressor.fGain)
 
 
             'Create the DSP 
-            Bass.BASS_FXSetParameters(loDamp, lDamp)
+            Bass.BASS_FXSetParameters(loCompressor, lCompressor)
         Else
             ' If the effect cannot be added, the item plays uncompressed. The error is only
             ' logged.

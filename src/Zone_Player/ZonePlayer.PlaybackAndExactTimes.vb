@@ -369,32 +369,32 @@ Partial Public Class ZonePlayer
                 ' not move.
                 If Not spoke.songID.Equals(Guid.Empty) Then
                     _logger.Info($"           song {spoke.songID} was scheduled in {spoke.Position}")
-                    Dim ds As song = DBRoutines.Select_Song(spoke.songID.Value)
+                    Dim songRecord As song = DBRoutines.Select_Song(spoke.songID.Value)
 
-                    If Not ds Is Nothing Then
-                        spoke.Artist1 = ds.Artist1
-                        spoke.Artist2 = ds.Artist2
-                        spoke.Artist3 = ds.Artist3
-                        spoke.Title = ds.Title
-                        spoke.AudioFilename = ds.AudioFilename
-                        spoke.CueMarkerMix = ds.CueMarkerMix
-                        spoke.CueMarkerStart = ds.CueMarkerStart
-                        spoke.LevelReference = CType(ds.LevelReference, Single)
-                        spoke.UserDef1 = ds.UserDef1
-                        spoke.UserDef2 = ds.UserDef2
-                        spoke.UserDef3 = ds.UserDef3
-                        spoke.UserDef4 = ds.UserDef4
-                        spoke.UserDef5 = ds.UserDef5
-                        spoke.UserDef6 = ds.UserDef6
-                        spoke.UserDef7 = ds.UserDef7
-                        spoke.UserDef8 = ds.UserDef8
-                        spoke.UserDef9 = ds.UserDef9
-                        spoke.UserDef10 = ds.UserDef10
+                    If Not songRecord Is Nothing Then
+                        spoke.Artist1 = songRecord.Artist1
+                        spoke.Artist2 = songRecord.Artist2
+                        spoke.Artist3 = songRecord.Artist3
+                        spoke.Title = songRecord.Title
+                        spoke.AudioFilename = songRecord.AudioFilename
+                        spoke.CueMarkerMix = songRecord.CueMarkerMix
+                        spoke.CueMarkerStart = songRecord.CueMarkerStart
+                        spoke.LevelReference = CType(songRecord.LevelReference, Single)
+                        spoke.UserDef1 = songRecord.UserDef1
+                        spoke.UserDef2 = songRecord.UserDef2
+                        spoke.UserDef3 = songRecord.UserDef3
+                        spoke.UserDef4 = songRecord.UserDef4
+                        spoke.UserDef5 = songRecord.UserDef5
+                        spoke.UserDef6 = songRecord.UserDef6
+                        spoke.UserDef7 = songRecord.UserDef7
+                        spoke.UserDef8 = songRecord.UserDef8
+                        spoke.UserDef9 = songRecord.UserDef9
+                        spoke.UserDef10 = songRecord.UserDef10
                         spoke.EstimatedStartTime = startTime
-                        spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                        spoke.EstimatedEndTime = startTime.AddSeconds(songRecord.CueMarkerMix - songRecord.CueMarkerStart)
                         spoke.isScheduled = True
 
-                        startTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                        startTime = startTime.AddSeconds(songRecord.CueMarkerMix - songRecord.CueMarkerStart)
                     End If
                 Else
                     _logger.Error($"           unable to schedule a song in {spoke.Position}")
@@ -434,15 +434,15 @@ Partial Public Class ZonePlayer
                             If Not spoke.MessageID.Equals(Guid.Empty) Then
                                 NonMusicItems.logMessageSelected(spoke.MessageID.Value, _zoneSettings.Id)
 
-                                Dim ds As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
+                                Dim message As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
 
-                                spoke.Title = ds.Title
-                                spoke.AudioFilename = ds.AudioFilename
-                                spoke.CueMarkerMix = ds.CueMarkerMix
-                                spoke.CueMarkerStart = ds.CueMarkerStart
-                                spoke.LevelReference = CType(ds.LevelReference, Single)
+                                spoke.Title = message.Title
+                                spoke.AudioFilename = message.AudioFilename
+                                spoke.CueMarkerMix = message.CueMarkerMix
+                                spoke.CueMarkerStart = message.CueMarkerStart
+                                spoke.LevelReference = CType(message.LevelReference, Single)
                                 spoke.EstimatedStartTime = startTime
-                                spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                                spoke.EstimatedEndTime = startTime.AddSeconds(message.CueMarkerMix - message.CueMarkerStart)
                                 spoke.isScheduled = True
                             End If
                         End If
@@ -453,15 +453,15 @@ Partial Public Class ZonePlayer
                             If Not spoke.MessageID.Equals(Guid.Empty) Then
                                 NonMusicItems.logMessageSelected(spoke.MessageID.Value, _zoneSettings.Id)
 
-                                Dim ds As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
+                                Dim message As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
 
-                                spoke.Title = ds.Title
-                                spoke.AudioFilename = ds.AudioFilename
-                                spoke.CueMarkerMix = ds.CueMarkerMix
-                                spoke.CueMarkerStart = ds.CueMarkerStart
-                                spoke.LevelReference = CType(ds.LevelReference, Single)
+                                spoke.Title = message.Title
+                                spoke.AudioFilename = message.AudioFilename
+                                spoke.CueMarkerMix = message.CueMarkerMix
+                                spoke.CueMarkerStart = message.CueMarkerStart
+                                spoke.LevelReference = CType(message.LevelReference, Single)
                                 spoke.EstimatedStartTime = startTime
-                                spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                                spoke.EstimatedEndTime = startTime.AddSeconds(message.CueMarkerMix - message.CueMarkerStart)
                                 spoke.isScheduled = True
                             End If
                         End If
