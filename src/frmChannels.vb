@@ -114,7 +114,7 @@ Public Class frmChannels
         Dim workstationId As Guid = Database.machinesDb.Select_Workstation_Id(Machine_Configuration.Machine_Name)
 
         'Check a valid workstation was found
-        If workstationId.Equals(Guid.Empty) = False Then
+        If Not workstationId.Equals(Guid.Empty) Then
 
             'Get the audio path zones associated with the workstation
             Dim workstationZones As List(Of PlayerSettings) = Database.zonesDb.Select_Workstation_Zones(workstationId)

@@ -179,7 +179,7 @@ Public Class frmOverridePlayer
     Private Sub btnStatus(bEnabled As Boolean)
         UltraComboChannels.Enabled = bEnabled
 
-        If bEnabled = True Then
+        If bEnabled Then
             btnLaunch.Text = "Launch!"
             btnLaunch.Tag = 0
         Else
@@ -484,7 +484,7 @@ Public Class frmOverridePlayer
     ''' configured.
     ''' </summary>
     Private Sub Send_Network_Command()
-        If _preLoadedConfig = False Then
+        If Not _preLoadedConfig Then
             ' This computer started the override, so send out the command to any other machine listening
 
             If My.Settings.QueueServer.Length <> 0 Then

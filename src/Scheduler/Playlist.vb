@@ -19,7 +19,7 @@ Public Class Playlist
     ''' Name must not be Nothing. Empty names and names already in the list are skipped.
     ''' </summary>
     Public Sub AddArtist(Name As String)
-        If Name.Length <> 0 AndAlso _artist.Contains(Name) = False Then _artist.Add(Name)
+        If Name.Length <> 0 AndAlso Not _artist.Contains(Name) Then _artist.Add(Name)
     End Sub
 
     Public Sub AddArtist(Name As List(Of String))
@@ -32,7 +32,7 @@ Public Class Playlist
     ''' A single attribute is added only if it is not already in the list.
     ''' </summary>
     Public Sub AddAttribute(Attribute As Guid)
-        If _attrib.Contains(Attribute) = False Then _attrib.Add(Attribute)
+        If Not _attrib.Contains(Attribute) Then _attrib.Add(Attribute)
     End Sub
 
     Public Sub AddAttribute(Attribute As List(Of Guid))

@@ -509,7 +509,7 @@ Partial Public Class ScheduleEngine
         ' then returns straight away.
         ClearArrayStructures()
 
-        If _setSongList1 Is Nothing OrElse _setSongList1.Any = False Then Exit Sub
+        If _setSongList1 Is Nothing OrElse Not _setSongList1.Any Then Exit Sub
 
         'work out the bounds for the main song-list array
         Dim xlbound2 As Integer = _setSongList1.GetLowerBound(0)
@@ -776,7 +776,7 @@ Partial Public Class ScheduleEngine
 
                         Dim attribIndex As Integer = FindOrAddAttrib(_x48Hours(xa).attrib(xb))
 
-                        If Not attribIndex = -1 And _xattrib(attribIndex).WhenPlayed > (tx.GetUpperBound(0) - xa + 1) + xSongGap Then
+                        If attribIndex <> -1 And _xattrib(attribIndex).WhenPlayed > (tx.GetUpperBound(0) - xa + 1) + xSongGap Then
                             _xattrib(attribIndex).WhenPlayed = (tx.GetUpperBound(0) - xa + 1) + xSongGap
                         End If
                         xd += 1
@@ -807,7 +807,7 @@ Partial Public Class ScheduleEngine
 
                             'only add to the counter if the attribute is not already labelled "this song"
                             If attribIndex >= -1 Then
-                                If _xattrib(attribIndex).ThisSong = False Then _xattrib(attribIndex).Counter += 1
+                                If Not _xattrib(attribIndex).ThisSong Then _xattrib(attribIndex).Counter += 1
                             End If
 
                         Next xb_iterator
@@ -816,10 +816,10 @@ Partial Public Class ScheduleEngine
                         xg = 1
                         Limit2 = UBound(_xattrib, 1)
                         For xc = 0 To Limit2
-                            If _xattrib(xc).ThisSong = False AndAlso _xattrib(xc).Counter = xa Then
+                            If Not _xattrib(xc).ThisSong AndAlso _xattrib(xc).Counter = xa Then
                                 _xattrib(xc).ThisSong = True
                             End If
-                            If _xattrib(xc).ThisSong = False AndAlso _xattrib(xc).Counter > xa Then
+                            If Not _xattrib(xc).ThisSong AndAlso _xattrib(xc).Counter > xa Then
                                 xg = 0
                             End If
                         Next xc
@@ -1129,7 +1129,7 @@ Partial Public Class ScheduleEngine
 
         For titleIndex As Integer = 0 To Limit1
             'record only those titles which feature in this channel
-            If _xtitle(titleIndex).FeaturesInChannel = True Then
+            If _xtitle(titleIndex).FeaturesInChannel Then
                 _xtitle(titleIndex).Score = _xtitle(titleIndex).WhenPlayed - (x_tally / _xtitle(titleIndex).Tally)
                 worklist.Add(New Work(Work.WorkTypes.Title, _xtitle(titleIndex).Score, titleIndex, _xtitle(titleIndex).Name))
                 _logger.Trace("title {0}:[{1}]: xtally={2}, title tally={3}, wh/played={4}, score={5:0.00}", titleIndex, _xtitle(titleIndex).Name, x_tally, _xtitle(titleIndex).Tally, _xtitle(titleIndex).WhenPlayed, _xtitle(titleIndex).Score)
@@ -1191,7 +1191,7 @@ Partial Public Class ScheduleEngine
             Dim xsi As Integer
 
             For xsi = XL To xu
-                If _setSongList1(xsslorder(xsi)).FeaturesInChannel = True Then
+                If _setSongList1(xsslorder(xsi)).FeaturesInChannel Then
                     ' For example, a LastPlayed of 50, a tally of 400 and priority 10 give 50 - 40
                     ' = 10, so the song is overdue. Songs outside the channel get Integer.MinValue
                     ' so they sink to the end.
@@ -1266,11 +1266,11 @@ Partial Public Class ScheduleEngine
             ' Integer.MaxValue means no history, which never blocks.
             item.YestSong = Integer.MaxValue
 
-            If item.FeaturesInChannel = True Then
+            If item.FeaturesInChannel Then
                 total_valid_songs_now += 1
             End If
 
-            If item.OK2Play = True AndAlso item.FeaturesInChannel = False Then
+            If item.OK2Play AndAlso Not item.FeaturesInChannel Then
                 item.OK2Play = False
             End If
 
@@ -1392,7 +1392,7 @@ Partial Public Class ScheduleEngine
                         _logger.Trace(String.Format("      PASSED, artist {0} has played too recently, {1}", item.Name, xtempd))
                     End If
                 End If
-                If item.OK2Play = True Then
+                If item.OK2Play Then
                     xg += 1
                 End If
             End If
@@ -1648,7 +1648,7 @@ Partial Public Class ScheduleEngine
                 Return False
             End If
 
-            If _xattrib(attribIndex).OK2Play = False Then
+            If Not _xattrib(attribIndex).OK2Play Then
                 _logger.Trace(">>> attrib {0} is not ok to play..", _xattrib(attribIndex).Name)
                 Return False
             End If
@@ -1683,7 +1683,7 @@ Partial Public Class ScheduleEngine
                     _logger.Debug("Overdue Songs -> Song found without any characteristics!")
                 End Try
 
-            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse Not xb_iterator = xd
+            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse xb_iterator <> xd
             _logger.Trace("     No song found with this attrib which is OVERDUE and ok2play down to {0}....", xd)
         End If
 
@@ -1708,7 +1708,7 @@ Partial Public Class ScheduleEngine
                     End If
                 End If
 
-            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse Not xb_iterator = xd
+            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse xb_iterator <> xd
             _logger.Trace("     No song found with this artist which is OVERDUE and ok2play down to {0}....", xd)
         End If
 
@@ -1727,7 +1727,7 @@ Partial Public Class ScheduleEngine
                     End If
                 End If
 
-            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse Not xb_iterator = xd
+            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse xb_iterator <> xd
             _logger.Trace("     No song found with this title which is OVERDUE and ok2play down to {0}....", xd)
         End If
 
@@ -1745,7 +1745,7 @@ Partial Public Class ScheduleEngine
                         Return True
                     End If
                 End If
-            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse Not xb_iterator = xd
+            Loop Until xb_iterator = UBound(xsslorder, 1) OrElse xb_iterator <> xd
             _logger.Trace("     No song found with this priority which is OVERDUE and ok2play down to {0}....", xd)
         End If
 
@@ -2143,7 +2143,7 @@ Partial Public Class ScheduleEngine
                     xl2 = 0
 
                     'song-force only on the first run of the loop
-                    If _songforce AndAlso xloop3 = 99 AndAlso song_force_handling() = True Then
+                    If _songforce AndAlso xloop3 = 99 AndAlso song_force_handling() Then
                         Return True
                     End If
 
@@ -2190,7 +2190,7 @@ Partial Public Class ScheduleEngine
                             End If
 
                             For workIndex As Integer = _xwork.GetLowerBound(0) To _xwork.GetUpperBound(0)
-                                If Try2Schedule_from_WorkList_AnyScore_(workIndex) = True Then
+                                If Try2Schedule_from_WorkList_AnyScore_(workIndex) Then
                                     Return True
                                 End If
                             Next
@@ -2363,7 +2363,7 @@ Partial Public Class ScheduleEngine
                 For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
                     If attribCount.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If songHasIt = True Then
+                If songHasIt Then
                     attribCount.Count += 1
                 Else
                     attribCount.Count = 0
@@ -2377,7 +2377,7 @@ Partial Public Class ScheduleEngine
                 For Each characteristic As Characteristic In _setSongList1(songIndex).iSongCategory
                     If attrib.Num.Equals(characteristic.Num) Then songHasIt = True
                 Next
-                If songHasIt = True Then
+                If songHasIt Then
                     attrib.Counter += 1
                     attrib.WhenPlayed = 0
                 Else

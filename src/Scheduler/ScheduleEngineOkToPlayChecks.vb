@@ -6,37 +6,37 @@ Partial Public Class ScheduleEngine
     ''' capped before indexing _xpriority.
     ''' </summary>
     Private Function CheckOK2Play_ForSong(songIndex As Integer) As Boolean
-        If _setSongList1(songIndex).FeaturesInChannel = False Then Return False
+        If Not _setSongList1(songIndex).FeaturesInChannel Then Return False
 
         If _setSongList1(songIndex).Priority > 49 Then _setSongList1(songIndex).Priority = 49
-        If _xpriority(_setSongList1(songIndex).Priority).OK2Play = False Then
+        If Not _xpriority(_setSongList1(songIndex).Priority).OK2Play Then
             Return False
         End If
 
         'check the GROUP tests.....
-        If Check_IsArtistOK2Play(songIndex) = False Then
+        If Not Check_IsArtistOK2Play(songIndex) Then
             Return False
         End If
 
 
-        If Check_IsTitleOK2Play(songIndex) = False Then
+        If Not Check_IsTitleOK2Play(songIndex) Then
             Return False
         End If
 
         'check the attribs
-        If Check_IsCharacteristicOK2Play(songIndex) = False Then
+        If Not Check_IsCharacteristicOK2Play(songIndex) Then
             Return False
         End If
 
-        If SetOK_CheckRule_YesterdaySongRule(songIndex) = False Then
+        If Not SetOK_CheckRule_YesterdaySongRule(songIndex) Then
             Return False
         End If
 
-        If SetOK_CheckRule_YesterdayArtistRule(songIndex) = False Then
+        If Not SetOK_CheckRule_YesterdayArtistRule(songIndex) Then
             Return False
         End If
 
-        If SetOK_CheckRule_AnySongPlayRule(songIndex) = False Then
+        If Not SetOK_CheckRule_AnySongPlayRule(songIndex) Then
             Return False
         End If
 

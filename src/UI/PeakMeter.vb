@@ -230,7 +230,7 @@ Namespace UI
                 _peakDisplayStyle = value
                 ' Leaving PeakHold clears the hold countdown, so choosing PeakHold again does not
                 ' resume an old count.
-                If Not (_peakDisplayStyle = PeakDisplayStyle.PeakHold) Then _peakHoldCount = 0
+                If _peakDisplayStyle <> PeakDisplayStyle.PeakHold Then _peakHoldCount = 0
                 Invalidate()
             End Set
         End Property
@@ -349,7 +349,7 @@ Namespace UI
                 Return _lineSize
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _lineSize) Then
+                If value <> _lineSize Then
                     ' Clamped to 1..65535. Example: 0 gives 1, and 70000 gives 65535.
                     _lineSize = If(value > 65535, 65535, If(value < 1, 1, value))
                     Invalidate()
@@ -369,7 +369,7 @@ Namespace UI
                 Return _markerSize
             End Get
             Set(ByVal value As Size)
-                If Not (value = _markerSize) Then
+                If value <> _markerSize Then
                     ' A negative dimension rejects the whole value. Width is capped to the current
                     ' cross-axis size, _displayWidth; height is not capped, and a later resize
                     ' does not re-cap either.
@@ -397,7 +397,7 @@ Namespace UI
                 Return _lineSpacing
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _lineSpacing) Then
+                If value <> _lineSpacing Then
                     _lineSpacing = If(value > 65535, 65535, If(value < 0, 0, value))
                     Invalidate()
                 End If
@@ -419,7 +419,7 @@ Namespace UI
             Set(ByVal value As Integer)
                 ' Values above Maximum are ignored. If the current value lies below the new
                 ' Minimum, value, peak and RMS are raised to it.
-                If Not (value = _minimum) AndAlso value <= _maximum Then
+                If value <> _minimum AndAlso value <= _maximum Then
                     _minimum = value
                     If _value < _minimum Then
                         _peakHoldValue = _minimum
@@ -446,7 +446,7 @@ Namespace UI
                 Return _maximum
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _maximum) AndAlso value >= _minimum Then
+                If value <> _maximum AndAlso value >= _minimum Then
                     _maximum = value
                     ' Values below Minimum are ignored. When the current value exceeds the new
                     ' Maximum, value and peak drop to Minimum, not to Maximum.
@@ -719,7 +719,7 @@ Namespace UI
                 ' Each bound must not fall below the one beneath it; Band1 is checked against
                 ' Minimum. Only that lower neighbour is checked, and the next band is not
                 ' adjusted.
-                If Not (value = _band1_UpperValue) AndAlso value >= _minimum Then
+                If value <> _band1_UpperValue AndAlso value >= _minimum Then
                     _band1_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -773,7 +773,7 @@ Namespace UI
                 Return _band2_UpperValue
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _band2_UpperValue) AndAlso value >= _band1_UpperValue Then
+                If value <> _band2_UpperValue AndAlso value >= _band1_UpperValue Then
                     _band2_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -830,7 +830,7 @@ Namespace UI
             Set(ByVal value As Integer)
                 ' Also capped at Maximum. Band3_UpperValue is the 0 dB reference for ValueFloat,
                 ' ValueDB and the tool tip.
-                If Not (value = _band3_UpperValue) AndAlso value >= _band2_UpperValue AndAlso value <= _maximum Then
+                If value <> _band3_UpperValue AndAlso value >= _band2_UpperValue AndAlso value <= _maximum Then
                     _band3_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -884,7 +884,7 @@ Namespace UI
                 Return _orientation
             End Get
             Set(ByVal value As OrientationStyle)
-                If Not (value = _orientation) Then
+                If value <> _orientation Then
                     ' Switching between a vertical and a horizontal style swaps Width and Height
                     ' so the meter keeps its shape. Setting Size can run OnResize with the old
                     ' orientation; PrepareMeter below then runs again with the new one.
@@ -911,7 +911,7 @@ Namespace UI
                 Return _thresholdLevel
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _thresholdLevel) Then
+                If value <> _thresholdLevel Then
                     ' Clamped to Minimum..Maximum when set. Later changes of Minimum or Maximum do
                     ' not re-clamp it.
                     If value < _minimum Then
@@ -1430,7 +1430,7 @@ Namespace UI
                 End If
 
                 ' Peaks at or below Minimum are not drawn.
-                If Not _peakDisplayStyle = PeakDisplayStyle.No AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
+                If _peakDisplayStyle <> PeakDisplayStyle.No AndAlso _peakDisplayStyle <> PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _peakPosition = CInt(_peakPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
@@ -1459,7 +1459,7 @@ Namespace UI
                 End If
 
                 ' Manual also draws the marker, at whatever ValueRMS was set to.
-                If Not _showRms = ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
+                If _showRms <> ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _rmsPosition = CInt(_rmsPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If

@@ -541,7 +541,7 @@ Partial Public Class ZonePlayer
 
     Private Function IsThereAnythingInThePlaylist() As Boolean
         Try
-            Return Not (_playlist.Count = 0)
+            Return _playlist.Count <> 0
         Catch ex As Exception
             _logger.Error(ex)
             Return False

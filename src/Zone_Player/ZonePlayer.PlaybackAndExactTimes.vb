@@ -60,7 +60,7 @@ Partial Public Class ZonePlayer
         Dim previousHandleIndex As Integer = _playerHandleIndex
         _playerHandleIndex = Switch_Handle(_playerHandleIndex)
         'check to see if there isn't something in this handle.... (resume / freeze perhaps) if so, we have to free it up so we can use it later
-        If Not _audioChannelHandle(_playerHandleIndex) = 0 Then
+        If _audioChannelHandle(_playerHandleIndex) <> 0 Then
             _logger.Debug("Zone {0}, the previously playing (in player {1}) item is still not cleared, freeing it now", ZoneId, _playerHandleIndex)
             _currentHandles.Remove(_audioChannelHandle(_playerHandleIndex))
             Bass.BASS_StreamFree(_audioChannelHandle(_playerHandleIndex))
@@ -93,7 +93,7 @@ Partial Public Class ZonePlayer
 
         ' Songs are leveled toward the zone's music target. A non-song must have a message
         ' category, or the .Value on the next line throws.
-        If nextItem.songID.HasValue = True Then
+        If nextItem.songID.HasValue Then
             setupFxAGCGainController(audioHandle, _zoneSettings.Music_TargetDB)
         Else
             'For ordinary items, we add a lift to it (most of the time)
@@ -107,7 +107,7 @@ Partial Public Class ZonePlayer
         ' stream bytes: 12 s left on a 44.1 kHz 16-bit stereo stream gives 12 × 176,400 =
         ' 2,116,800 bytes.
         If _exactHandle Then
-            If nextItem.songID.HasValue = False Then
+            If Not nextItem.songID.HasValue Then
                 startOffset = CInt(Bass.BASS_ChannelSeconds2Bytes(audioHandle, ExactTimeRemaining()))
             Else
                 Create_Volume_Automation(audioHandle)
@@ -184,7 +184,7 @@ Partial Public Class ZonePlayer
                 Return False
             End If
 
-            If nextItem.songID.HasValue = True Then
+            If nextItem.songID.HasValue Then
                 LogSongAsPlayed(nextItem.songID.Value, ZoneId)
                 ' Empty artist fields are left out of the joined artist list.
                 UpdateProgressBarText(nextItem.Title + " - " + String.Join("/", Array.FindAll(New String() {nextItem.Artist1, nextItem.Artist2, nextItem.Artist3}, Function(s) Not String.IsNullOrEmpty(s))))

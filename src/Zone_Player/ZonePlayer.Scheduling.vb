@@ -41,7 +41,7 @@ Partial Public Class ZonePlayer
     Private Function CountPlaylist() As Integer
         Try
             ' Any failure counts as an empty playlist, which allows a rebuild.
-            Return _playlist.Where(Function(y) y.isScheduled = True).Count()
+            Return _playlist.Where(Function(y) y.isScheduled).Count()
         Catch ex As Exception
             _logger.Error(ex)
             Return 0
@@ -92,7 +92,7 @@ Partial Public Class ZonePlayer
 
         ' While a manual selection is active, the schedule is skipped even if the channel was not
         ' rebuilt.
-        If scheduleMade = False AndAlso _manuallySelectedExpiry = DateTime.MinValue Then
+        If Not scheduleMade AndAlso _manuallySelectedExpiry = DateTime.MinValue Then
             If activeSchedule.fk_wheel_Id IsNot Nothing Then
                 scheduleMade = ScheduleWheel(activeSchedule)
                 lblSetTitle.Text = activeSchedule.Name
@@ -105,7 +105,7 @@ Partial Public Class ZonePlayer
 
         End If
 
-        If scheduleMade = False Then
+        If Not scheduleMade Then
             _schedulingLock = False
         End If
     End Sub
@@ -114,7 +114,7 @@ Partial Public Class ZonePlayer
         _schedulingLock = False
         UpdatePlaylistGrid()
         ' Playback starts here only when nothing is playing and the player is not halted.
-        If _currentHandles.Count = 0 AndAlso _halt = False Then
+        If _currentHandles.Count = 0 AndAlso Not _halt Then
             _logger.Debug("Scheduling is complete.  There are no current playing handles.  Calling StartPlayback")
             SyncStartNextItem()
         End If
@@ -237,7 +237,7 @@ Partial Public Class ZonePlayer
                 If spoke.isDropIn Then
                     spokesSinceDropIn = 0
                 Else
-                    If spoke.isScheduled = False Then
+                    If Not spoke.isScheduled Then
                         If spoke.fk_message_categories_id Is Nothing AndAlso spokesSinceDropIn > validMixin.interval Then
                             spoke.fk_channel_id = validMixin.fk_channel_Id
                             spoke.isDropIn = True

@@ -262,7 +262,7 @@ Partial Public Class ZonePlayer
             ' duration is picked.
             _manuallySelectedChannel = channel_id
 
-            If PopupTimeChooser.IsDisplayed = False Then
+            If Not PopupTimeChooser.IsDisplayed Then
                 PopupTimeChooser.PreferredDropDownSize = New Size(400, 400)
                 PopupTimeChooser.Show()
             End If
@@ -291,7 +291,7 @@ Partial Public Class ZonePlayer
             End Try
 
             Dim bResult = BassMix.BASS_Mixer_StreamAddChannel(WasapiMixer, channel, BASSFlag.BASS_MIXER_DOWNMIX)
-            If bResult = False Then
+            If Not bResult Then
                 _logger.Error("Error adding mixing channel to WASAPI mixer, error: {0}", BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
                 Return False
             End If
