@@ -13,7 +13,7 @@ Namespace UI.Utils
         ''' Holds every cached object of all kinds. Its Count is what the idle check compares with
         ''' the threshold, and Clean disposes through it.
         ''' </summary>
-        Private _arrayList As ArrayList
+        Private _cachedObjects As ArrayList
         Private _CachedColorPens As Dictionary(Of Long, Pen)
         Private _CachedBrushPens As Dictionary(Of Long, Pen)
         Private _SolidBrushes As Dictionary(Of Long, SolidBrush)
@@ -47,7 +47,7 @@ Namespace UI.Utils
             Get
                 ' Clean disposes and clears while holding this same lock, so a caller holding it
                 ' keeps disposal from running meanwhile.
-                Return Instance._arrayList.SyncRoot
+                Return Instance._cachedObjects.SyncRoot
             End Get
         End Property
 
@@ -69,7 +69,7 @@ Namespace UI.Utils
 
         Public Shared ReadOnly Property CachedObjects As Integer
             Get
-                Return Instance._arrayList.Count
+                Return Instance._cachedObjects.Count
             End Get
         End Property
 
@@ -142,7 +142,7 @@ Namespace UI.Utils
             ' has grown past the threshold.
             AddHandler Application.ApplicationExit, AddressOf Clean
             AddHandler Application.Idle, AddressOf OnApplicationIdle
-            _arrayList = ArrayList.Synchronized(New ArrayList(_CleanupCacheSize))
+            _cachedObjects = ArrayList.Synchronized(New ArrayList(_CleanupCacheSize))
             _CachedColorPens = New Dictionary(Of Long, Pen)()
             _CachedBrushPens = New Dictionary(Of Long, Pen)()
             _SolidBrushes = New Dictionary(Of Long, SolidBrush)()
@@ -165,15 +165,15 @@ Namespace UI.Utils
         ''' </summary>
         Private Sub Clean(full As Boolean)
             ' An empty cache is left alone, even for a full clean.
-            If _arrayList.Count <> 0 Then
-                If full OrElse _arrayList.Count > _CleanupCacheSize Then
-                    SyncLock _arrayList.SyncRoot
+            If _cachedObjects.Count <> 0 Then
+                If full OrElse _cachedObjects.Count > _CleanupCacheSize Then
+                    SyncLock _cachedObjects.SyncRoot
                         ' Dispose first, then clear the list and every dictionary together. A
                         ' dictionary left filled would hand out objects that are already disposed.
-                        For Each cachedObject As IDisposable In _arrayList
+                        For Each cachedObject As IDisposable In _cachedObjects
                             cachedObject.Dispose()
                         Next
-                        _arrayList.Clear()
+                        _cachedObjects.Clear()
                         _CachedColorPens.Clear()
                         _CachedBrushPens.Clear()
                         _SolidBrushes.Clear()
@@ -213,7 +213,7 @@ Namespace UI.Utils
             If Not _CachedColorPens.TryGetValue(key, result) Then
                 result = New Pen(color, width)
                 _CachedColorPens.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -228,7 +228,7 @@ Namespace UI.Utils
                 result.StartCap = startCap
                 result.EndCap = endCap
                 _CachedColorPens.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -240,7 +240,7 @@ Namespace UI.Utils
                 result = New Pen(color, width)
                 result.DashStyle = dashStyle
                 _CachedColorPens.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -263,7 +263,7 @@ Namespace UI.Utils
             If Not _CachedBrushPens.TryGetValue(key, result) Then
                 result = New Pen(brush, width)
                 _CachedBrushPens.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -279,7 +279,7 @@ Namespace UI.Utils
             If Not _SolidBrushes.TryGetValue(key, result) Then
                 result = New SolidBrush(color)
                 _SolidBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -295,7 +295,7 @@ Namespace UI.Utils
             If Not _textureBrushes.TryGetValue(key, result) Then
                 result = New TextureBrush(image, wrapMode, dstRect)
                 _textureBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -317,7 +317,7 @@ Namespace UI.Utils
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(familyName, emSize, style, unit, characterSet, isVerticalFont)
                 _Font.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -330,7 +330,7 @@ Namespace UI.Utils
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(fontFamily, emSize, style)
                 _Font.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -345,7 +345,7 @@ Namespace UI.Utils
             If Not _Font.TryGetValue(key, result) Then
                 result = New Font(font, style)
                 _Font.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -357,7 +357,7 @@ Namespace UI.Utils
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, linearGradientMode)
                 _linearGradientBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -368,7 +368,7 @@ Namespace UI.Utils
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, angle)
                 _linearGradientBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -380,7 +380,7 @@ Namespace UI.Utils
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(rect, color1, color2, angle, isAngleScalable)
                 _linearGradientBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -393,7 +393,7 @@ Namespace UI.Utils
             If Not _linearGradientBrushes.TryGetValue(key, result) Then
                 result = New LinearGradientBrush(point1, point2, color1, color2)
                 _linearGradientBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -404,7 +404,7 @@ Namespace UI.Utils
             If Not _hatchBrushes.TryGetValue(key, result) Then
                 result = New HatchBrush(hatchStyle, foreColor, backColor)
                 _hatchBrushes.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -418,7 +418,7 @@ Namespace UI.Utils
             If Not _pathGradientBrushesWithPath.TryGetValue(key, result) Then
                 result = New PathGradientBrush(path)
                 _pathGradientBrushesWithPath.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -440,7 +440,7 @@ Namespace UI.Utils
             If Not _pathGradientBrushesWithPoint.TryGetValue(key, result) Then
                 result = New PathGradientBrush(points, wrapMode)
                 _pathGradientBrushesWithPoint.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
@@ -466,7 +466,7 @@ Namespace UI.Utils
             If Not _pathGradientBrushesWithPointF.TryGetValue(key, result) Then
                 result = New PathGradientBrush(points, wrapMode)
                 _pathGradientBrushesWithPointF.Add(key, result)
-                _arrayList.Add(result)
+                _cachedObjects.Add(result)
             End If
             Return result
         End Function
