@@ -1278,15 +1278,15 @@ Partial Public Class ScheduleEngine
 
                 ' Distance in minutes from the same time one day earlier. Plays 1400 and 1500
                 ' minutes ago give 40 and 60; a play 100 minutes ago gives 1340.
-                Dim oo_time As Integer = Convert.ToInt32((z_time_were_at - PastDate).TotalMinutes)
+                Dim minsFromOneDayAgo As Integer = Convert.ToInt32((z_time_were_at - PastDate).TotalMinutes)
 
-                If oo_time < ONE_DAY Then
-                    oo_time = ONE_DAY - oo_time
+                If minsFromOneDayAgo < ONE_DAY Then
+                    minsFromOneDayAgo = ONE_DAY - minsFromOneDayAgo
                 Else
-                    oo_time -= ONE_DAY
+                    minsFromOneDayAgo -= ONE_DAY
                 End If
 
-                If oo_time < item.YestSong Then item.YestSong = oo_time
+                If minsFromOneDayAgo < item.YestSong Then item.YestSong = minsFromOneDayAgo
             Next
 
             If item.FeaturesInChannel AndAlso z_base_time_difference > item.YestSong Then
@@ -1333,14 +1333,14 @@ Partial Public Class ScheduleEngine
 
                 For Each PastDate As Date In item.History
 
-                    Dim oo_time As Integer = Convert.ToInt32((z_time_were_at - PastDate).TotalMinutes)
+                    Dim minsFromOneDayAgo As Integer = Convert.ToInt32((z_time_were_at - PastDate).TotalMinutes)
 
-                    If oo_time < ONE_DAY Then
-                        oo_time = ONE_DAY - oo_time
+                    If minsFromOneDayAgo < ONE_DAY Then
+                        minsFromOneDayAgo = ONE_DAY - minsFromOneDayAgo
                     Else
-                        oo_time -= ONE_DAY
+                        minsFromOneDayAgo -= ONE_DAY
                     End If
-                    If oo_time < item.YestArtist Then item.YestArtist = oo_time
+                    If minsFromOneDayAgo < item.YestArtist Then item.YestArtist = minsFromOneDayAgo
                 Next
 
                 If item.FeaturesInChannel AndAlso z_base_time_difference > item.YestArtist Then
@@ -2433,11 +2433,11 @@ Partial Public Class ScheduleEngine
         ' song_in_Ch1 ends as the last in-channel song index and song_in_Ch2 as the one before it;
         ' with one or two songs the engine is not needed.
         songs_in_channel = 0
-        For tempy As Integer = 0 To _setSongList1.GetUpperBound(0)
-            If _setSongList1(tempy).FeaturesInChannel Then
+        For songIdx As Integer = 0 To _setSongList1.GetUpperBound(0)
+            If _setSongList1(songIdx).FeaturesInChannel Then
                 songs_in_channel += 1
                 song_in_Ch2 = song_in_Ch1
-                song_in_Ch1 = tempy
+                song_in_Ch1 = songIdx
             End If
         Next
 

@@ -78,8 +78,7 @@ Partial Public Class ScheduleEngine
 
 
         Try
-            Dim ts = TimeSpan.FromSeconds(xduration / _setSongList1.Count())
-            avg_song_length = ts.TotalMinutes
+            avg_song_length = TimeSpan.FromSeconds(xduration / _setSongList1.Count()).TotalMinutes
         Catch ex As ArgumentException
             _logger.Error(ex, "Unable to set average track duration")
             ' Falls back to 3 minutes when the average cannot be worked out.
