@@ -183,7 +183,7 @@ Namespace UI
         ''' Gets or Sets if the dim colors should be used when drawing the leveled markers in an alternating way.
         ''' </summary>
         ''' <value>True to draw leveled markers in alternating way.</value>
-        <Description("Gets or Sets if the dim colors should be used when drawing the leveled markers in _colorRMS alternating way.")>
+        <Description("Gets or Sets if the dim colors should be used when drawing the leveled markers in an alternating way.")>
         <Category("Appearance")>
         <Browsable(True)>
         <DefaultValue(True)>
@@ -266,7 +266,7 @@ Namespace UI
         ''' <value>A ShowRMSStyle enum value.</value>
         <Browsable(True)>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets if and how to display _colorRMS additional RMS value.")>
+        <Description("Gets or Sets if and how to display an additional RMS value.")>
         <Category("Appearance")>
         <DefaultValue(GetType(ShowRMSStyle), "Manual")>
         Public Property ShowRMS As ShowRMSStyle
@@ -410,7 +410,7 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the minimum meter position _band2_DimColor _colorRMS integer level value (0=-infinite dB).")>
+        <Description("Gets or Sets the minimum meter position as an integer level value (0=-infinite dB).")>
         <DefaultValue(0)>
         Public Overloads Property Minimum As Integer
             Get
@@ -439,7 +439,7 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the maximum level meter position _band2_DimColor _colorRMS integer level value (65536=+6dB).")>
+        <Description("Gets or Sets the maximum level meter position as an integer level value (65536=+6dB).")>
         <DefaultValue(65536)>
         Public Overloads Property Maximum As Integer
             Get
@@ -568,7 +568,7 @@ Namespace UI
         ''' <value>An integer value.</value>
         <Browsable(True)>
         <Category("Behavior")>
-        <Description("Gets or Sets the additional RMS level meter value to display _band2_DimColor _colorRMS integer level (set to Minimum to prevent drawing).")>
+        <Description("Gets or Sets the additional RMS level meter value to display as an integer level (set to Minimum to prevent drawing).")>
         <DefaultValue(0)>
         Public Property ValueRMS As Integer
             Get
@@ -603,7 +603,7 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the current level meter level to display _band2_DimColor a float level (0.0=-infinite dB, +1.0=0dB).")>
+        <Description("Gets or Sets the current level meter level to display as a float level (0.0=-infinite dB, +1.0=0dB).")>
         Public Property ValueFloat As Single
             Get
                 ' Scaled against Band3_UpperValue, the 0 dB reference, not against Maximum. With
@@ -930,7 +930,7 @@ Namespace UI
         ''' </summary>
         <Browsable(False)>
         <Category("Appearance")>
-        <Description("Sets a new LayoutPresets _band2_UpperValue runtime.")>
+        <Description("Sets a new LayoutPresets at runtime.")>
         <RefreshProperties(RefreshProperties.All)>
         Public Property Preset As LayoutPresets
             Get
