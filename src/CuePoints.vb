@@ -38,8 +38,8 @@ Module CuePoints
             Dim bytesRead As Integer = _fs.Read(bytes, 0, length)
             ' Every bit is inverted, so the file on disk is stored complemented; e.g. 0x00 on disk
             ' reaches BASS as 0xFF.
-            Dim bitarray As BitArray = New BitArray(bytes)
-            bitarray.Not().CopyTo(bytes, 0)
+            Dim bits As BitArray = New BitArray(bytes)
+            bits.Not().CopyTo(bytes, 0)
             ' Only bytesRead bytes are copied, which is fewer than length near the end of the
             ' file.
             Marshal.Copy(bytes, 0, buffer, bytesRead)

@@ -11,7 +11,7 @@ Partial Public Class ScheduleEngine
         Private ReadOnly _sortOrder As Integer
 
         Public Sub New(ByVal sortOrder As enuSortOrder)
-            _sortOrder = CType(sortOrder, Integer)
+            _sortOrder = sortOrder
         End Sub
 
 
@@ -56,7 +56,7 @@ Partial Public Class ScheduleEngine
         Private ReadOnly _sortOrder As Integer
 
         Public Sub New(ByVal sortOrder As enuSortOrder)
-            _sortOrder = CType(sortOrder, Integer)
+            _sortOrder = sortOrder
         End Sub
 
 
