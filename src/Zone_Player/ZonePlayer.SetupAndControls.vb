@@ -437,7 +437,7 @@ Partial Public Class ZonePlayer
 
     Private Sub levelDSP_Notification(sender As Object, e As EventArgs) Handles _dspPeakLevelMeter.Notification
         PeakMeterLeft.ValueDB = _dspPeakLevelMeter.LevelL_dBV
-        PeakMeterRIght.ValueDB = _dspPeakLevelMeter.LevelR_dBV
+        PeakMeterRight.ValueDB = _dspPeakLevelMeter.LevelR_dBV
     End Sub
 
     Private Sub panelVUs_SizeChanged(sender As Object, e As EventArgs) Handles panelVUs.SizeChanged
@@ -458,19 +458,19 @@ Partial Public Class ZonePlayer
                 PeakMeterLeft.Left = 0
                 PeakMeterLeft.Top = 0
 
-                PeakMeterRIght.Size = newsize
-                PeakMeterRIght.Left = newsize.Width
-                PeakMeterRIght.Top = 0
+                PeakMeterRight.Size = newsize
+                PeakMeterRight.Left = newsize.Width
+                PeakMeterRight.Top = 0
 
                 PeakMeterLeft.Visible = True
-                PeakMeterRIght.Visible = True
+                PeakMeterRight.Visible = True
 
             Case 1
                 PeakMeterLeft.Size = newsize
                 PeakMeterLeft.Top = 0
                 PeakMeterLeft.Left = 0
 
-                PeakMeterRIght.Visible = False
+                PeakMeterRight.Visible = False
         End Select
 
     End Sub

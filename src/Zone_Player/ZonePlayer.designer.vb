@@ -46,7 +46,7 @@ Partial Class ZonePlayer
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.TableLayoutPanelHeader = New System.Windows.Forms.TableLayoutPanel()
         Me.panelVUs = New System.Windows.Forms.Panel()
-        Me.PeakMeterRIght = New BackgroundMusicSystem.UI.PeakMeter()
+        Me.PeakMeterRight = New BackgroundMusicSystem.UI.PeakMeter()
         Me.PeakMeterLeft = New BackgroundMusicSystem.UI.PeakMeter()
         Me.LabelGain = New System.Windows.Forms.Label()
         Me.TableLayoutPanelControlButtons = New System.Windows.Forms.TableLayoutPanel()
@@ -391,7 +391,7 @@ Partial Class ZonePlayer
         '
         'panelVUs
         '
-        Me.panelVUs.Controls.Add(Me.PeakMeterRIght)
+        Me.panelVUs.Controls.Add(Me.PeakMeterRight)
         Me.panelVUs.Controls.Add(Me.PeakMeterLeft)
         Me.panelVUs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.panelVUs.Location = New System.Drawing.Point(359, 1)
@@ -402,16 +402,16 @@ Partial Class ZonePlayer
         Me.panelVUs.Size = New System.Drawing.Size(19, 38)
         Me.panelVUs.TabIndex = 21
         '
-        'PeakMeterRIght
+        'PeakMeterRight
         '
-        Me.PeakMeterRIght.Location = New System.Drawing.Point(10, 0)
-        Me.PeakMeterRIght.Name = "PeakMeterRIght"
-        Me.PeakMeterRIght.PeakFallSpeed = 5
-        Me.PeakMeterRIght.Preset = BackgroundMusicSystem.UI.PeakMeter.LayoutPresets.Custom
-        Me.PeakMeterRIght.Size = New System.Drawing.Size(10, 38)
-        Me.PeakMeterRIght.TabIndex = 1
-        Me.PeakMeterRIght.ValueDB = -999.0R
-        Me.PeakMeterRIght.ValueFloat = 0.0!
+        Me.PeakMeterRight.Location = New System.Drawing.Point(10, 0)
+        Me.PeakMeterRight.Name = "PeakMeterRight"
+        Me.PeakMeterRight.PeakFallSpeed = 5
+        Me.PeakMeterRight.Preset = BackgroundMusicSystem.UI.PeakMeter.LayoutPresets.Custom
+        Me.PeakMeterRight.Size = New System.Drawing.Size(10, 38)
+        Me.PeakMeterRight.TabIndex = 1
+        Me.PeakMeterRight.ValueDB = -999.0R
+        Me.PeakMeterRight.ValueFloat = 0.0!
         '
         'PeakMeterLeft
         '

@@ -56,7 +56,7 @@ Partial Public Class ZonePlayer
     Friend WithEvents IGrid1DefaultCellStyle2 As TenTec.Windows.iGridLib.iGCellStyle
     Friend WithEvents IGrid1DefaultColHdrStyle2 As TenTec.Windows.iGridLib.iGColHdrStyle
     Friend WithEvents panelVUs As Panel
-    Friend WithEvents PeakMeterRIght As UI.PeakMeter
+    Friend WithEvents PeakMeterRight As UI.PeakMeter
     Friend WithEvents PeakMeterLeft As UI.PeakMeter
     Friend WithEvents IGridPlaylist As TenTec.Windows.iGridLib.iGrid
     Friend WithEvents IGrid1DefaultCellStyle As TenTec.Windows.iGridLib.iGCellStyle
