@@ -242,11 +242,11 @@ Partial Public Class ZonePlayer
 
         ' The user pointer carries the slot index (0 or 1) given to BASS_StreamCreateFileUser, not
         ' a handle. It selects which _fs and _audioChannelHandle entry to release.
-        Dim streamId As Integer = user.ToInt32
+        Dim slotIndex As Integer = user.ToInt32
 
-        _fs(streamId) = Nothing
+        _fs(slotIndex) = Nothing
         ' Assigning Nothing to an Integer stores 0 here.
-        _audioChannelHandle(streamId) = Nothing
+        _audioChannelHandle(slotIndex) = Nothing
 
         ' This drops the AGC entry so the same handle value can be added again later without a
         ' duplicate-key error in setupFxAGCGainController.
@@ -514,11 +514,11 @@ Partial Public Class ZonePlayer
         DBRoutines.LogSongPlayed(songId, zoneId)
     End Sub
 
-    Private Function Switch_Handle(currentHandle As Integer) As Integer
+    Private Function Switch_Handle(currentIndex As Integer) As Integer
         ' The player alternates between two slots, 0 and 1, so one item can fade out while the
         ' next starts. -1 maps to 0. Any other value also returns 0, because the function ends
         ' without a Return.
-        Select Case currentHandle
+        Select Case currentIndex
             Case -1
                 Return 0
             Case 0

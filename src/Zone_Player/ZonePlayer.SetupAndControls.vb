@@ -435,7 +435,7 @@ Partial Public Class ZonePlayer
         _dspPeakLevelMeter.Start()
     End Sub
 
-    Private Sub levelDSP_Notification(sender As Object, e As EventArgs) Handles _dspPeakLevelMeter.Notification
+    Private Sub _dspPeakLevelMeter_Notification(sender As Object, e As EventArgs) Handles _dspPeakLevelMeter.Notification
         PeakMeterLeft.ValueDB = _dspPeakLevelMeter.LevelL_dBV
         PeakMeterRight.ValueDB = _dspPeakLevelMeter.LevelR_dBV
     End Sub
