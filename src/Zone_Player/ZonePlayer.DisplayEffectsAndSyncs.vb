@@ -378,10 +378,9 @@ Partial Public Class ZonePlayer
         _logger.Debug("Zone {0} creating compressor DSP on handle {1} with a threshold of {2}", ZoneId, AudioHandle, Threshold)
 
         Dim loCompressor As Integer
-        Dim loVersion As Integer
 
         'Check version of ! BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
 
         'Set the effect, not that this can be done on a handle channel whether is be a decode, stream or what ever
         loCompressor = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_COMPRESSOR2, 9)
@@ -413,10 +412,9 @@ Partial Public Class ZonePlayer
         'Adds a gain controller that keeps the audio at a target level
         If _zoneSettings.AGC_Aggression <> PlayerSettings.AGC_Agression.Deactivated Then
             Dim loDampAGC As Integer
-            Dim loVersion As Integer
 
             'Check version of ! BassFx
-            loVersion = BassFx.BASS_FX_GetVersion
+            BassFx.BASS_FX_GetVersion()
 
             Dim lDampAGC As New BASS_BFX_DAMP
 
@@ -469,10 +467,9 @@ Partial Public Class ZonePlayer
 
     Private Sub setFXVolume(AudioHandle As Integer, Volume As Single)
         Dim loVolume As Integer
-        Dim loVersion As Integer
 
         'Check version of BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
         'Set the effect, not that this can be done on a handle channel whether is be a decode, stream or what ever
         loVolume = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_VOLUME, 100)
 
@@ -492,10 +489,9 @@ Partial Public Class ZonePlayer
         _logger.Debug("Zone {0} creating volume DSP on handle {1} with a offset gain of {2}", ZoneId, audioHandle, volume)
 
         Dim loVolume As Integer
-        Dim loVersion As Integer
 
         'Check version of BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
 
         loVolume = Bass.BASS_ChannelSetFX(audioHandle, BASSFXType.BASS_FX_BFX_VOLUME, 8)
 
