@@ -183,7 +183,7 @@ Namespace UI
         ''' Gets or Sets if the dim colors should be used when drawing the leveled markers in an alternating way.
         ''' </summary>
         ''' <value>True to draw leveled markers in alternating way.</value>
-        <Description("Gets or Sets if the dim colors should be used when drawing the leveled markers in _colorRMS alternating way.")>
+        <Description("Gets or Sets if the dim colors should be used when drawing the leveled markers in an alternating way.")>
         <Category("Appearance")>
         <Browsable(True)>
         <DefaultValue(True)>
@@ -230,7 +230,7 @@ Namespace UI
                 _peakDisplayStyle = value
                 ' Leaving PeakHold clears the hold countdown, so choosing PeakHold again does not
                 ' resume an old count.
-                If Not (_peakDisplayStyle = PeakDisplayStyle.PeakHold) Then _peakHoldCount = 0
+                If _peakDisplayStyle <> PeakDisplayStyle.PeakHold Then _peakHoldCount = 0
                 Invalidate()
             End Set
         End Property
@@ -266,7 +266,7 @@ Namespace UI
         ''' <value>A ShowRMSStyle enum value.</value>
         <Browsable(True)>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets if and how to display _colorRMS additional RMS value.")>
+        <Description("Gets or Sets if and how to display an additional RMS value.")>
         <Category("Appearance")>
         <DefaultValue(GetType(ShowRMSStyle), "Manual")>
         Public Property ShowRMS As ShowRMSStyle
@@ -349,7 +349,7 @@ Namespace UI
                 Return _lineSize
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _lineSize) Then
+                If value <> _lineSize Then
                     ' Clamped to 1..65535. Example: 0 gives 1, and 70000 gives 65535.
                     _lineSize = If(value > 65535, 65535, If(value < 1, 1, value))
                     Invalidate()
@@ -369,7 +369,7 @@ Namespace UI
                 Return _markerSize
             End Get
             Set(ByVal value As Size)
-                If Not (value = _markerSize) Then
+                If value <> _markerSize Then
                     ' A negative dimension rejects the whole value. Width is capped to the current
                     ' cross-axis size, _displayWidth; height is not capped, and a later resize
                     ' does not re-cap either.
@@ -397,7 +397,7 @@ Namespace UI
                 Return _lineSpacing
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _lineSpacing) Then
+                If value <> _lineSpacing Then
                     _lineSpacing = If(value > 65535, 65535, If(value < 0, 0, value))
                     Invalidate()
                 End If
@@ -410,7 +410,7 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the minimum meter position _band2_DimColor _colorRMS integer level value (0=-infinite dB).")>
+        <Description("Gets or Sets the minimum meter position as an integer level value (0=-infinite dB).")>
         <DefaultValue(0)>
         Public Overloads Property Minimum As Integer
             Get
@@ -419,7 +419,7 @@ Namespace UI
             Set(ByVal value As Integer)
                 ' Values above Maximum are ignored. If the current value lies below the new
                 ' Minimum, value, peak and RMS are raised to it.
-                If Not (value = _minimum) AndAlso value <= _maximum Then
+                If value <> _minimum AndAlso value <= _maximum Then
                     _minimum = value
                     If _value < _minimum Then
                         _peakHoldValue = _minimum
@@ -439,14 +439,14 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the maximum level meter position _band2_DimColor _colorRMS integer level value (65536=+6dB).")>
+        <Description("Gets or Sets the maximum level meter position as an integer level value (65536=+6dB).")>
         <DefaultValue(65536)>
         Public Overloads Property Maximum As Integer
             Get
                 Return _maximum
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _maximum) AndAlso value >= _minimum Then
+                If value <> _maximum AndAlso value >= _minimum Then
                     _maximum = value
                     ' Values below Minimum are ignored. When the current value exceeds the new
                     ' Maximum, value and peak drop to Minimum, not to Maximum.
@@ -568,7 +568,7 @@ Namespace UI
         ''' <value>An integer value.</value>
         <Browsable(True)>
         <Category("Behavior")>
-        <Description("Gets or Sets the additional RMS level meter value to display _band2_DimColor _colorRMS integer level (set to Minimum to prevent drawing).")>
+        <Description("Gets or Sets the additional RMS level meter value to display as an integer level (set to Minimum to prevent drawing).")>
         <DefaultValue(0)>
         Public Property ValueRMS As Integer
             Get
@@ -603,7 +603,7 @@ Namespace UI
         <Browsable(True)>
         <Category("Behavior")>
         <RefreshProperties(RefreshProperties.Repaint)>
-        <Description("Gets or Sets the current level meter level to display _band2_DimColor a float level (0.0=-infinite dB, +1.0=0dB).")>
+        <Description("Gets or Sets the current level meter level to display as a float level (0.0=-infinite dB, +1.0=0dB).")>
         Public Property ValueFloat As Single
             Get
                 ' Scaled against Band3_UpperValue, the 0 dB reference, not against Maximum. With
@@ -719,7 +719,7 @@ Namespace UI
                 ' Each bound must not fall below the one beneath it; Band1 is checked against
                 ' Minimum. Only that lower neighbour is checked, and the next band is not
                 ' adjusted.
-                If Not (value = _band1_UpperValue) AndAlso value >= _minimum Then
+                If value <> _band1_UpperValue AndAlso value >= _minimum Then
                     _band1_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -773,7 +773,7 @@ Namespace UI
                 Return _band2_UpperValue
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _band2_UpperValue) AndAlso value >= _band1_UpperValue Then
+                If value <> _band2_UpperValue AndAlso value >= _band1_UpperValue Then
                     _band2_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -830,7 +830,7 @@ Namespace UI
             Set(ByVal value As Integer)
                 ' Also capped at Maximum. Band3_UpperValue is the 0 dB reference for ValueFloat,
                 ' ValueDB and the tool tip.
-                If Not (value = _band3_UpperValue) AndAlso value >= _band2_UpperValue AndAlso value <= _maximum Then
+                If value <> _band3_UpperValue AndAlso value >= _band2_UpperValue AndAlso value <= _maximum Then
                     _band3_UpperValue = value
                     PrepareMeter()
                     Invalidate()
@@ -884,7 +884,7 @@ Namespace UI
                 Return _orientation
             End Get
             Set(ByVal value As OrientationStyle)
-                If Not (value = _orientation) Then
+                If value <> _orientation Then
                     ' Switching between a vertical and a horizontal style swaps Width and Height
                     ' so the meter keeps its shape. Setting Size can run OnResize with the old
                     ' orientation; PrepareMeter below then runs again with the new one.
@@ -911,7 +911,7 @@ Namespace UI
                 Return _thresholdLevel
             End Get
             Set(ByVal value As Integer)
-                If Not (value = _thresholdLevel) Then
+                If value <> _thresholdLevel Then
                     ' Clamped to Minimum..Maximum when set. Later changes of Minimum or Maximum do
                     ' not re-clamp it.
                     If value < _minimum Then
@@ -930,7 +930,7 @@ Namespace UI
         ''' </summary>
         <Browsable(False)>
         <Category("Appearance")>
-        <Description("Sets a new LayoutPresets _band2_UpperValue runtime.")>
+        <Description("Sets a new LayoutPresets at runtime.")>
         <RefreshProperties(RefreshProperties.All)>
         Public Property Preset As LayoutPresets
             Get
@@ -1430,7 +1430,7 @@ Namespace UI
                 End If
 
                 ' Peaks at or below Minimum are not drawn.
-                If Not _peakDisplayStyle = PeakDisplayStyle.No AndAlso Not _peakDisplayStyle = PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
+                If _peakDisplayStyle <> PeakDisplayStyle.No AndAlso _peakDisplayStyle <> PeakDisplayStyle.RMSOnly AndAlso _peakHoldValue > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _peakPosition = CInt(_peakPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If
@@ -1459,7 +1459,7 @@ Namespace UI
                 End If
 
                 ' Manual also draws the marker, at whatever ValueRMS was set to.
-                If Not _showRms = ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
+                If _showRms <> ShowRMSStyle.No AndAlso _valueRMS > _minimum Then
                     If _lineSize > 1 OrElse _lineSpacing > 0 Then
                         _rmsPosition = CInt(_rmsPosition / (_lineSize + _lineSpacing) * (_lineSize + _lineSpacing))
                     End If

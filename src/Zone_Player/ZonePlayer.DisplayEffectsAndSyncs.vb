@@ -103,11 +103,11 @@ Partial Public Class ZonePlayer
         End If
     End Sub
 
-    Private Delegate Sub ProgressCallback1(maxValue As Double)
+    Private Delegate Sub ProgressMaximumCallback(maxValue As Double)
     Private Sub UpdateProgressBarMaximum(maxValue As Double)
         If ProgressBarAudio.InvokeRequired Then
             Try
-                Dim progressCB As New ProgressCallback1(AddressOf UpdateProgressBarMaximum)
+                Dim progressCB As New ProgressMaximumCallback(AddressOf UpdateProgressBarMaximum)
                 Invoke(progressCB, maxValue)
             Catch ex As Exception
 
@@ -242,11 +242,11 @@ Partial Public Class ZonePlayer
 
         ' The user pointer carries the slot index (0 or 1) given to BASS_StreamCreateFileUser, not
         ' a handle. It selects which _fs and _audioChannelHandle entry to release.
-        Dim streamId As Integer = user.ToInt32
+        Dim slotIndex As Integer = user.ToInt32
 
-        _fs(streamId) = Nothing
+        _fs(slotIndex) = Nothing
         ' Assigning Nothing to an Integer stores 0 here.
-        _audioChannelHandle(streamId) = Nothing
+        _audioChannelHandle(slotIndex) = Nothing
 
         ' This drops the AGC entry so the same handle value can be added again later without a
         ' duplicate-key error in setupFxAGCGainController.
@@ -377,31 +377,30 @@ Partial Public Class ZonePlayer
     Private Sub setupFxCompressor(AudioHandle As Integer, Threshold As Double)
         _logger.Debug("Zone {0} creating compressor DSP on handle {1} with a threshold of {2}", ZoneId, AudioHandle, Threshold)
 
-        Dim loDamp As Integer
-        Dim loVersion As Integer
+        Dim loCompressor As Integer
 
         'Check version of ! BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
 
         'Set the effect, not that this can be done on a handle channel whether is be a decode, stream or what ever
-        loDamp = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_COMPRESSOR2, 9)
+        loCompressor = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_COMPRESSOR2, 9)
 
-        If loDamp <> 0 Then
-            Dim lDamp As New BASS_BFX_COMPRESSOR2
+        If loCompressor <> 0 Then
+            Dim lCompressor As New BASS_BFX_COMPRESSOR2
 
             'Setup the DSP with the parameters that Bass normally uses but calibrated to RMS to EBU compliance figures
-            lDamp.fThreshold = CSng(Threshold)
-            lDamp.fAttack = 5.0F
-            lDamp.fRelease = 400.0F
-            lDamp.fRatio = 5.0F
+            lCompressor.fThreshold = CSng(Threshold)
+            lCompressor.fAttack = 5.0F
+            lCompressor.fRelease = 400.0F
+            lCompressor.fRatio = 5.0F
             ' The make-up gain is derived from the threshold and ratio set above, so it must come
             ' after them.
-            lDamp.Calculate0dBGain()
-            _logger.Info("Compressor added with final gain of {0:00.0}dB", lDamp.fGain)
+            lCompressor.Calculate0dBGain()
+            _logger.Info("Compressor added with final gain of {0:00.0}dB", lCompressor.fGain)
 
 
             'Create the DSP 
-            Bass.BASS_FXSetParameters(loDamp, lDamp)
+            Bass.BASS_FXSetParameters(loCompressor, lCompressor)
         Else
             ' If the effect cannot be added, the item plays uncompressed. The error is only
             ' logged.
@@ -413,10 +412,9 @@ Partial Public Class ZonePlayer
         'Adds a gain controller that keeps the audio at a target level
         If _zoneSettings.AGC_Aggression <> PlayerSettings.AGC_Agression.Deactivated Then
             Dim loDampAGC As Integer
-            Dim loVersion As Integer
 
             'Check version of ! BassFx
-            loVersion = BassFx.BASS_FX_GetVersion
+            BassFx.BASS_FX_GetVersion()
 
             Dim lDampAGC As New BASS_BFX_DAMP
 
@@ -469,10 +467,9 @@ Partial Public Class ZonePlayer
 
     Private Sub setFXVolume(AudioHandle As Integer, Volume As Single)
         Dim loVolume As Integer
-        Dim loVersion As Integer
 
         'Check version of BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
         'Set the effect, not that this can be done on a handle channel whether is be a decode, stream or what ever
         loVolume = Bass.BASS_ChannelSetFX(AudioHandle, BASSFXType.BASS_FX_BFX_VOLUME, 100)
 
@@ -492,10 +489,9 @@ Partial Public Class ZonePlayer
         _logger.Debug("Zone {0} creating volume DSP on handle {1} with a offset gain of {2}", ZoneId, audioHandle, volume)
 
         Dim loVolume As Integer
-        Dim loVersion As Integer
 
         'Check version of BassFx
-        loVersion = BassFx.BASS_FX_GetVersion
+        BassFx.BASS_FX_GetVersion()
 
         loVolume = Bass.BASS_ChannelSetFX(audioHandle, BASSFXType.BASS_FX_BFX_VOLUME, 8)
 
@@ -514,11 +510,11 @@ Partial Public Class ZonePlayer
         DBRoutines.LogSongPlayed(songId, zoneId)
     End Sub
 
-    Private Function Switch_Handle(currentHandle As Integer) As Integer
+    Private Function Switch_Handle(currentIndex As Integer) As Integer
         ' The player alternates between two slots, 0 and 1, so one item can fade out while the
         ' next starts. -1 maps to 0. Any other value also returns 0, because the function ends
         ' without a Return.
-        Select Case currentHandle
+        Select Case currentIndex
             Case -1
                 Return 0
             Case 0
@@ -541,7 +537,7 @@ Partial Public Class ZonePlayer
 
     Private Function IsThereAnythingInThePlaylist() As Boolean
         Try
-            Return Not (_playlist.Count = 0)
+            Return _playlist.Count <> 0
         Catch ex As Exception
             _logger.Error(ex)
             Return False

@@ -60,7 +60,7 @@ Partial Public Class ZonePlayer
         Dim previousHandleIndex As Integer = _playerHandleIndex
         _playerHandleIndex = Switch_Handle(_playerHandleIndex)
         'check to see if there isn't something in this handle.... (resume / freeze perhaps) if so, we have to free it up so we can use it later
-        If Not _audioChannelHandle(_playerHandleIndex) = 0 Then
+        If _audioChannelHandle(_playerHandleIndex) <> 0 Then
             _logger.Debug("Zone {0}, the previously playing (in player {1}) item is still not cleared, freeing it now", ZoneId, _playerHandleIndex)
             _currentHandles.Remove(_audioChannelHandle(_playerHandleIndex))
             Bass.BASS_StreamFree(_audioChannelHandle(_playerHandleIndex))
@@ -93,7 +93,7 @@ Partial Public Class ZonePlayer
 
         ' Songs are leveled toward the zone's music target. A non-song must have a message
         ' category, or the .Value on the next line throws.
-        If nextItem.songID.HasValue = True Then
+        If nextItem.songID.HasValue Then
             setupFxAGCGainController(audioHandle, _zoneSettings.Music_TargetDB)
         Else
             'For ordinary items, we add a lift to it (most of the time)
@@ -107,7 +107,7 @@ Partial Public Class ZonePlayer
         ' stream bytes: 12 s left on a 44.1 kHz 16-bit stereo stream gives 12 × 176,400 =
         ' 2,116,800 bytes.
         If _exactHandle Then
-            If nextItem.songID.HasValue = False Then
+            If Not nextItem.songID.HasValue Then
                 startOffset = CInt(Bass.BASS_ChannelSeconds2Bytes(audioHandle, ExactTimeRemaining()))
             Else
                 Create_Volume_Automation(audioHandle)
@@ -184,7 +184,7 @@ Partial Public Class ZonePlayer
                 Return False
             End If
 
-            If nextItem.songID.HasValue = True Then
+            If nextItem.songID.HasValue Then
                 LogSongAsPlayed(nextItem.songID.Value, ZoneId)
                 ' Empty artist fields are left out of the joined artist list.
                 UpdateProgressBarText(nextItem.Title + " - " + String.Join("/", Array.FindAll(New String() {nextItem.Artist1, nextItem.Artist2, nextItem.Artist3}, Function(s) Not String.IsNullOrEmpty(s))))
@@ -369,32 +369,32 @@ Partial Public Class ZonePlayer
                 ' not move.
                 If Not spoke.songID.Equals(Guid.Empty) Then
                     _logger.Info($"           song {spoke.songID} was scheduled in {spoke.Position}")
-                    Dim ds As song = DBRoutines.Select_Song(spoke.songID.Value)
+                    Dim songRecord As song = DBRoutines.Select_Song(spoke.songID.Value)
 
-                    If Not ds Is Nothing Then
-                        spoke.Artist1 = ds.Artist1
-                        spoke.Artist2 = ds.Artist2
-                        spoke.Artist3 = ds.Artist3
-                        spoke.Title = ds.Title
-                        spoke.AudioFilename = ds.AudioFilename
-                        spoke.CueMarkerMix = ds.CueMarkerMix
-                        spoke.CueMarkerStart = ds.CueMarkerStart
-                        spoke.LevelReference = CType(ds.LevelReference, Single)
-                        spoke.UserDef1 = ds.UserDef1
-                        spoke.UserDef2 = ds.UserDef2
-                        spoke.UserDef3 = ds.UserDef3
-                        spoke.UserDef4 = ds.UserDef4
-                        spoke.UserDef5 = ds.UserDef5
-                        spoke.UserDef6 = ds.UserDef6
-                        spoke.UserDef7 = ds.UserDef7
-                        spoke.UserDef8 = ds.UserDef8
-                        spoke.UserDef9 = ds.UserDef9
-                        spoke.UserDef10 = ds.UserDef10
+                    If Not songRecord Is Nothing Then
+                        spoke.Artist1 = songRecord.Artist1
+                        spoke.Artist2 = songRecord.Artist2
+                        spoke.Artist3 = songRecord.Artist3
+                        spoke.Title = songRecord.Title
+                        spoke.AudioFilename = songRecord.AudioFilename
+                        spoke.CueMarkerMix = songRecord.CueMarkerMix
+                        spoke.CueMarkerStart = songRecord.CueMarkerStart
+                        spoke.LevelReference = CType(songRecord.LevelReference, Single)
+                        spoke.UserDef1 = songRecord.UserDef1
+                        spoke.UserDef2 = songRecord.UserDef2
+                        spoke.UserDef3 = songRecord.UserDef3
+                        spoke.UserDef4 = songRecord.UserDef4
+                        spoke.UserDef5 = songRecord.UserDef5
+                        spoke.UserDef6 = songRecord.UserDef6
+                        spoke.UserDef7 = songRecord.UserDef7
+                        spoke.UserDef8 = songRecord.UserDef8
+                        spoke.UserDef9 = songRecord.UserDef9
+                        spoke.UserDef10 = songRecord.UserDef10
                         spoke.EstimatedStartTime = startTime
-                        spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                        spoke.EstimatedEndTime = startTime.AddSeconds(songRecord.CueMarkerMix - songRecord.CueMarkerStart)
                         spoke.isScheduled = True
 
-                        startTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                        startTime = startTime.AddSeconds(songRecord.CueMarkerMix - songRecord.CueMarkerStart)
                     End If
                 Else
                     _logger.Error($"           unable to schedule a song in {spoke.Position}")
@@ -434,15 +434,15 @@ Partial Public Class ZonePlayer
                             If Not spoke.MessageID.Equals(Guid.Empty) Then
                                 NonMusicItems.logMessageSelected(spoke.MessageID.Value, _zoneSettings.Id)
 
-                                Dim ds As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
+                                Dim message As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
 
-                                spoke.Title = ds.Title
-                                spoke.AudioFilename = ds.AudioFilename
-                                spoke.CueMarkerMix = ds.CueMarkerMix
-                                spoke.CueMarkerStart = ds.CueMarkerStart
-                                spoke.LevelReference = CType(ds.LevelReference, Single)
+                                spoke.Title = message.Title
+                                spoke.AudioFilename = message.AudioFilename
+                                spoke.CueMarkerMix = message.CueMarkerMix
+                                spoke.CueMarkerStart = message.CueMarkerStart
+                                spoke.LevelReference = CType(message.LevelReference, Single)
                                 spoke.EstimatedStartTime = startTime
-                                spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                                spoke.EstimatedEndTime = startTime.AddSeconds(message.CueMarkerMix - message.CueMarkerStart)
                                 spoke.isScheduled = True
                             End If
                         End If
@@ -453,15 +453,15 @@ Partial Public Class ZonePlayer
                             If Not spoke.MessageID.Equals(Guid.Empty) Then
                                 NonMusicItems.logMessageSelected(spoke.MessageID.Value, _zoneSettings.Id)
 
-                                Dim ds As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
+                                Dim message As CommercialMessage = NonMusicItems.Select_Message(spoke.MessageID.Value)
 
-                                spoke.Title = ds.Title
-                                spoke.AudioFilename = ds.AudioFilename
-                                spoke.CueMarkerMix = ds.CueMarkerMix
-                                spoke.CueMarkerStart = ds.CueMarkerStart
-                                spoke.LevelReference = CType(ds.LevelReference, Single)
+                                spoke.Title = message.Title
+                                spoke.AudioFilename = message.AudioFilename
+                                spoke.CueMarkerMix = message.CueMarkerMix
+                                spoke.CueMarkerStart = message.CueMarkerStart
+                                spoke.LevelReference = CType(message.LevelReference, Single)
                                 spoke.EstimatedStartTime = startTime
-                                spoke.EstimatedEndTime = startTime.AddSeconds(ds.CueMarkerMix - ds.CueMarkerStart)
+                                spoke.EstimatedEndTime = startTime.AddSeconds(message.CueMarkerMix - message.CueMarkerStart)
                                 spoke.isScheduled = True
                             End If
                         End If

@@ -262,7 +262,7 @@ Partial Public Class ZonePlayer
             ' duration is picked.
             _manuallySelectedChannel = channel_id
 
-            If PopupTimeChooser.IsDisplayed = False Then
+            If Not PopupTimeChooser.IsDisplayed Then
                 PopupTimeChooser.PreferredDropDownSize = New Size(400, 400)
                 PopupTimeChooser.Show()
             End If
@@ -291,7 +291,7 @@ Partial Public Class ZonePlayer
             End Try
 
             Dim bResult = BassMix.BASS_Mixer_StreamAddChannel(WasapiMixer, channel, BASSFlag.BASS_MIXER_DOWNMIX)
-            If bResult = False Then
+            If Not bResult Then
                 _logger.Error("Error adding mixing channel to WASAPI mixer, error: {0}", BASS_GetErrorDescription(Bass.BASS_ErrorGetCode()))
                 Return False
             End If
@@ -435,9 +435,9 @@ Partial Public Class ZonePlayer
         _dspPeakLevelMeter.Start()
     End Sub
 
-    Private Sub levelDSP_Notification(sender As Object, e As EventArgs) Handles _dspPeakLevelMeter.Notification
+    Private Sub _dspPeakLevelMeter_Notification(sender As Object, e As EventArgs) Handles _dspPeakLevelMeter.Notification
         PeakMeterLeft.ValueDB = _dspPeakLevelMeter.LevelL_dBV
-        PeakMeterRIght.ValueDB = _dspPeakLevelMeter.LevelR_dBV
+        PeakMeterRight.ValueDB = _dspPeakLevelMeter.LevelR_dBV
     End Sub
 
     Private Sub panelVUs_SizeChanged(sender As Object, e As EventArgs) Handles panelVUs.SizeChanged
@@ -458,19 +458,19 @@ Partial Public Class ZonePlayer
                 PeakMeterLeft.Left = 0
                 PeakMeterLeft.Top = 0
 
-                PeakMeterRIght.Size = newsize
-                PeakMeterRIght.Left = newsize.Width
-                PeakMeterRIght.Top = 0
+                PeakMeterRight.Size = newsize
+                PeakMeterRight.Left = newsize.Width
+                PeakMeterRight.Top = 0
 
                 PeakMeterLeft.Visible = True
-                PeakMeterRIght.Visible = True
+                PeakMeterRight.Visible = True
 
             Case 1
                 PeakMeterLeft.Size = newsize
                 PeakMeterLeft.Top = 0
                 PeakMeterLeft.Left = 0
 
-                PeakMeterRIght.Visible = False
+                PeakMeterRight.Visible = False
         End Select
 
     End Sub
@@ -600,7 +600,7 @@ Partial Public Class ZonePlayer
 
         Dim iBytesRead = 0
         ' Allocated per call at the size BASS asks for; a read can fill less.
-        Dim MyByteArray(length - 1) As Byte
+        Dim data(length - 1) As Byte
 
         ' Check incoming file pointer if it is valid
         If _fs(user.ToInt32) Is Nothing Then
@@ -608,7 +608,7 @@ Partial Public Class ZonePlayer
         End If
 
         Try
-            iBytesRead = _fs(user.ToInt32).Read(MyByteArray, 0, length)
+            iBytesRead = _fs(user.ToInt32).Read(data, 0, length)
         Catch ex As ArgumentNullException
             _logger.Fatal(ex, "The byte array was null, unable to read")
             Return 0
@@ -631,16 +631,16 @@ Partial Public Class ZonePlayer
 
         ' When EncryptionType is 0, every bit is inverted (0x0F becomes 0xF0). NOT is its own
         ' inverse, so the same step encodes and decodes.
-        If My.Settings.EncryptionType = 0 Then
-            Dim ba As New BitArray(MyByteArray)
+        If My.Settings.EncryptionType = AudioEncryptionType.None Then
+            Dim ba As New BitArray(data)
             ba = ba.Not()
-            ba.CopyTo(MyByteArray, 0)
+            ba.CopyTo(data, 0)
         End If
 
         Try
             ' Only iBytesRead bytes are copied, so the unfilled tail of a short read never reaches
             ' BASS.
-            Marshal.Copy(MyByteArray, 0, buffer, iBytesRead)
+            Marshal.Copy(data, 0, buffer, iBytesRead)
             Return iBytesRead
         Catch ex As ArgumentOutOfRangeException
             _logger.Fatal(ex, "(Marshal.Copy) Argument is out of range, startIndex ({0}) or length ({1}) is negative", 0, iBytesRead)
