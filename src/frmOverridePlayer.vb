@@ -1034,9 +1034,10 @@ Public Class frmOverridePlayer
         ' Do the actual dragdrop                
         IGrid1.DoDragDrop(songId, DragDropEffects.Copy)
 
-        ' A drag dropped elsewhere or cancelled put nothing back, so the grid shows the stored list
-        ' again (a drop on the rows has saved and reloaded it already)
-        loadOverridePlaylist(SelectedPlaybackChannel)
+        ' A drag that ended off the rows (dropped elsewhere or cancelled) put nothing back, so the grid
+        ' shows the stored list again; over the rows the drop puts the song back and saves, and under
+        ' Mono it can come after this
+        If fDstIndex < 0 Then loadOverridePlaylist(SelectedPlaybackChannel)
     End Sub
 
 

@@ -12,6 +12,20 @@ Partial Public Class ZonePlayerTests
         timer.Start()
     End Sub
 
+    ''' <summary>A press and release of the left mouse button where the pointer is, as a person's hand gives it.</summary>
+    Private Shared Sub ClickMouse()
+        Dim display = XOpenDisplay(IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        XCloseDisplay(display)
+    End Sub
+    <Runtime.InteropServices.DllImport("libX11.so.6")> Private Shared Function XOpenDisplay(name As IntPtr) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libXtst.so.6")> Private Shared Function XTestFakeButtonEvent(display As IntPtr, button As Integer, press As Boolean, delay As IntPtr) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")> Private Shared Function XCloseDisplay(display As IntPtr) As Integer
+    End Function
+
     ''' <summary>An override playlist of these songs, in this order.</summary>
     Private Function NewOverridePlaylist(name As String, ParamArray songs As Guid()) As Guid
         Dim playlist As Guid = Guid.NewGuid()
@@ -144,6 +158,63 @@ Partial Public Class ZonePlayerTests
 
             Assert.Equal(2, grid.Rows.Count)
             Assert.Equal(2, Rows("SELECT id FROM override_channel_songs WHERE fk_override_channel_id = @Id", "@Id", playlist).Rows.Count)
+        End Using
+        main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A playlist row dragged below the last one moves there, also when the drop on the rows arrives after
+    ''' DoDragDrop has returned, as it can under Mono: each song stays once, in the new order. A drag that
+    ''' left the rows and was given up leaves the list as stored.
+    ''' </summary>
+    <Fact>
+    Public Sub PlaylistRowDragMovesTheSongWhenTheDropComesLate()
+        Dim songs = {NewSong("Alpha", 1), NewSong("Bravo", 1), NewSong("Charlie", 1)}
+        Dim playlist = NewOverridePlaylist("Drill " & Guid.NewGuid().ToString("N"), songs)
+        Dim main = BackgroundMusicSystem.My.MyProject.Forms.frmMDI
+        Using overridePlayer As New frmOverridePlayer
+            overridePlayer.Show()
+            overridePlayer.UltraComboChannels.Value = playlist
+            Dim grid = overridePlayer.IGrid1
+            Dim dragged As New DataObject(songs(0))
+            Dim below As Drawing.Point, overRows As Boolean
+            ' In DoDragDrop's loop the pointer was last over the gap below the last row, or off the rows,
+            ' and the mouse button goes up over a label, so DoDragDrop returns with no drop.
+            Cursor.Position = overridePlayer.UltraLabel1.PointToScreen(New Drawing.Point(5, 5))
+            WaitFor(Function() False, 0.3)
+            Dim endDrag = Sub(form As frmOverridePlayer)
+                              Dim last = grid.Rows(grid.Rows.Count - 1)
+                              below = grid.PointToScreen(New Drawing.Point(10, last.Y + last.Height - 2))
+                              If overRows Then
+                                  CallPrivate(grid, "OnDragOver", New DragEventArgs(dragged, 0, below.X, below.Y, DragDropEffects.Copy, DragDropEffects.None))
+                              Else
+                                  CallPrivate(grid, "OnDragLeave", EventArgs.Empty)
+                              End If
+                              ClickMouse()
+                          End Sub
+            ' Alpha's row pressed and moved starts a drag.
+            Dim dragAlpha = Sub()
+                                Dim ended As Boolean
+                                grid.BeginInvoke(Sub()
+                                                     Answer(endDrag)
+                                                     Dim alpha As New Drawing.Point(10, grid.Rows(0).Y + 2)
+                                                     CallPrivate(grid, "View_BeforeMouseDown", Nothing, New MouseEventArgs(MouseButtons.Left, 1, alpha.X, alpha.Y, 0))
+                                                     CallPrivate(grid, "View_MouseMove", Nothing, New MouseEventArgs(MouseButtons.Left, 0, alpha.X, alpha.Y + 20, 0))
+                                                     ended = True
+                                                 End Sub)
+                                Assert.True(WaitFor(Function() ended, 10), "the drag did not end")
+                            End Sub
+            Dim gridSongs = Function() grid.Rows.Cast(Of iGRow)().Select(Function(row) CType(row.Cells("songId").Value, Guid))
+
+            dragAlpha()
+            Assert.Equal(songs, gridSongs())
+
+            overRows = True
+            dragAlpha()
+            CallPrivate(grid, "OnDragDrop", New DragEventArgs(dragged, 0, below.X, below.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+            Dim order = {songs(1), songs(2), songs(0)}
+            Assert.Equal(order, gridSongs())
+            Assert.Equal(order, Rows("SELECT fk_song_id FROM override_channel_songs WHERE fk_override_channel_id = @Id ORDER BY position", "@Id", playlist).Rows.Cast(Of DataRow)().Select(Function(row) CType(row(0), Guid)))
         End Using
         main.Dispose()
     End Sub
