@@ -18,6 +18,7 @@ Public Class frmOverridePlayer
 
     Private frmPlayers As frmChannels
     Private fDstIndex As Integer
+    Private fDragging As Boolean
     Private SelectedPlaybackChannel As Guid
 
     Private _preLoadedSettings As OverrideMessage = Nothing
@@ -945,6 +946,8 @@ Public Class frmOverridePlayer
         Call ClearHighlightItem()
         IGrid1.Cursor = Cursors.Default
         fDstIndex = -1
+        ' Under Mono a drag given up over the rows can end before its DragLeave comes
+        If Not fDragging Then loadOverridePlaylist(SelectedPlaybackChannel)
     End Sub
 
     Private Sub IGrid1_DragOver(sender As Object, e As DragEventArgs) Handles IGrid1.DragOver
@@ -1032,11 +1035,13 @@ Public Class frmOverridePlayer
         IGrid1.Rows.RemoveAt(e.RowIndex)
 
         ' Do the actual dragdrop                
+        fDragging = True
         IGrid1.DoDragDrop(songId, DragDropEffects.Copy)
+        fDragging = False
 
         ' A drag that ended off the rows (dropped elsewhere or cancelled) put nothing back, so the grid
-        ' shows the stored list again; over the rows the drop puts the song back and saves, and under
-        ' Mono it can come after this
+        ' shows the stored list again; over the rows the drop (or DragLeave, if the drag was cancelled)
+        ' still does that, and under Mono it can come after this
         If fDstIndex < 0 Then loadOverridePlaylist(SelectedPlaybackChannel)
     End Sub
 

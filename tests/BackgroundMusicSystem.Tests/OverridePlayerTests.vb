@@ -164,8 +164,8 @@ Partial Public Class ZonePlayerTests
 
     ''' <summary>
     ''' A playlist row dragged below the last one moves there, also when the drop on the rows arrives after
-    ''' DoDragDrop has returned, as it can under Mono: each song stays once, in the new order. A drag that
-    ''' left the rows and was given up leaves the list as stored.
+    ''' DoDragDrop has returned, as it can under Mono: each song stays once, in the new order. A drag given
+    ''' up off the rows, or over them with its DragLeave arriving after DoDragDrop, leaves the list as stored.
     ''' </summary>
     <Fact>
     Public Sub PlaylistRowDragMovesTheSongWhenTheDropComesLate()
@@ -210,6 +210,10 @@ Partial Public Class ZonePlayerTests
             Assert.Equal(songs, gridSongs())
 
             overRows = True
+            dragAlpha()
+            CallPrivate(grid, "OnDragLeave", EventArgs.Empty)
+            Assert.Equal(songs, gridSongs())
+
             dragAlpha()
             CallPrivate(grid, "OnDragDrop", New DragEventArgs(dragged, 0, below.X, below.Y, DragDropEffects.Copy, DragDropEffects.Copy))
             Dim order = {songs(1), songs(2), songs(0)}
