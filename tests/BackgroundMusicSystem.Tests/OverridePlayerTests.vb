@@ -179,7 +179,7 @@ Partial Public Class ZonePlayerTests
             Dim dragged As New DataObject(songs(0))
             Dim below As Drawing.Point, overRows As Boolean
             ' In DoDragDrop's loop the pointer was last over the gap below the last row, or off the rows,
-            ' and the mouse button goes up over a label, so DoDragDrop returns with no drop.
+            ' and the mouse button goes up over a label, so DoDragDrop returns before any drop.
             Cursor.Position = overridePlayer.UltraLabel1.PointToScreen(New Drawing.Point(5, 5))
             WaitFor(Function() False, 0.3)
             Dim endDrag = Sub(form As frmOverridePlayer)
@@ -211,10 +211,12 @@ Partial Public Class ZonePlayerTests
 
             overRows = True
             dragAlpha()
+            ' Its DragLeave comes after DoDragDrop has returned.
             CallPrivate(grid, "OnDragLeave", EventArgs.Empty)
             Assert.Equal(songs, gridSongs())
 
             dragAlpha()
+            ' Its drop on the rows comes after DoDragDrop has returned.
             CallPrivate(grid, "OnDragDrop", New DragEventArgs(dragged, 0, below.X, below.Y, DragDropEffects.Copy, DragDropEffects.Copy))
             Dim order = {songs(1), songs(2), songs(0)}
             Assert.Equal(order, gridSongs())
